@@ -2,7 +2,7 @@ using System;
 
 namespace AlmeDex.OBVARIX.FEP
 {
-    public class QuameLiorary
+    public class DPFEPlibrary
     {
        // property to hold Major portion of numeric revision number
        public static int FepMajorPart=1;
@@ -27,10 +27,10 @@ namespace AlmeDex.OBVARIX.FEP
        {
           // Unlike the number form, this text includes the revision part.
           string retVal =
-             QuameLiorary.FepMajorPart.ToString() + "." +
-             QuameLiorary.FepMinorPart.ToString() + "." +
-             QuameLiorary.FepBuildPart.ToString() + "." +
-             QuameLiorary.FepRevisionPart.ToString();
+             DPFEPlibrary.FepMajorPart.ToString() + "." +
+             DPFEPlibrary.FepMinorPart.ToString() + "." +
+             DPFEPlibrary.FepBuildPart.ToString() + "." +
+             DPFEPlibrary.FepRevisionPart.ToString();
           return retVal;
        }
 
@@ -40,9 +40,9 @@ namespace AlmeDex.OBVARIX.FEP
        // Revision part is left out of the number. For 1.1.1 this gives 10000 + 100 + 1 = 10101, at
        // least the 10016 minimum for new tables. Minor or build above 99 would spill into the next
        // part.
-       return QuameLiorary.FepMajorPart * 10000 +
-              QuameLiorary.FepMinorPart * 100 +
-              QuameLiorary.FepBuildPart;
+       return DPFEPlibrary.FepMajorPart * 10000 +
+              DPFEPlibrary.FepMinorPart * 100 +
+              DPFEPlibrary.FepBuildPart;
        }
     }
 }

@@ -17,7 +17,7 @@ namespace AlmeDex.OBVARIX.Logger
   /// Libreria LOGGER, basata su libreria NLog (http://nlog-project.org/)
   /// Supporta le destinazioni Console, file di Testo e DB (SQLite)
   /// </summary>
-  public class DraveTec
+  public class DPSLogger
   {
     // esempi di file INI
     #region esempi:NINI FILE
@@ -60,7 +60,9 @@ namespace AlmeDex.OBVARIX.Logger
 
     public enum LoggerType
     {
-      Console, TextFile, SQLiteDB
+      Console, TextFile, SQLiteDB,
+      // names the callers use: File is the text file; MANAGED leaves the choice to the INI (Text when it names none)
+      File = TextFile, MANAGED
     }
     /// <summary>
     /// This enum is separate from NLog.LogLevel. The Write methods map it case by case, so a new
@@ -68,7 +70,13 @@ namespace AlmeDex.OBVARIX.Logger
     /// </summary>
     public enum LogLevel
     {
-      Fatal = 0, Error = 1, Warn = 2, Info = 3, Debug = 4
+      Fatal = 0, Error = 1, Warn = 2, Info = 3, Debug = 4,
+      // the level names used by the callers, mapped onto the five levels above
+      ERROR = Error, Errors = Error, ERR = Error, LLERR = Error, LEV_ERROR = Error, OBVARIX_ERROR = Error,
+      WARN = Warn, Warning = Warn,
+      INFO = Info, INFORM = Info, INFORMATION = Info,
+      DEBUG = Debug, DBG = Debug, DEBUGINFO = Debug, LEV_DEBUG = Debug, OBVARIX_DEBUG = Debug,
+      TRACE = Debug, Trace = Debug, VERBOSE = Debug, LLVERBOSE = Debug, Full = Debug
     };
     /// <summary>
     /// Any value not matched falls back to "Text", the same default used when the INI gives no
@@ -141,24 +149,24 @@ namespace AlmeDex.OBVARIX.Logger
         if (!IsLogInit)
         {
           // create folder if not exist
-          if (!Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DraveTec.IniFileSubPath))
+          if (!Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DPSLogger.IniFileSubPath))
           {
-            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DraveTec.IniFileSubPath);
+            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DPSLogger.IniFileSubPath);
           }
-          if (!Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DraveTec.IniFileSubPath))
+          if (!Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DPSLogger.IniFileSubPath))
           {
-            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DraveTec.IniFileSubPath);
+            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DPSLogger.IniFileSubPath);
           }
 
           var logCfgFile = "";
           // The per-user INI file wins over the machine-wide one when both exist.
-          if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DraveTec.IniFileSubPath + DraveTec.IniFileName))
+          if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DPSLogger.IniFileSubPath + DPSLogger.IniFileName))
           {
-            logCfgFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DraveTec.IniFileSubPath + DraveTec.IniFileName;
+            logCfgFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + DPSLogger.IniFileSubPath + DPSLogger.IniFileName;
           }
-          else if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DraveTec.IniFileSubPath + DraveTec.IniFileName))
+          else if (File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DPSLogger.IniFileSubPath + DPSLogger.IniFileName))
           {
-            logCfgFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DraveTec.IniFileSubPath + DraveTec.IniFileName;
+            logCfgFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + DPSLogger.IniFileSubPath + DPSLogger.IniFileName;
           }
 
           if (!string.IsNullOrEmpty(logCfgFile))
