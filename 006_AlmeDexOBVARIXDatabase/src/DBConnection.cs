@@ -36,7 +36,7 @@ namespace AlmeDex.OBVARIX.Database
         public event OnErrorEventHandler OnError;
         public virtual void OnErrorEvent(OnErrorEventArgs e)
         {
-            Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.ERROR, "OnError : " + e.Message);
+            Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "OnError : " + e.Message);
             if (OnError != null)
                 OnError(this, e);
         }
@@ -76,7 +76,7 @@ namespace AlmeDex.OBVARIX.Database
         public DBConnection()
         {
             InitializeComponent();
-            Logger.SOLROTIALogger.AttachToLogger();
+            Logger.DPSLogger.AttachToLogger();
             IsActiveTransaction = false;
             UpdateRelease = new CUpdateRelease();
         }
@@ -89,7 +89,7 @@ namespace AlmeDex.OBVARIX.Database
         {
             container.Add(this);
             InitializeComponent();
-            Logger.SOLROTIALogger.AttachToLogger();
+            Logger.DPSLogger.AttachToLogger();
             IsActiveTransaction = false;
             UpdateRelease = new CUpdateRelease();
         }
@@ -214,8 +214,8 @@ namespace AlmeDex.OBVARIX.Database
         /// <returns>Return 0 if successfull</returns>
         public int Connect(DBConnType dbtype, string connstr, bool forceNoSchema = false)
         {
-            Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Inizio funzione");
-            Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Tipo : " + dbtype.ToString() + " stringa conn. : " + MaskConnectionSecrets(connstr));
+            Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Inizio funzione");
+            Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Tipo : " + dbtype.ToString() + " stringa conn. : " + MaskConnectionSecrets(connstr));
             Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - Connect - Inizio funzione");
             Trace.Indent();
             Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - Connect - Tipo : " + dbtype.ToString() + " stringa conn. : " + MaskConnectionSecrets(connstr));
@@ -254,11 +254,11 @@ namespace AlmeDex.OBVARIX.Database
                 if (ConnectionObj.State != ConnectionState.Open)
                     ConnectionObj.Open();
 
-                Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Connessione eseguita");
+                Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Connessione eseguita");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - Connect - connessione eseguita");
                 DBInfo.Clear();
 
-                Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Dettagli connessione : ");
+                Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Dettagli connessione : ");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - Connect - Dettagli connessione : ");
                 Trace.Indent();
                 DBInfo.PhysicalDatabase = ConnectionObj.Database;
@@ -269,12 +269,12 @@ namespace AlmeDex.OBVARIX.Database
                     DBInfo.DriverName = GetInfoStringUnhandled(SQL_INFO.DRIVER_NAME);
                     DBInfo.DriverVer = GetInfoStringUnhandled(SQL_INFO.DRIVER_VER);
                     DBInfo.OdbcVer = GetInfoStringUnhandled(SQL_INFO.ODBC_VER);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Versione Dbms   : " + DBInfo.DbmsVer);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Nome Dbms       : " + DBInfo.DbmsName);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Nome driver     : " + DBInfo.DriverName);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Versione driver : " + DBInfo.DriverVer);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Versione Odbc   : " + DBInfo.OdbcVer);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Physical DB name: " + DBInfo.PhysicalDatabase);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Versione Dbms   : " + DBInfo.DbmsVer);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Nome Dbms       : " + DBInfo.DbmsName);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Nome driver     : " + DBInfo.DriverName);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Versione driver : " + DBInfo.DriverVer);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Versione Odbc   : " + DBInfo.OdbcVer);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Physical DB name: " + DBInfo.PhysicalDatabase);
                     Trace.WriteLine("Versione Dbms   : " + DBInfo.DbmsVer);
                     Trace.WriteLine("Nome Dbms       : " + DBInfo.DbmsName);
                     Trace.WriteLine("Nome driver     : " + DBInfo.DriverName);
@@ -307,9 +307,9 @@ namespace AlmeDex.OBVARIX.Database
                 {
                     DBInfo.DbmsName = "SQLite";
                     DBInfo.DbmsVer = ((SQLiteConnection)ConnectionObj).ServerVersion;
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Versione Dbms   : " + DBInfo.DbmsVer);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Nome Dbms       : " + DBInfo.DbmsName);
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Physical DB name: " + DBInfo.PhysicalDatabase);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Versione Dbms   : " + DBInfo.DbmsVer);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Nome Dbms       : " + DBInfo.DbmsName);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Physical DB name: " + DBInfo.PhysicalDatabase);
                     Trace.WriteLine("Versione Dbms   : " + DBInfo.DbmsVer);
                     Trace.WriteLine("Nome Dbms       : " + DBInfo.DbmsName);
                     Trace.WriteLine("Physical DB name: " + DBInfo.PhysicalDatabase);
@@ -351,7 +351,7 @@ namespace AlmeDex.OBVARIX.Database
 
         private int GetDBMSFieldType(bool forceNoSchema = false)
         {
-            Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Inizio funzione");
+            Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Inizio funzione");
             Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - Inizio funzione");
             Trace.Indent();
 
@@ -359,7 +359,7 @@ namespace AlmeDex.OBVARIX.Database
                 SQLFieldType.Clear();
             else
             {
-                Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.ERROR, "Oggetto SQLFieldType nullo o non valido");
+                Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Oggetto SQLFieldType nullo o non valido");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - Errore : oggetto SQLFieldType nullo o non valido");
                 Trace.Unindent();
                 return -2;
@@ -368,7 +368,7 @@ namespace AlmeDex.OBVARIX.Database
                 dbSchema.Clear();
             try
             {
-                Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Lettura schema e tipo dati da database");
+                Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Lettura schema e tipo dati da database");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - lettura schema e tipo dati da database");
                 if (ConnectionType == DBConnType.Odbc)
                     dbSchema = ((OdbcConnection)ConnectionObj).GetSchema(DbMetaDataCollectionNames.DataTypes);
@@ -383,7 +383,7 @@ namespace AlmeDex.OBVARIX.Database
                     catch (System.Exception innerEx)
                     {
 #if DEBUG
-                        Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Errore gestito durante il reperimento dati : " + innerEx.Message);
+                        Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Errore gestito durante il reperimento dati : " + innerEx.Message);
                         Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - Errore gestito durante il reperimento dati : " + innerEx.Message);
 #endif
                     }
@@ -404,7 +404,7 @@ namespace AlmeDex.OBVARIX.Database
                         {
                             DBInfo.User = "";
                         }
-                        Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "user1 = '" + DBInfo.User + "'");
+                        Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "user1 = '" + DBInfo.User + "'");
                         Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - user1 = '" + DBInfo.User + "'");
 
                         if (DBMS.ToLower().Contains("oracle"))
@@ -425,20 +425,20 @@ namespace AlmeDex.OBVARIX.Database
                     {
                         dbSchema = ((SQLiteConnection)ConnectionObj).GetSchema("tables");
                     }
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Dati reperiti correttamente");
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Dati reperiti correttamente");
                     Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - dati reperiti correttamente");
                     Trace.Unindent();
                 }
                 else
                 {
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Lettura dati schema database saltata.");
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Lettura dati schema database saltata.");
                 }
 
                 return 0;
             }
             catch (Exception innerEx)
             {
-                Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.ERROR, "Errore nella lettura schema e tipo dati : " + innerEx.Message);
+                Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Errore nella lettura schema e tipo dati : " + innerEx.Message);
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - GetDBMSFieldType - Errore nella lettura schema e tipo dati : " + innerEx.Message);
                 Trace.Unindent();
                 return -1;
@@ -667,11 +667,11 @@ namespace AlmeDex.OBVARIX.Database
                     currpath = currfile > 0 ? UpdateRelease.PathToLog + String.Format("\\FEPUpdRelStep{0}.log", currfile) : UpdateRelease.PathToLog + "\\FEPUpdRelStep.log";
                     sw = new StreamWriter(currpath, true);
 
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.VERBOSE, "Scrittura file " + currpath);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Scrittura file " + currpath);
                 }
                 catch (System.Exception innerEx)
                 {
-                    Logger.SOLROTIALogger.WriteLog(Logger.SOLROTIALogger.LogLevel.ERROR, "Impossibile creare file " + currpath + " : " + innerEx.Message);
+                    Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Impossibile creare file " + currpath + " : " + innerEx.Message);
                 }
             }
             while (sw == null);

@@ -1,4 +1,5 @@
 using AlmeDex.OBVARIX.Logger;
+using SOLROTIALogger = AlmeDex.OBVARIX.Logger.DPSLogger;
 using AlmeDex.OBVARIX.Rijndael;
 using System;
 using System.Collections.Generic;
@@ -476,7 +477,7 @@ namespace AlmeDex.OBVARIX.Database
         /// <param name="fieldName">Nome del campo</param>
         /// <param name="excluded">Valore boleano</param>
         /// <returns>0 se tutto OK, altrimenti (int) negativo</returns>
-        public int SetSelectExcludedFields(string fieldName, bool excluded)
+        public int SetSelectExcludedFields(string fieldName, bool excluded = true)
         {
             if ((ExcludedPropertiesFromSelect != null) && (ExcludedPropertiesFromSelect.Count > 0))
             {
@@ -2056,7 +2057,7 @@ namespace AlmeDex.OBVARIX.Database
         /// </summary>
         /// <param name="trans">transazione opzionale</param>
         /// <returns>0 se tutto OK, altrimenti (int) codice negativo.</returns>
-        public int Delete(string clausole, IDbTransaction trans = null)
+        public int Delete(string clausole = null, IDbTransaction trans = null)
         {
 
             string sql = "DELETE FROM " + TableName.ToUpper() + " ";
@@ -2316,7 +2317,7 @@ namespace AlmeDex.OBVARIX.Database
         /// <param name="setError">True se deve essere inviato OnError</param>
         /// <param name="trans">transazione opzionale</param>
         /// <returns>Una linked list con i dati ritornati in forma di DBTableObj o null se non trova alcunché</returns>
-        public List<DBTableObj> Select(string where, bool setError = false, IDbTransaction trans = null)
+        public List<DBTableObj> Select(string where = null, bool setError = false, IDbTransaction trans = null)
         {
             CDataCursor retList = Select2(where,null,setError,trans);
             if (retList.Eof)
