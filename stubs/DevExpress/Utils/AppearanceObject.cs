@@ -9,13 +9,11 @@ namespace DevExpress.Utils
     public class AppearanceOptions
     {
         internal Action Changed;
-        bool useBackColor, useForeColor, useFont, useTextOptions, useBorderColor, useImage;
+        bool useBackColor, useForeColor, useFont, useTextOptions;
         public bool UseBackColor { get { return useBackColor; } set { useBackColor = value; Changed?.Invoke(); } }
         public bool UseForeColor { get { return useForeColor; } set { useForeColor = value; Changed?.Invoke(); } }
         public bool UseFont { get { return useFont; } set { useFont = value; Changed?.Invoke(); } }
         public bool UseTextOptions { get { return useTextOptions; } set { useTextOptions = value; Changed?.Invoke(); } }
-        public bool UseBorderColor { get { return useBorderColor; } set { useBorderColor = value; Changed?.Invoke(); } }
-        public bool UseImage { get { return useImage; } set { useImage = value; Changed?.Invoke(); } }
     }
 
     public class TextOptions
@@ -24,11 +22,9 @@ namespace DevExpress.Utils
         HorzAlignment hAlignment;
         VertAlignment vAlignment;
         WordWrap wordWrap;
-        Trimming trimming;
         public HorzAlignment HAlignment { get { return hAlignment; } set { hAlignment = value; Changed?.Invoke(); } }
         public VertAlignment VAlignment { get { return vAlignment; } set { vAlignment = value; Changed?.Invoke(); } }
         public WordWrap WordWrap { get { return wordWrap; } set { wordWrap = value; Changed?.Invoke(); } }
-        public Trimming Trimming { get { return trimming; } set { trimming = value; Changed?.Invoke(); } }
 
         /// <summary>The ContentAlignment that the two alignments give (Near/Top by default).</summary>
         public ContentAlignment ToContentAlignment(ContentAlignment defaultAlignment)
@@ -45,9 +41,9 @@ namespace DevExpress.Utils
     /// <summary>Colours, font and text options; Options.UseXxx tell which of them apply (set with the value).</summary>
     public class AppearanceObject
     {
-        Color backColor = Color.Empty, backColor2 = Color.Empty, foreColor = Color.Empty, borderColor = Color.Empty;
+        Color backColor = Color.Empty, backColor2 = Color.Empty, foreColor = Color.Empty;
         Font font;
-        Image image;
+        FontStyle fontStyleDelta;
 
         public AppearanceObject()
         {
@@ -64,28 +60,12 @@ namespace DevExpress.Utils
         public Color BackColor { get { return backColor; } set { backColor = value; Options.UseBackColor = !value.IsEmpty; } }
         public Color BackColor2 { get { return backColor2; } set { backColor2 = value; OnChanged(); } }
         public Color ForeColor { get { return foreColor; } set { foreColor = value; Options.UseForeColor = !value.IsEmpty; } }
-        public Color BorderColor { get { return borderColor; } set { borderColor = value; Options.UseBorderColor = !value.IsEmpty; } }
         public Font Font { get { return font ?? Control.DefaultFont; } set { font = value; Options.UseFont = value != null; } }
-        public Image Image { get { return image; } set { image = value; Options.UseImage = value != null; } }
+        /// <summary>Styles added to the font that applies.</summary>
+        public FontStyle FontStyleDelta { get { return fontStyleDelta; } set { fontStyleDelta = value; OnChanged(); } }
 
         protected virtual void OnChanged() { Changed?.Invoke(this, EventArgs.Empty); }
 
-        public virtual void Assign(AppearanceObject source)
-        {
-            backColor = source.backColor; backColor2 = source.backColor2; foreColor = source.foreColor;
-            borderColor = source.borderColor; font = source.font; image = source.image;
-            Options.UseBackColor = source.Options.UseBackColor; Options.UseForeColor = source.Options.UseForeColor;
-            Options.UseFont = source.Options.UseFont; Options.UseBorderColor = source.Options.UseBorderColor;
-            Options.UseImage = source.Options.UseImage; Options.UseTextOptions = source.Options.UseTextOptions;
-            TextOptions.HAlignment = source.TextOptions.HAlignment; TextOptions.VAlignment = source.TextOptions.VAlignment;
-            TextOptions.WordWrap = source.TextOptions.WordWrap; TextOptions.Trimming = source.TextOptions.Trimming;
-        }
-
-        public virtual void Reset()
-        {
-            backColor = backColor2 = foreColor = borderColor = Color.Empty; font = null; image = null;
-            Options.UseBackColor = Options.UseForeColor = Options.UseFont = Options.UseBorderColor = Options.UseImage = Options.UseTextOptions = false;
-        }
 
         /// <summary>Puts the colours and font that apply on a WinForms control (its own values stay where none apply).</summary>
         public void ApplyTo(Control control)
@@ -97,6 +77,8 @@ namespace DevExpress.Utils
             }
             if (Options.UseForeColor) control.ForeColor = foreColor;
             if (Options.UseFont && font != null) control.Font = font;
+            if (fontStyleDelta != FontStyle.Regular && (control.Font.Style & fontStyleDelta) != fontStyleDelta)
+                control.Font = new Font(control.Font, control.Font.Style | fontStyleDelta);
         }
     }
 

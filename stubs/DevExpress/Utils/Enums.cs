@@ -7,7 +7,6 @@ namespace DevExpress.Utils
     public enum HorzAlignment { Default, Near, Center, Far }
     public enum VertAlignment { Default, Top, Center, Bottom }
     public enum WordWrap { Default, Wrap, NoWrap }
-    public enum Trimming { Default, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
     public enum ToolTipAnchor { Default, Object, Cursor }
     public enum FormatType { None, Numeric, DateTime, Custom }
 
@@ -16,7 +15,5 @@ namespace DevExpress.Utils
     {
         public KeyShortcut(Keys key) { Key = key; }
         public Keys Key { get; }
-        public bool IsExist { get { return Key != Keys.None; } }
-        public override string ToString() { return IsExist ? new KeysConverter().ConvertToString(Key) : ""; }
     }
 }

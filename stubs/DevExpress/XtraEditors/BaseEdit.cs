@@ -142,6 +142,8 @@ namespace DevExpress.XtraEditors
 
         public bool ReadOnly { get { return Properties.ReadOnly; } set { Properties.ReadOnly = value; } }
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        /// <summary>The bar manager or ribbon whose menus the editor would use; kept (the text box has its own menu).</summary>
+        public DevExpress.Utils.Menu.IDXMenuManager MenuManager { get; set; }
         public string ToolTip { get { return toolTip; } set { toolTip = value; ToolTips.Set(Inner ?? this, value); } }
 
         protected override void OnGotFocus(EventArgs e)

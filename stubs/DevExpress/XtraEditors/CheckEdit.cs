@@ -29,23 +29,15 @@ namespace DevExpress.XtraEditors
             set { EditValue = value ? Properties.ValueChecked : Properties.ValueUnchecked; }
         }
 
-        public CheckState CheckState
-        {
-            get { return Checked ? CheckState.Checked : CheckState.Unchecked; }
-            set { Checked = value == CheckState.Checked; }
-        }
-
         /// <summary>The caption beside the box (Properties.Caption).</summary>
         public override string Text { get { return Properties.Caption; } set { Properties.Caption = value; } }
 
         public event EventHandler CheckedChanged;
-        public event EventHandler CheckStateChanged;
 
         protected override void OnEditValueChanged()
         {
             base.OnEditValueChanged();
             CheckedChanged?.Invoke(this, EventArgs.Empty);
-            CheckStateChanged?.Invoke(this, EventArgs.Empty);
             Properties.RaiseCheckedChanged(this);
         }
 

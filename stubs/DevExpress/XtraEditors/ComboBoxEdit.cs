@@ -32,8 +32,6 @@ namespace DevExpress.XtraEditors
             set { EditValue = value >= 0 && value < Properties.Items.Count ? Properties.Items[value] : null; }
         }
 
-        public object SelectedItem { get { int i = SelectedIndex; return i >= 0 ? Properties.Items[i] : null; } set { EditValue = value; } }
-
         public event EventHandler SelectedIndexChanged;
 
         protected override void OnEditValueChanged()

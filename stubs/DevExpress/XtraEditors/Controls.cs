@@ -27,6 +27,8 @@ namespace DevExpress.XtraEditors
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public AppearanceObject AppearanceHovered { get; } = new AppearanceObject();
         public bool AllowHtmlString { get; set; }
+        /// <summary>Kept: the label shows no image.</summary>
+        public ImageAlignToText ImageAlignToText { get; set; }
 
         /// <summary>Default and Horizontal size the label to its text; None keeps the size given; Vertical wraps the text to the width.</summary>
         public new LabelAutoSizeMode AutoSizeMode
@@ -64,7 +66,6 @@ namespace DevExpress.XtraEditors
         ImageLocation location;
         public Image Image { get { return image; } set { image = value; Changed?.Invoke(); } }
         public ImageLocation Location { get { return location; } set { location = value; Changed?.Invoke(); } }
-        public ImageAlignToText ImageToTextAlignment { get; set; }
     }
 
     public class SimpleButton : Button
@@ -85,7 +86,6 @@ namespace DevExpress.XtraEditors
         public new SimpleButtonImageOptions ImageOptions { get; } = new SimpleButtonImageOptions();
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
-        public bool AllowFocus { get { return GetStyle(ControlStyles.Selectable); } set { SetStyle(ControlStyles.Selectable, value); } }
         public string ToolTip { get; set; }
 
         /// <summary>NoBorder and the flat kinds give a flat button.</summary>
@@ -123,12 +123,10 @@ namespace DevExpress.XtraEditors
     {
         public GroupControl()
         {
-            AppearanceCaption.Changed += (s, e) => { if (AppearanceCaption.Options.UseFont) Font = AppearanceCaption.Font; if (AppearanceCaption.Options.UseForeColor) ForeColor = AppearanceCaption.ForeColor; };
             Appearance.Changed += (s, e) => Appearance.ApplyTo(this);
         }
 
         public AppearanceObject Appearance { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceCaption { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
 
         public void BeginInit() { }
@@ -150,6 +148,5 @@ namespace DevExpress.XtraEditors
 
     public class ListBoxControl : ListBox
     {
-        public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
 }

@@ -13,7 +13,6 @@ namespace DevExpress.XtraEditors
         protected XtraFileDialog(IContainer container) { container?.Add(this); }
 
         public string FileName { get { return Dialog.FileName; } set { Dialog.FileName = value ?? ""; } }
-        public string[] FileNames { get { return Dialog.FileNames; } }
         public string Filter { get { return Dialog.Filter; } set { Dialog.Filter = value; } }
         public int FilterIndex { get { return Dialog.FilterIndex; } set { Dialog.FilterIndex = value; } }
         public string InitialDirectory { get { return Dialog.InitialDirectory; } set { Dialog.InitialDirectory = value; } }
@@ -56,8 +55,6 @@ namespace DevExpress.XtraEditors
         public XtraFolderBrowserDialog(IContainer container) { container?.Add(this); }
 
         public string SelectedPath { get { return dialog.SelectedPath; } set { dialog.SelectedPath = value; } }
-        public string Description { get { return dialog.Description; } set { dialog.Description = value; } }
-        public bool ShowNewFolderButton { get { return dialog.ShowNewFolderButton; } set { dialog.ShowNewFolderButton = value; } }
         /// <summary>Kept; the WinForms dialog uses its own icon.</summary>
         public bool UseParentFormIcon { get; set; }
 

@@ -39,10 +39,14 @@ namespace DevExpress.XtraEditors
             base.OnPropertiesChanged();
         }
 
+        public event System.EventHandler ImageChanged;
+
         protected override void ShowValue(object value)
         {
+            var old = picture.Image;
             if (value is byte[] bytes && bytes.Length > 0) picture.Image = Image.FromStream(new MemoryStream(bytes));
             else picture.Image = value as Image;
+            if (picture.Image != old) ImageChanged?.Invoke(this, System.EventArgs.Empty);
         }
     }
 }

@@ -45,7 +45,6 @@ namespace DevExpress.XtraEditors
             bool bounded = !(p.MinValue == 0 && p.MaxValue == 0);
             spin.Minimum = bounded ? p.MinValue : decimal.MinValue;
             spin.Maximum = bounded ? p.MaxValue : decimal.MaxValue;
-            spin.Increment = p.Increment;
             spin.DecimalPlaces = p.IsFloatValue && p.Mask.EditMask != "N00" && p.Mask.EditMask != "d" ? 2 : 0;
             spin.ReadOnly = p.ReadOnly;
             base.OnPropertiesChanged();

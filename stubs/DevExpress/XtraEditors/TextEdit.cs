@@ -29,9 +29,6 @@ namespace DevExpress.XtraEditors
 
         public TextBoxMaskBox MaskBox { get { return box; } }
         public string SelectedText { get { return box.SelectedText; } set { box.SelectedText = value; } }
-        public int SelectionStart { get { return box.SelectionStart; } set { box.SelectionStart = value; } }
-        public int SelectionLength { get { return box.SelectionLength; } set { box.SelectionLength = value; } }
-        public void SelectAll() { box.SelectAll(); }
         public void Paste() { box.Paste(); }
 
         protected override void OnPropertiesChanged()
@@ -56,18 +53,12 @@ namespace DevExpress.XtraEditors
         {
             MaskBox.Multiline = true;
             MaskBox.AcceptsReturn = true;
+            MaskBox.ScrollBars = ScrollBars.Vertical;
             Size = new Size(100, 96);
         }
 
         public new RepositoryItemMemoEdit Properties { get { return (RepositoryItemMemoEdit)base.Properties; } }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemMemoEdit(); }
-
-        protected override void OnPropertiesChanged()
-        {
-            MaskBox.WordWrap = Properties.WordWrap;
-            MaskBox.ScrollBars = Properties.ScrollBars;
-            base.OnPropertiesChanged();
-        }
     }
 
     public class ButtonEdit : TextEdit

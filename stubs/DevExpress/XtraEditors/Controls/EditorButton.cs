@@ -4,12 +4,14 @@ using System;
 using System.Collections.ObjectModel;
 using System.Drawing;
 using DevExpress.Utils;
+using DevExpress.XtraEditors;
 
 namespace DevExpress.XtraEditors.Controls
 {
     public class EditorButtonImageOptions
     {
         public Image Image { get; set; }
+        public ImageLocation Location { get; set; }
     }
 
     public class EditorButton
@@ -28,8 +30,8 @@ namespace DevExpress.XtraEditors.Controls
             SerializableAppearanceObject appearanceDisabled, string toolTip, object tag, object superTip, ToolTipAnchor toolTipAnchor)
             : this(kind)
         {
-            this.caption = caption ?? ""; Width = width; this.enabled = enabled; this.visible = visible; IsLeft = isLeft;
-            ImageOptions = imageOptions ?? new EditorButtonImageOptions(); Shortcut = shortcut; ToolTip = toolTip; Tag = tag;
+            this.caption = caption ?? ""; Width = width; this.enabled = enabled; this.visible = visible;
+            ImageOptions = imageOptions ?? new EditorButtonImageOptions(); ToolTip = toolTip; Tag = tag;
             if (appearance != null) Appearance = appearance;
         }
 
@@ -38,9 +40,7 @@ namespace DevExpress.XtraEditors.Controls
         public bool Enabled { get { return enabled; } set { enabled = value; Changed?.Invoke(); } }
         public bool Visible { get { return visible; } set { visible = value; Changed?.Invoke(); } }
         public int Width { get; set; } = -1;
-        public bool IsLeft { get; set; }
         public EditorButtonImageOptions ImageOptions { get; private set; } = new EditorButtonImageOptions();
-        public KeyShortcut Shortcut { get; set; }
         public AppearanceObject Appearance { get; private set; } = new SerializableAppearanceObject();
         public string ToolTip { get; set; }
         public object Tag { get; set; }

@@ -1,5 +1,5 @@
 // Stands in for DevExpress (DevExpress.XtraEditors.DXErrorProvider.DXValidationProvider): a validation component the
-// configuration form declares; it holds no rules, so everything validates.
+// configuration form declares; it holds no rules.
 using System.ComponentModel;
 
 namespace DevExpress.XtraEditors.DXErrorProvider
@@ -8,7 +8,5 @@ namespace DevExpress.XtraEditors.DXErrorProvider
     {
         public DXValidationProvider() { }
         public DXValidationProvider(IContainer container) { container?.Add(this); }
-
-        public bool Validate() { return true; }
     }
 }

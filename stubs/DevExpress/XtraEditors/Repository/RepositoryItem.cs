@@ -35,7 +35,6 @@ namespace DevExpress.XtraEditors.Repository
         public AppearanceObject AppearanceReadOnly { get; } = new AppearanceObject();
         public FormatInfo DisplayFormat { get; } = new FormatInfo();
         public FormatInfo EditFormat { get; } = new FormatInfo();
-        public string NullText { get; set; } = "";
 
         /// <summary>The editor whose own settings these are (null for a repository item that stands alone).</summary>
         public BaseEdit OwnerEdit { get; internal set; }
@@ -74,9 +73,6 @@ namespace DevExpress.XtraEditors.Repository
 
     public class RepositoryItemMemoEdit : RepositoryItemTextEdit
     {
-        public bool WordWrap { get; set; } = true;
-        public System.Windows.Forms.ScrollBars ScrollBars { get; set; } = System.Windows.Forms.ScrollBars.Vertical;
-
         public override BaseEdit CreateEditor() { return new MemoEdit().UseProperties(this); }
     }
 

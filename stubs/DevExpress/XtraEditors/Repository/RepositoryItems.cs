@@ -12,7 +12,6 @@ namespace DevExpress.XtraEditors.Repository
 
         public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
         public bool AutoComplete { get; set; } = true;
-        public bool Sorted { get; set; }
 
         public event EventHandler SelectedIndexChanged;
         internal void RaiseSelectedIndexChanged(object editor) { SelectedIndexChanged?.Invoke(editor, EventArgs.Empty); }
@@ -53,13 +52,12 @@ namespace DevExpress.XtraEditors.Repository
 
     public class RepositoryItemSpinEdit : RepositoryItemButtonEdit
     {
-        decimal minValue, maxValue, increment = 1;
+        decimal minValue, maxValue;
         bool isFloatValue = true;
 
         /// <summary>With MinValue and MaxValue both 0 the value has no bounds.</summary>
         public decimal MinValue { get { return minValue; } set { minValue = value; OnPropertiesChanged(); } }
         public decimal MaxValue { get { return maxValue; } set { maxValue = value; OnPropertiesChanged(); } }
-        public decimal Increment { get { return increment; } set { increment = value; OnPropertiesChanged(); } }
         public bool IsFloatValue { get { return isFloatValue; } set { isFloatValue = value; OnPropertiesChanged(); } }
 
         public override BaseEdit CreateEditor() { return new SpinEdit().UseProperties(this); }
@@ -107,7 +105,6 @@ namespace DevExpress.XtraEditors.Repository
         public CheckStyles CheckStyle { get; set; }
         public object ValueChecked { get; set; } = true;
         public object ValueUnchecked { get; set; } = false;
-        public bool AllowGrayed { get; set; }
 
         public event EventHandler CheckedChanged;
         internal void RaiseCheckedChanged(object editor) { CheckedChanged?.Invoke(editor, EventArgs.Empty); }
@@ -152,18 +149,10 @@ namespace DevExpress.XtraEditors.Repository
     /// <summary>Settings of a progress bar (no editor: nothing here shows one).</summary>
     public class RepositoryItemProgressBar : RepositoryItem
     {
-        public int Minimum { get; set; }
-        public int Maximum { get; set; } = 100;
-        public int Step { get; set; } = 10;
-        public bool ShowTitle { get; set; }
     }
 
     /// <summary>Settings of a zoom slider (no editor: nothing here shows one).</summary>
     public class RepositoryItemZoomTrackBar : RepositoryItem
     {
-        public int Minimum { get; set; }
-        public int Maximum { get; set; } = 10;
-        public int SmallChange { get; set; } = 1;
-        public int LargeChange { get; set; } = 5;
     }
 }
