@@ -1,5 +1,6 @@
 // Stands in for DevExpress (DevExpress.XtraEditors forms, user controls, input box and WindowsFormsSettings): plain
 // WinForms forms that keep their look-and-feel settings; the input box is a small modal form of its own.
+using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
@@ -24,6 +25,12 @@ namespace DevExpress.XtraEditors
         }
 
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+
+        /// <summary>Keeps the form within its MinimumSize, which Mono's Form lets a Width or Height set in code pass.</summary>
+        protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
+        {
+            base.SetBoundsCore(x, y, Math.Max(width, MinimumSize.Width), Math.Max(height, MinimumSize.Height), specified);
+        }
     }
 
     public class XtraUserControl : UserControl
