@@ -14,7 +14,18 @@ namespace SolraLix
 
         public enum FEPIdx { IdTestata = 0, IdRiga = 1, NumFatt = 2, DataFatt = 3, Inviata = 4, Errore = 5, MsgID = 6, ZipFileName = 7 }
         public enum SOLROTIACommIdx { Serial = 0, CodDitta = 1, IDOper = 2, Stato = 3, DescrStato = 4, Errorcount = 5, FileNameXml = 6, StoricoSN = 7, PathEmlStorico = 8, MsgID = 9 }
-        public enum CallerAppl { FEP = 0, SOLROTIAComm = 1 };
+        // The dashboard's rows are FEP rows, so FEP_DASHBOARD is FEP under the name the dashboard calls.
+        public enum CallerAppl { FEP = 0, SOLROTIAComm = 1, FEP_DASHBOARD = FEP };
+
+        /// <summary>
+        /// Slots SMTPServer.SendMessage writes: FEP rows follow FEPIdx, SOLROTIAComm rows
+        /// SOLROTIACommIdx, where the IsFEP slot is DescrStato.
+        /// </summary>
+        public static class MailData
+        {
+            public const int IsFEP = (int)FEPIdx.Inviata, FEPID = (int)FEPIdx.MsgID;
+            public const int IsPiggy = (int)SOLROTIACommIdx.Stato, PiggyCount = (int)SOLROTIACommIdx.Errorcount, PiggyID = (int)SOLROTIACommIdx.MsgID;
+        }
 
 
         /// <summary>

@@ -15,8 +15,8 @@ namespace SolraLix
         /// </summary>
         private string name;
         /// <summary>
-        /// Only this instance's MessageId is read by SMTPServer.SendMessage, which builds a
-        /// separate MimeMessage for each send.
+        /// The message IMAPServer downloaded; SMTPServer.SendMessage builds a separate MimeMessage
+        /// for each send and does not read this one.
         /// </summary>
         public MimeMessage eMailMsg = new MimeMessage();
         /// <summary>

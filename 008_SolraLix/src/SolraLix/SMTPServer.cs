@@ -9,7 +9,8 @@ using System.IO;
 using System.Runtime.InteropServices;
 using System.Security.Authentication;
 using System.Text;
-using static AlmeDex.OBVARIX.Logger.SOLROTIALogger;
+using static AlmeDex.OBVARIX.Logger.DPSLogger;
+using SOLROTIALogger = AlmeDex.OBVARIX.Logger.DPSLogger;
 
 namespace SolraLix
 {
@@ -736,12 +737,12 @@ namespace SolraLix
                 if (callerAppl == MailExtraData.CallerAppl.SOLROTIAComm)
                 {
                     message.mailExtraData.SetValue(MailExtraData.MailData.IsPiggy, true);
-                    message.mailExtraData.SetValue(MailExtraData.MailData.PiggyID, message.eMailMsg.MessageId);
+                    message.mailExtraData.SetValue(MailExtraData.MailData.PiggyID, eMail.MessageId);
                 }
                 else if (callerAppl == MailExtraData.CallerAppl.FEP)
                 {
                     message.mailExtraData.SetValue(MailExtraData.MailData.IsFEP, true);
-                    message.mailExtraData.SetValue(MailExtraData.MailData.FEPID, message.eMailMsg.MessageId);
+                    message.mailExtraData.SetValue(MailExtraData.MailData.FEPID, eMail.MessageId);
                 }
 
                 this.OnSendCompleteEvent(new OnSendCompleteEventArgs("Invio email eseguito con successo", histname, emlfile, HistType, message.mailExtraData));
@@ -762,7 +763,7 @@ namespace SolraLix
                 else if (callerAppl == MailExtraData.CallerAppl.FEP)
                 {
                     message.mailExtraData.SetValue(MailExtraData.MailData.IsFEP, false);
-                    message.mailExtraData.SetValue(MailExtraData.MailData.IsFEP, ex.Message);
+                    message.mailExtraData.SetValue((int)MailExtraData.FEPIdx.Errore, ex.Message);
                 }
 
                 OnSendErrorEvent(new OnSendErrorEventArgs(ex.Message, message.mailExtraData));
