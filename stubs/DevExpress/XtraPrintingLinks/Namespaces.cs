@@ -1,0 +1,2 @@
+// Stands in for DevExpress: a namespace that the project's files import without naming a type from it.
+namespace DevExpress.XtraPrintingLinks { internal static class NamespaceMarker { } }
