@@ -2,7 +2,6 @@ using System;
 using System.Net.Sockets;
 using System.Threading;
 using System.Text;
-using DPSBase;
 
 namespace TcpClasses
 {

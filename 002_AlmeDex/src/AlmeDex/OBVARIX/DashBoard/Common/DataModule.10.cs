@@ -6,9 +6,6 @@ using System.Data.SQLite;
 
 using System.Xml.Serialization;
 
-using STypes = AlmeDex.OBVARIX.Base.DBDataType.SupportClasses;
-using DPDBDataModule = AlmeDex.OBVARIX.Base.DBDataType.DPDBDataModule;
-using FXInvoke = AlmeDex.OBVARIX.Base.CommEntities.CCommands.SupportClasses.CStandStll.CInvokeFX;
 using DPFEP = AlmeDex.OBVARIX.FEP.DPFEPlibrary;
 
 namespace AlmeDex.OBVARIX.DashBoard.Common {

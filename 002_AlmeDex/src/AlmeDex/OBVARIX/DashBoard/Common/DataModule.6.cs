@@ -1,17 +1,14 @@
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.FEPLib;
 using System;
 using System.ComponentModel;
 using System.Data;
 using System.Diagnostics;
 using System.Windows.Forms;
-using AlmeDex.OBVARIX.Config;
 using System.Collections.Generic;
 using AlmeDex.OBVARIX.Database;
 using System.Data.OleDb;
 using System.Reflection;
 using System.Linq;
-using DPCentroStampa;
 
 namespace AlmeDex.OBVARIX.DashBoard.Common
 {

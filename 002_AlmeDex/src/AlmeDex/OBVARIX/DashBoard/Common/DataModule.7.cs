@@ -272,7 +272,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                                     // string, is replaced with an empty byte array
                                                     // before insert; for TESTAXML this same flag is
                                                     // reported as an invoice missing in the source.
-                                                    if (field.FieldType == FieldTypeEnum.FieldTypeBlob && field.IsBlobFileName == false)
+                                                    if (field.FieldType == FieldTypeEnum.Blob && field.IsBlobFileName == false)
                                                     {
                                                         if (field.GetValue() == null)
                                                         {
@@ -473,18 +473,18 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
         {
             switch (type)
             {
-                case FieldTypeEnum.FieldTypeString:
+                case FieldTypeEnum.String:
                     return Type.GetType("System.String");
-                case FieldTypeEnum.FieldTypeText:
+                case FieldTypeEnum.Text:
                     return Type.GetType("System.String");
-                case FieldTypeEnum.FieldTypeBlob:
+                case FieldTypeEnum.Blob:
                     return Type.GetType("System.Byte[]");
-                case FieldTypeEnum.FieldTypeInteger:
+                case FieldTypeEnum.Integer:
                     return Type.GetType("System.Int32");
-                case FieldTypeEnum.FieldTypeFloat:
+                case FieldTypeEnum.Float:
                 case FieldTypeEnum.FieldTypeVoid:
                     return Type.GetType("System.Double");
-                case FieldTypeEnum.FieldTypeDate:
+                case FieldTypeEnum.DateTime:
                     return Type.GetType("System.DateTime");
                 default:
                     return Type.GetType("System.String");

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.DBConnection;
 using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Logger;
 

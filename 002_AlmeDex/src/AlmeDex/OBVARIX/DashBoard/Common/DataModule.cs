@@ -8,7 +8,6 @@ using AlmeDex.OBVARIX.Database;
 using System.Windows.Forms;
 using System.Security.Cryptography;
 using System.Xml.Serialization;
-using AlmeDex.FEPlib;
 using System.Xml.Xsl;
 using System.Linq;
 

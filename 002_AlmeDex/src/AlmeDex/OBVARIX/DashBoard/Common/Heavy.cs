@@ -2,11 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using System.IO;
+using AlmeDex.OBVARIX.Database;
 
-using AlmeDex.FEPALib;
-using AlmeDex.OBVARIX.Common;
-using AlmeDex.DPSDataBase;
-using AlmeDex.DPSLogger;
 
 namespace AlmeDex.OBVARIX.DashBoard.Common
 {	

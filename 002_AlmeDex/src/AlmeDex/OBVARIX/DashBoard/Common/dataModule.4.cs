@@ -4,28 +4,8 @@ using System.Windows.Forms;
 using System.Diagnostics;
 using System.Resources;
 
-using AlmeDex.OBVARIX.IC;
 using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.PECPEC;
-using AlmeDex.OBVARIX.ConfigManager;
-using AlmeDex.OBVARIX.XmlBase;
-using AlmeDex.OBVARIX.DataVerificator.XSLT;
-using AlmeDex.OBVARIX.FEP.Forms;
-using AlmeDex.OBVARIX.Localization;
-using AlmeDex.OBVARIX.Security;
-using AlmeDex.OBVARIX.Security.FEAutorizzazioni;
-using AlmeDex.OBVARIX.ConfigGrid;
-using AlmeDex.OBVARIX.ExcelNpoi;
-using AlmeDex.OBVARIX.ManualInvoice;
-using AlmeDex.OBVARIX.PublicaAmministrazione;
-using AlmeDex.OBVARIX.ConservazioneDocumenti;
-using AlmeDex.OBVARIX.MessageBoxCustom;
-using AlmeDex.OBVARIX.GestioneUtenti;
-using AlmeDex.OBVARIX.ExportXml;
-using AlmeDex.OBVARIX.ExportXml.Forms;
-using AlmeDex.OBVARIX.Security.Roles;
-using AlmeDex.OBVARIX.AccountingModule;
 
 namespace AlmeDex.OBVARIX.DashBoard.Common
 {
