@@ -10,7 +10,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
     /// Validates XML against a main schema plus a core schema; counts and messages from the last
     /// Validate call are kept until the next call resets them.
     /// </summary>
-    public class XmlValidator
+    public partial class XmlValidator
     {
         // エラーメッセージ数
         private int err_num;
