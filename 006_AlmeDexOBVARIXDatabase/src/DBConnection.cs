@@ -6,6 +6,7 @@ using System.Data.Common;
 using System.Collections.Generic;
 using System.IO;
 using System.Diagnostics;
+using System.Reflection;
 using System.Data.SQLite;
 
 namespace AlmeDex.OBVARIX.Database
@@ -253,6 +254,8 @@ namespace AlmeDex.OBVARIX.Database
                 }
                 if (ConnectionObj.State != ConnectionState.Open)
                     ConnectionObj.Open();
+                if (dbtype == DBConnType.Odbc)
+                    SetOdbcMetaData((OdbcConnection)ConnectionObj);
 
                 Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.VERBOSE, "Connessione eseguita");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] - Connect - connessione eseguita");
@@ -347,6 +350,37 @@ namespace AlmeDex.OBVARIX.Database
             if (string.IsNullOrEmpty(connstr))
                 return connstr;
             return System.Text.RegularExpressions.Regex.Replace(connstr, @"(?i)\b(pwd|password)\s*=[^;]*", "$1=*****");
+        }
+
+        /// <summary>
+        /// Mono's System.Data.Odbc holds the ODBC schema collections (OdbcMetaDataFactory) but not the
+        /// metadata list that names them, so GetSchema throws there. The connection's pool group is then
+        /// given a factory built on a list of the collections read here: DataTypes, Tables, Columns, Indexes.
+        /// </summary>
+        private void SetOdbcMetaData(OdbcConnection conn)
+        {
+            Assembly odbc = typeof(OdbcConnection).Assembly;
+            if (odbc.GetManifestResourceInfo("System.Data.Odbc.OdbcMetaData.xml") != null)
+                return;
+            DataSet metaData = new DataSet("OdbcMetaData");
+            DataTable collections = metaData.Tables.Add(DbMetaDataCollectionNames.MetaDataCollections);
+            collections.Columns.Add(DbMetaDataColumnNames.CollectionName);
+            collections.Columns.Add(DbMetaDataColumnNames.NumberOfRestrictions, typeof(int));
+            collections.Columns.Add("PopulationMechanism");
+            collections.Rows.Add(DbMetaDataCollectionNames.DataTypes, 0, "PrepareCollection");
+            collections.Rows.Add(OdbcMetaDataCollectionNames.Tables, 4, "PrepareCollection");
+            collections.Rows.Add(OdbcMetaDataCollectionNames.Columns, 4, "PrepareCollection");
+            collections.Rows.Add(OdbcMetaDataCollectionNames.Indexes, 4, "PrepareCollection");
+            DataTable dataTypes = metaData.Tables.Add(DbMetaDataCollectionNames.DataTypes);
+            foreach (string column in "TypeName ProviderDbType ColumnSize CreateParameters DataType IsAutoIncrementable IsCaseSensitive IsFixedLength IsFixedPrecisionScale IsLong IsNullable IsSearchable IsSearchableWithLike IsUnsigned MaximumScale MinimumScale LiteralPrefix LiteralSuffix SQLType".Split(' '))
+                dataTypes.Columns.Add(column, typeof(object));
+            MemoryStream xml = new MemoryStream();
+            metaData.WriteXml(xml, XmlWriteMode.WriteSchema);
+            xml.Position = 0;
+            string version = GetInfoStringUnhandled(SQL_INFO.DBMS_VER);
+            object factory = Activator.CreateInstance(odbc.GetType("System.Data.Odbc.OdbcMetaDataFactory"), BindingFlags.Instance | BindingFlags.NonPublic, null, new object[] { xml, version, version, conn }, null);
+            object poolGroup = typeof(OdbcConnection).GetProperty("PoolGroup", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(conn);
+            poolGroup.GetType().GetProperty("MetaDataFactory", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(poolGroup, factory);
         }
 
         private int GetDBMSFieldType(bool forceNoSchema = false)

@@ -107,7 +107,7 @@ namespace AlmeDex.OBVARIX.Database
                     SOLROTIALogger.WriteLog(SOLROTIALogger.LogLevel.LEV_ERROR, "Impossibile creare file "+filename+" : " + ex.Message);
                 }
             } while (sw == null);
-            FileVersionInfo myFileVersionInfo = FileVersionInfo.GetVersionInfo(Environment.CurrentDirectory + @"\" + Assembly.GetExecutingAssembly().GetName().Name + ".dll");
+            FileVersionInfo myFileVersionInfo = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location);
             sw.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] Versione IxneVan : " + myFileVersionInfo.FileVersion);
             sw.WriteLine("Esecuzione sql : " + msg);
             sw.Flush();
