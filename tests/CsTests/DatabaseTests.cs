@@ -112,7 +112,7 @@ namespace CsTests
       Assert.True(c.IsConnected);
       Assert.Contains(dbms, c.DBMS);
       Assert.NotEqual("", c.DBMSVER);
-      Assert.Equal(engine == DBConnType.ODBC, c.DBInfo.DriverName != "");
+      Assert.Equal(engine == DBConnType.ODBC, c.DBInfo.DriverName != "" && c.DBInfo.CollateSeq != "");
       Assert.Equal(3, c.dbSchema.Select("TABLE_NAME LIKE 'DBT*'").Length);
     }
 
