@@ -86,6 +86,14 @@ namespace CsTests
       new FieldClass { Name = "OPERAZIONE", FieldType = FieldTypeEnum.String, StringSize = 20, IsVarChar = true });
   }
 
+  /// <summary>
+  /// Every 006 call writes to the static DPSLogger, which LoggerInit sets up without a lock: the
+  /// database tests run when no other test class does.
+  /// </summary>
+  [CollectionDefinition("Database", DisableParallelization = true)]
+  public class DatabaseCollection { }
+
+  [Collection("Database")]
   public class DatabaseTests : IClassFixture<DatabaseFixture>
   {
     readonly DatabaseFixture db;
