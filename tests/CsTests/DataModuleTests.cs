@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using System.Text.RegularExpressions;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
 using Xunit;
@@ -170,6 +171,19 @@ namespace CsTests
       Assert.True(dm.CheckUser("FEPADMIN", "FEPADMIN"));
       Assert.False(dm.CheckUser("FEPADMIN", "wrong"));
       Assert.False(dm.CheckUser("NOBODY", "FEPADMIN"));
+    }
+
+    [Fact]
+    public void TheHostTablesOfTheErpStubAreReadThroughDataModule()
+    {
+      DataModule dm = Open(NewSqliteFile());
+      string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "stubs", "ErpDatabase", "erp.sql"));
+      foreach (string statement in Regex.Replace(script, "--.*", "").Split(';'))
+        if (statement.Trim().Length > 0)
+          Assert.Equal(0, dm.dbTableCliFo.ExecuteNoQuery(statement, true));
+      Assert.Equal("C0001", dm.GetCodCliFromMovCo("2024000001"));
+      Assert.Equal("VERDI SERVIZI SPA", dm.dbTableCliFo.Select("TIPO = 'F'")[0].GetFieldValue("RAGIONESOC").ToString());
+      Assert.Equal(2, dm.dbTableRegIva.Select().Count);
     }
   }
 }

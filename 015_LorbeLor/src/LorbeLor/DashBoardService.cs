@@ -376,7 +376,7 @@ namespace LorbeLor
                         if (File.Exists(file + ".index"))
                         {
                             WriteLog("DoWork find " + file + ".index file", Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
-                            var idx = new AlmeDex.OBVARIX.DashBoard.Common.CXmlIndexFileBase();
+                            var idx = new AlmeDex.OBVARIX.Utilities.CXmlIndexFileBase();
                             idx = idx.DeserializzaBase(file + ".index");
                             if (idx != null)
                             {
