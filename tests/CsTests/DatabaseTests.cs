@@ -38,7 +38,6 @@ namespace CsTests
         c.UpdateRelease.CfgTlbKeyFieldName = "CODICE";
         c.UpdateRelease.CfgTlbValueFieldName = "NDATA";
         c.UpdateRelease.CfgTlbReleaseFieldKeyValue = 99999;
-        c.UpdateRelease.CfgTlbStepFieldKeyValue = 99998;
         c.UpdateRelease.PathToLog = dir;
         var cfg = Cfg(c);
         cfg.OnAfterCreateSQLExecute += (s, e) => c.UpdateRelease.UpdRelSql.Add(cfg.TableUpdStep + 1, "INSERT INTO DBTCFG(CODICE, SDATA, NDATA) VALUES(99999, 'Livello di aggiornamento base dati', 1)");
@@ -101,12 +100,10 @@ namespace CsTests
 
     public static IEnumerable<object[]> Engines => new[] { new object[] { DBConnType.SQLite }, new object[] { DBConnType.ODBC } };
 
-    DBTableObj NewTesta(DBConnType engine, string nome, string stato = null)
+    DBTableObj NewTesta(DBConnType engine, string nome)
     {
       var t = DatabaseFixture.Testa(db.Conn[engine]);
       t.SetFieldValue("NOMEXML", nome);
-      if (stato != null)
-        t.SetFieldValue("STATO", stato);
       Assert.Equal(0, t.Insert());
       return t;
     }
@@ -231,11 +228,12 @@ namespace CsTests
       DBConnection c = db.Conn[engine];
       int id = Convert.ToInt32(Rows(NewTesta(engine, "join.xml"), "NOMEXML = 'join.xml'")[0].GetFieldValue("IDTESTATA"));
       var righe = DatabaseFixture.Righe(c);
-      foreach (var op in new[] { "INVIO", "ESITO" })
+      string[] ops = { "INVIO", "ESITO" };
+      for (int i = 0; i < ops.Length; i++)
       {
-        righe.SetFieldValue("IDRIGA", id * 10 + op.Length + (op == "ESITO" ? 1 : 0));
+        righe.SetFieldValue("IDRIGA", id * 10 + i);
         righe.SetFieldValue("IDTESTATA", id);
-        righe.SetFieldValue("OPERAZIONE", op);
+        righe.SetFieldValue("OPERAZIONE", ops[i]);
         Assert.Equal(0, righe.Insert());
       }
       var join = new DBTableJoin { Tables = new[] { DatabaseFixture.Testa(c), righe, null } };
@@ -262,7 +260,10 @@ namespace CsTests
     public void BadSqlSetsLastSqlError(DBConnType engine)
     {
       var t = DatabaseFixture.Testa(db.Conn[engine]);
-      Assert.Equal(-4, t.ExecuteNoQuery("UPDATE DBTTESTA SET NOCOLUMN = 1"));
+      string cwd = Environment.CurrentDirectory;
+      Environment.CurrentDirectory = Path.GetTempPath(); // the SQL error file is written from any folder
+      try { Assert.Equal(-4, t.ExecuteNoQuery("UPDATE DBTTESTA SET NOCOLUMN = 1")); }
+      finally { Environment.CurrentDirectory = cwd; }
       Assert.StartsWith("SQL error : ", t.GetLastSqlError());
       Assert.True(t.Select2("NOCOLUMN = 1").Eof);
       Assert.StartsWith("SQL error : ", t.GetLastSqlError());
