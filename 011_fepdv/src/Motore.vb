@@ -202,7 +202,8 @@ Public Class Motore
 
                                         fileName = System.Text.RegularExpressions.Regex.Replace(fileName, "[^A-Za-z0-9\-/\./]", "_")
                                         fileName = fileName.ToLower
-                                        Rename(localFileToUpl, dirPath & "\" & fileName)
+                                        ' Mono's Rename refuses a target that already exists, even the same file
+                                        If fileName <> Path.GetFileName(localFileToUpl) Then Rename(localFileToUpl, dirPath & "\" & fileName)
                                         localFileToUpl = dirPath & "\" & fileName
 
                                         If FileLen(localFileToUpl) <= maxSizeFile Then
@@ -408,7 +409,7 @@ Public Class Motore
             '================ELABORAZIONE FILES==============
             For Each elabFile In System.IO.Directory.GetFiles(elabDirPathUpload(i - 1))
 
-                If elabFile = xmlPath Then Continue For
+                If Path.GetFullPath(elabFile) = Path.GetFullPath(xmlPath) Then Continue For
 
 
                 writer.WriteStartElement("FileGroup")
@@ -649,7 +650,7 @@ Public Class Motore
                     End If
                     If start <> -1 And last <> -1 And start <> last Then
                         localSpace = last - start
-                        Output = Line.Substring(start + 1, localSpace - 1)
+                        Output = System.Text.RegularExpressions.Regex.Replace(Line.Substring(start + 1, localSpace - 1), "\\([\\'])", "$1")
                     End If
                 End If
             Loop
@@ -799,11 +800,11 @@ Public Class Motore
                 End If
 
                 If closeConnection = False Then
-                    If (GetSettingItem(fileConfigPath, "$dirdocul" & i) <> "") And (GetSettingItem(fileConfigPath, "$tipodoc" & i) <> "") And Directory.Exists(GetSettingItem(fileConfigPath, "$dirdocul" & i)) Then
+                    If (GetSettingItem(fileConfigPath, "$dirdocul" & i) <> "") And (GetSettingItem(fileConfigPath, "$tipodoc" & i) <> "") And Directory.Exists(Path.Combine(Environment.CurrentDirectory, GetSettingItem(fileConfigPath, "$dirdocul" & i))) Then
                         varListDirDocUl.add("dirDoc" & i)
                         varListTipoDoc.add("tipoDoc" & i)
                         varListConfigTipoDoc.Add("tipoDoc" & i)
-                        varListDirDocUl(c - 1) = (GetSettingItem(fileConfigPath, "$dirdocul" & i))
+                        varListDirDocUl(c - 1) = Path.Combine(Environment.CurrentDirectory, GetSettingItem(fileConfigPath, "$dirdocul" & i))
                         varListTipoDoc(c - 1) = (GetSettingItem(fileConfigPath, "$tipodoc" & i))
                         debugInfoLog("Percorso cartella FTP per Upload: " & varListDirDocUl(c - 1), 1, levelLogConfig, "ul")
                         debugInfoLog("Tipo di documento di Upload: " & varListTipoDoc(c - 1), 1, levelLogConfig, "ul")
@@ -869,7 +870,7 @@ Public Class Motore
                         varListDirDocftpDl.add("dirDocftpDl" & x)
 
                         varListDirDocftpDl(x - 1) = (GetSettingItem(fileConfigPath, "$dirdocftpdl" & x))
-                        varListDirDocDl(x - 1) = (GetSettingItem(fileConfigPath, "$dirdocdl" & x))
+                        varListDirDocDl(x - 1) = Path.Combine(Environment.CurrentDirectory, GetSettingItem(fileConfigPath, "$dirdocdl" & x))
 
                         debugInfoLog("Percorso cartella FTP per download: " & varListDirDocftpDl(x - 1), 1, levelLogConfig, "dl")
                         debugInfoLog("Percorso cartella locale per download: " & varListDirDocDl(x - 1), 1, levelLogConfig, "dl")

@@ -3,7 +3,9 @@ Imports System.Threading
 
 Module fe_pdv
 
-    Private mainDirFolder As String = "C:\fatt_elett\"
+    ' Under Mono on Linux "C:\..." is a relative path: it is anchored on the working folder, as
+    ' MONO_IOMAP already does when it opens a file, so that listing and Exists find the same files.
+    Private mainDirFolder As String = IO.Path.Combine(Environment.CurrentDirectory, "C:\fatt_elett\")
     Dim avvioAuto, file_config_azienda As String
     Dim classMotore
     Private primoAvvio As Boolean = True

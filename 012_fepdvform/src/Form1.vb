@@ -53,8 +53,8 @@ Partial Public Class Form1
                     ' the dialog, and only the Start or Refresh button sets it back.
                     If file_config_azienda.Contains("config_") And file_config_azienda.Contains(".php") And start Then
                         Me.fileConfigPath = Me.mainDir & file_config_azienda
-                        numTextBoxDl = GetSettingItem(Me.fileConfigPath, "$numtextboxdl")
-                        numTextBoxUl = GetSettingItem(Me.fileConfigPath, "$numtextboxul")
+                        numTextBoxDl = Val(GetSettingItem(Me.fileConfigPath, "$numtextboxdl"))
+                        numTextBoxUl = Val(GetSettingItem(Me.fileConfigPath, "$numtextboxul"))
                         getPathLog()
                         infiniteSearchError()
                         
@@ -85,7 +85,7 @@ Partial Public Class Form1
         Dim mainForm As New Form1()
     End Sub
     
-    Dim avvioAuto As String
+    Dim avvioAuto As String = "False"
     Dim start As Boolean = True
     Dim chiudiTutto As Boolean = False
     Dim infoResult As String = ""
@@ -93,7 +93,9 @@ Partial Public Class Form1
     
     
     'Cartella dove sono elencati i vari file log
-    Dim mainDirFolder As String = "C:\fatt_elett\"
+    ' Under Mono on Linux "C:\..." is a relative path: it is anchored on the working folder, as
+    ' MONO_IOMAP already does when it opens a file, so that listing and Exists find the same files.
+    Dim mainDirFolder As String = IO.Path.Combine(Environment.CurrentDirectory, "C:\fatt_elett\")
     Dim configDir As New DirectoryInfo(mainDirFolder)
     ''' <summary>
     ''' The folder is listed once, when the form is created. Config files added later are not seen.
@@ -101,7 +103,7 @@ Partial Public Class Form1
     Dim fileArr As FileInfo() = configDir.GetFiles()
     Dim fileLine As FileInfo
     Dim file_config_azienda As String
-    Dim mainDir As String = "C:\fatt_elett\"
+    Dim mainDir As String = mainDirFolder
     Dim fileConfig As String = mainDir + "info_applicazione.txt"
     Dim logDir As String = mainDir & "dirLog\"
     Dim configLogDir As String = logDir & "configLog\"
@@ -207,7 +209,7 @@ Partial Public Class Form1
         Dim keepFileName As String = Strings.Left(Path.GetFileName(logFileName), figure - 4)
         logFileName = configLogDir & keepFileName
         For Each foundFile As String In My.Computer.FileSystem.GetFiles(configLogDir)
-            If foundFile = logFileName & "-" & System.Environment.UserName & ".txt" And foundFile <> "" Then
+            If Path.GetFullPath(foundFile) = Path.GetFullPath(logFileName & "-" & System.Environment.UserName & ".txt") And foundFile <> "" Then
                 Dim fs As New FileStream(foundFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Dim sr As New StreamReader(fs)
                 ' The first line of the state file holds the number of lines already scanned.
@@ -304,7 +306,7 @@ Partial Public Class Form1
                 End If
                 If (StartP <> -1) And (LastP <> -1) And (StartP <> LastP) Then
                     Dim Length As Object = LastP - StartP
-                    returnString = Value.Substring(StartP + 1, Length - 1)
+                    returnString = Regex.Replace(Value.Substring(StartP + 1, Length - 1), "\\([\\'])", "$1")
                 End If
             End If
         Loop

@@ -7,8 +7,10 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Paths are built by appending file names, so the trailing backslash is required.
     ''' </summary>
-    Private mainDir As String = "C:\fatt_elett\"
-    Private fileConfig As String = "C:\fatt_elett\info_applicazione.txt"
+    ' Under Mono on Linux "C:\..." is a relative path: it is anchored on the working folder, as
+    ' MONO_IOMAP already does when it opens a file, so that listing and Exists find the same files.
+    Private mainDir As String = IO.Path.Combine(Environment.CurrentDirectory, "C:\fatt_elett\")
+    Private fileConfig As String = mainDir & "info_applicazione.txt"
     Private numTextBoxUl As Integer = 5
     Private numTextBoxDl As Integer = 5
     Private connessioneRiuscita As Boolean = False
@@ -76,7 +78,7 @@ Partial Public Class MainForm
                 End If
                 If (qStartIndex <> -1 And qEndIndex <> -1 And qStartIndex <> qEndIndex) Then
                     lenValue = qEndIndex - qStartIndex
-                    ret = row.Substring(qStartIndex + 1, lenValue - 1)
+                    ret = Regex.Replace(row.Substring(qStartIndex + 1, lenValue - 1), "\\([\\'])", "$1")
                 End If
             End If
         End While

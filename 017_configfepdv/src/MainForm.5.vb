@@ -88,6 +88,9 @@ Partial Public Class MainForm
 	    	
 	    	End If
 	    	
+	    	' fe_pdv needs $ultimaesecuzione, as the last line: the last run is kept, a new file gets the save time
+	    	Dim ultimaEsecuzione As String = GetSettingItem(outputFileUl, "$ultimaesecuzione")
+	    	If ultimaEsecuzione = "" Then ultimaEsecuzione = CStr(DateTime.Now)
 	    	' This replaces any existing content. The file is only complete after Close below.
 	    	outputFile = New StreamWriter(outputFileUl)
 	    	
@@ -238,6 +241,7 @@ Partial Public Class MainForm
 		outputFile.WriteLine("$numtextboxul   = '" + j.ToString + "';")
 		outputFile.WriteLine("$numtextboxdl   = '" + i.ToString + "';")
 		outputFile.WriteLine("$versione       = '" + PhpLiteral(release) + "';")
+		outputFile.WriteLine("$ultimaesecuzione    = '" + ultimaEsecuzione + "';")
 		outputFile.Close()
 		
 		info_listBox.Items.Add("Dati Salvati con successo!")

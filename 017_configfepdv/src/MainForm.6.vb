@@ -155,7 +155,7 @@ Partial Public Class MainForm
                                 ' Only absolute paths, with a drive (":\") or UNC ("\\") prefix,
                                 ' are created when missing. A created folder is reported but does
                                 ' not clear successSave.
-                                If Not Directory.Exists(dirText) And (dirText.Contains(":\") Or dirText.Contains("\\")) Then
+                                If Not Directory.Exists(Path.Combine(Environment.CurrentDirectory, dirText)) And (dirText.Contains(":\") Or dirText.Contains("\\")) Then
 
                                     Try
                                         My.Computer.FileSystem.CreateDirectory(dirText)
@@ -281,7 +281,7 @@ Partial Public Class MainForm
 
                                 End If 'fine branch rete
 
-                                If Not Directory.Exists(dirText) And (dirText.Contains(":\") Or dirText.Contains("\\")) Then
+                                If Not Directory.Exists(Path.Combine(Environment.CurrentDirectory, dirText)) And (dirText.Contains(":\") Or dirText.Contains("\\")) Then
 
                                     Try
                                         My.Computer.FileSystem.CreateDirectory(dirText)
