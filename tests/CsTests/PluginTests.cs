@@ -5,6 +5,7 @@ using ZapCard.plugin;
 
 namespace CsTests
 {
+  [Collection("ZapCard plugins")]
   public class PluginTests : IDisposable
   {
     const string Root = @"Software\Cyberia\ZapCard\Plugins";
