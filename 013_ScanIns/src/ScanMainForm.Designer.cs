@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Security.Permissions;
 using DevExpress.XtraBars;
+using Viewer;
 
 namespace ScanIns
 { 
@@ -1135,7 +1136,7 @@ namespace ScanIns
             if (args.Length == 1)
             {
                 if(!System.IO.Path.GetExtension(args[0].ToString()).ToUpper().Equals(".TIF"))
-                    FileToAcquire = System.IO.Path.GetDirectoryName(args[0].ToString()).ToUpper() + "\\" + System.IO.Path.GetFileNameWithoutExtension(args[0].ToString()).ToUpper() + ".TIF";
+                    FileToAcquire = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(args[0].ToString()), System.IO.Path.GetFileNameWithoutExtension(args[0].ToString()).ToUpper() + ".TIF");
                 else 
                     FileToAcquire = args[0].ToString();
                 System.Diagnostics.Trace.WriteLine("File to acquire : " + FileToAcquire);     
@@ -1325,7 +1326,7 @@ namespace ScanIns
 
             //Se richiesto pdf devo operare mapping
             if ((bool)cbSaveAsPdf.EditValue == true)
-                FileToAcquire = System.IO.Path.GetDirectoryName(FileToAcquire).ToUpper() + "\\" + System.IO.Path.GetFileNameWithoutExtension(FileToAcquire).ToUpper() + ".PDF";
+                FileToAcquire = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(FileToAcquire), System.IO.Path.GetFileNameWithoutExtension(FileToAcquire).ToUpper() + ".PDF");
 
             //Se già ripulisco tutto
             axScanner1.DeleteAllPages();

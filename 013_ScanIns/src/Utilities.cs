@@ -25,7 +25,7 @@ namespace ScanIns
                     string L_WsPath = L_Myassembly.CodeBase;
 
                     if (L_WsPath.IndexOf(@"file:///") >= 0)
-                        L_WsPath = L_WsPath.Substring(8, L_WsPath.Length - 8);
+                        L_WsPath = L_WsPath.Substring(Path.DirectorySeparatorChar == '/' ? 7 : 8);
                     else
                         if (L_WsPath.IndexOf(@"file://") >= 0 && !L_WsPath[7].ToString().Equals("/"))
                             L_WsPath = L_WsPath.Substring(5, L_WsPath.Length - 5);

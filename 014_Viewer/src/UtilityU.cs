@@ -82,7 +82,7 @@ namespace Viewer
                 Assembly a = Assembly.GetExecutingAssembly();
                 dir = a.CodeBase;
                 if (dir.IndexOf("file:///") >= 0)
-                    dir = dir.Substring(8, dir.Length - 8);
+                    dir = dir.Substring(Path.DirectorySeparatorChar == '/' ? 7 : 8);
                 else if (dir.IndexOf("file://") >= 0)
                     if (!dir[7].ToString().Equals("/")) dir = dir.Substring(5, dir.Length - 5);
                 dir = Path.GetDirectoryName(dir);

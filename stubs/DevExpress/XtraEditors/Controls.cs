@@ -94,6 +94,15 @@ namespace DevExpress.XtraEditors
             get { return buttonStyle; }
             set { buttonStyle = value; FlatStyle = value == BorderStyles.Default || value == BorderStyles.Style3D ? FlatStyle.Standard : FlatStyle.Flat; if (value == BorderStyles.NoBorder) FlatAppearance.BorderSize = 0; }
         }
+
+        /// <summary>Mono's Button leaves its text out when the text and its 4-pixel margins do not fit in the height (a dialog
+        /// scaled to a smaller font); the text is then drawn here, centred.</summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (ClientSize.Height - 8 <= Font.Height)
+                TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.SingleLine);
+        }
     }
 
     public class PanelControl : Panel, ISupportInitialize

@@ -11,7 +11,7 @@ namespace Viewer
     /// Modal message box with four kinds: error, warning, yes/no confirmation and information.
     /// btMoreInfo doubles as "details" for errors and as "yes" for confirmations.
     /// </summary>
-    public class SOLROTIAExceptDlgEx :
+    public class DPSExceptDlgEx :
         DevExpress.XtraEditors.XtraForm
     {
         private System.ComponentModel.IContainer components = null;
@@ -50,7 +50,7 @@ namespace Viewer
         private void InitializeComponent()
         {
             this.components = new System.ComponentModel.Container();
-            System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(SOLROTIAExceptDlgEx));
+            System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(DPSExceptDlgEx));
             this.ExceptMsg = new DevExpress.XtraEditors.MemoEdit();
             this.DlgImage = new DevExpress.XtraEditors.PictureEdit();
             this.ErrorMsg = new DevExpress.XtraEditors.MemoEdit();
@@ -177,7 +177,7 @@ namespace Viewer
             // 
             this.defaultLookAndFeel1.LookAndFeel.SkinName = "The Asphalt World";
             // 
-            // SOLROTIAExceptDlgEx
+            // DPSExceptDlgEx
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(7F, 16F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
@@ -192,9 +192,9 @@ namespace Viewer
             this.Margin = new System.Windows.Forms.Padding(3, 4, 3, 4);
             this.MaximizeBox = false;
             this.MinimizeBox = false;
-            this.Name = "SOLROTIAExceptDlgEx";
+            this.Name = "DPSExceptDlgEx";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
-            this.Text = "SOLROTIAExceptDlgEx";
+            this.Text = "DPSExceptDlgEx";
             ((System.ComponentModel.ISupportInitialize)(this.ExceptMsg.Properties)).EndInit();
             ((System.ComponentModel.ISupportInitialize)(this.DlgImage.Properties)).EndInit();
             ((System.ComponentModel.ISupportInitialize)(this.ErrorMsg.Properties)).EndInit();
@@ -248,18 +248,18 @@ namespace Viewer
             }
         }
 
-        public enum SOLROTIADlgType
+        public enum DPSDlgType
         {
             dtError, dtWarning, dtConfirmation, dtInformation
         }
-        private SOLROTIADlgType dlgType = SOLROTIADlgType.dtInformation;
+        private DPSDlgType dlgType = DPSDlgType.dtInformation;
 
         IntPtr theOwner = IntPtr.Zero;
         private bool IsWindows6 = false;
 
         public string Look = "The Asphalt World";
 
-        public SOLROTIAExceptDlgEx()
+        public DPSExceptDlgEx()
         {
             InitializeComponent();
             DevExpress.Skins.SkinManager.EnableFormSkins();
@@ -274,7 +274,7 @@ namespace Viewer
         /// DialogResult and then disposes the form. Afterwards, read only DialogResult from the
         /// instance.
         /// </summary>
-        public SOLROTIAExceptDlgEx(SOLROTIADlgType type, string message, string caption,
+        public DPSExceptDlgEx(DPSDlgType type, string message, string caption,
             string exceptMsg)
         {
             InitializeComponent();
@@ -285,7 +285,7 @@ namespace Viewer
             DialogResult = ShowDialogEx(type, message, caption, exceptMsg);
             Dispose();
         }
-        public SOLROTIAExceptDlgEx(IntPtr owner, SOLROTIADlgType type, string message, string caption,
+        public DPSExceptDlgEx(IntPtr owner, DPSDlgType type, string message, string caption,
             string exceptMsg)
         {
             InitializeComponent();
@@ -300,7 +300,7 @@ namespace Viewer
             Dispose();
         }
 
-        public SOLROTIAExceptDlgEx(SOLROTIADlgType type, string message, string caption,
+        public DPSExceptDlgEx(DPSDlgType type, string message, string caption,
             string exceptMsg, string theLook)
         {
             InitializeComponent();
@@ -313,7 +313,7 @@ namespace Viewer
             DialogResult = ShowDialogEx(type, message, caption, exceptMsg);
             Dispose();
         }
-        public SOLROTIAExceptDlgEx(IntPtr owner, SOLROTIADlgType type, string message, string caption,
+        public DPSExceptDlgEx(IntPtr owner, DPSDlgType type, string message, string caption,
             string exceptMsg, string theLook)
         {
             InitializeComponent();
@@ -332,7 +332,7 @@ namespace Viewer
         /// Message text is appended after clearing, so the boxes show only this call's text. For
         /// dtError, exceptMsg must not be null because its Length is read.
         /// </summary>
-        public DialogResult ShowDialogEx(SOLROTIADlgType type, string message, string caption,
+        public DialogResult ShowDialogEx(DPSDlgType type, string message, string caption,
             string exceptMsg)
         {
             defaultLookAndFeel1.LookAndFeel.SkinName = Look;
@@ -348,24 +348,24 @@ namespace Viewer
             AddExceptMsgLine(exceptMsg);
             switch (type)
             {
-                case SOLROTIADlgType.dtError:
+                case DPSDlgType.dtError:
                     DlgImage.Image = imageListDlgType.Images[0];
                     // The details button appears only when there is exception text to show.
                     btMoreInfo.Visible = (exceptMsg.Length > 0);
                     break;
-                case SOLROTIADlgType.dtWarning:
+                case DPSDlgType.dtWarning:
                     DlgImage.Image = imageListDlgType.Images[1];
                     break;
                 // In a confirmation, btMoreInfo is the Yes button (sets Yes) and btClose is the No
                 // button. No is the preset result.
-                case SOLROTIADlgType.dtConfirmation:
+                case DPSDlgType.dtConfirmation:
                     DlgImage.Image = imageListDlgType.Images[2];
                     btMoreInfo.Text = UtilityU.DPMsgRead(6);
                     btClose.Text = UtilityU.DPMsgRead(4);
                     DialogResult = DialogResult.No;
                     btMoreInfo.Visible = true;
                     break;
-                case SOLROTIADlgType.dtInformation:
+                case DPSDlgType.dtInformation:
                     DlgImage.Image = imageListDlgType.Images[3];
                     btClose.Text = UtilityU.DPMsgRead(5);
                     break;
@@ -409,10 +409,10 @@ namespace Viewer
         /// </summary>
         private void btMoreInfo_Click(object sender, System.EventArgs e)
         {
-            if (dlgType == SOLROTIADlgType.dtConfirmation)
+            if (dlgType == DPSDlgType.dtConfirmation)
                 DialogResult = DialogResult.Yes;
             else
-                if (dlgType == SOLROTIADlgType.dtError)
+                if (dlgType == DPSDlgType.dtError)
                 {
                     if (ExceptMsg.Visible == false)
                     {

@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-namespace ScanIns
+namespace Viewer
 {
     /// <summary>
     /// Lets a raw window handle act as the owner, so dialogs can be shown modally over a window
