@@ -84,7 +84,8 @@ namespace CsTests
         Click(form, "btScan");
       }, true, false);
 
-      Assert.Equal(new[] { Msg(DPMsg_ScanIns.rgbtnMultiPgChk), Msg(DPMsg_ScanIns.rgbtnMultiPgChk) }, asked);
+      // the question, read from the message file, after each page
+      Assert.Equal(new[] { "Acquisire un'altra pagina?", "Acquisire un'altra pagina?" }, asked);
       // the target is named in capitals, with the extension of the format saved
       string pdf = Path.Combine(Dir, "DOC.PDF");
       Assert.True(File.Exists(pdf), "no " + pdf);
