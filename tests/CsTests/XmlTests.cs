@@ -27,7 +27,7 @@ namespace CsTests
   {
     const string CardKey = @"Software\Cyberia\ZapCard\Plugins\StandInCard";
 
-    const string Invoice = @"<?xml version=""1.0"" encoding=""UTF-8""?>
+    internal const string Invoice = @"<?xml version=""1.0"" encoding=""UTF-8""?>
 <p:FatturaElettronica versione=""FPR12"" xmlns:p=""http://ivaservizi.agenziaentrate.gov.it/docs/xsd/fatture/v1.2"">
 <FatturaElettronicaHeader>
 <DatiTrasmissione><IdTrasmittente><IdPaese>IT</IdPaese><IdCodice>01234567890</IdCodice></IdTrasmittente>
