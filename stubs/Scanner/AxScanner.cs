@@ -141,7 +141,8 @@ namespace AxSCANNERLib
             e.Graphics.DrawRectangle(Pens.Gray, (Width - w) / 2, (Height - h) / 2, w - 1, h - 1);
         }
 
-        /// <summary>Writes every page into one TIF with TIFCompression; false when there is no page.</summary>
+        /// <summary>Writes every page into one TIF with TIFCompression (the callers ask for all pages in one file, multiPage
+        /// true, in the standard page view); false when there is no page.</summary>
         public bool SaveAllPage2TIF(string fileName, bool multiPage, short pageView)
         {
             if (pages.Count == 0) return false;
@@ -205,7 +206,8 @@ namespace AxSCANNERLib
             return true;
         }
 
-        /// <summary>Writes every page into one PDF, a page each, sized by the page's DPI; false when there is no page.</summary>
+        /// <summary>Writes every page into one PDF, a PDF page each, sized by its DPI (multiPage and pageView as for TIF);
+        /// false when there is no page.</summary>
         public bool SaveAllPage2PDF(string fileName, bool multiPage, short pageView)
         {
             if (pages.Count == 0) return false;
