@@ -6,6 +6,7 @@ set -e
 DIR=/tmp/fe_pdv_ftp
 PORT=2121
 mkdir -p $DIR/root/send/fe $DIR/root/receive/fe/pdv_result $DIR/root/receive/fe/sdi_result
+cd $DIR  # the server keeps its working folder: one that stays
 if ! (exec 3<>/dev/tcp/127.0.0.1/$PORT) 2>/dev/null; then
   nohup /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p $PORT -w -d $DIR/root -u fepdv -P fepdv \
     >$DIR/server.log 2>&1 &
