@@ -18,11 +18,6 @@ namespace CsTests
   {
     static readonly string Dir = Path.Combine(Path.GetTempPath(), "scantests");
 
-    static T Field<T>(object owner, string name)
-    {
-      return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
-    }
-
     static string Msg(DPMsg_ScanIns id)
     {
       return Utilities.DPMsgRead((int)id);
@@ -30,7 +25,7 @@ namespace CsTests
 
     static void Click(ScanMainForm form, string item)
     {
-      BarItem bar = Field<BarItem>(form, item);
+      BarItem bar = WinControlTests.Field<BarItem>(form, item);
       typeof(BarItem).GetMethod("OnItemClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { bar.Links[0] });
     }
 
@@ -55,7 +50,7 @@ namespace CsTests
         {
           bool yes = messages.Count < answers.Length && answers[messages.Count];
           messages.Add(dialog.Controls["ErrorMsg"].Text);
-          Field<SimpleButton>(dialog, yes ? "btMoreInfo" : "btClose").PerformClick();
+          WinControlTests.Field<SimpleButton>(dialog, yes ? "btMoreInfo" : "btClose").PerformClick();
         }
         else if (DateTime.Now > end) form.Close();
       };
@@ -79,8 +74,8 @@ namespace CsTests
       Fresh();
       var asked = Run(Path.Combine(Dir, "doc.pdf"), form =>
       {
-        Field<BarEditItem>(form, "RadioGroupPagine").EditValue = 1; // multipage: asks for each further page
-        Field<BarEditItem>(form, "cbSaveAsPdf").EditValue = true;
+        WinControlTests.Field<BarEditItem>(form, "RadioGroupPagine").EditValue = 1; // multipage: asks for each further page
+        WinControlTests.Field<BarEditItem>(form, "cbSaveAsPdf").EditValue = true;
         Click(form, "btScan");
       }, true, false);
 
@@ -100,11 +95,11 @@ namespace CsTests
       string file = Path.Combine(Dir, "doc.tif");
       var said = Run(file, form =>
       {
-        Field<BarEditItem>(form, "RadioGroupPagine").EditValue = 3;
-        Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnToniGrigi);
-        Field<BarEditItem>(form, "barEditItem2").EditValue = Msg(DPMsg_ScanIns.rgbtnCCITT4);
-        Field<BarEditItem>(form, "edDPI").EditValue = 300;
-        Field<BarEditItem>(form, "cbSaveAsPdf").EditValue = true;
+        WinControlTests.Field<BarEditItem>(form, "RadioGroupPagine").EditValue = 3;
+        WinControlTests.Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnToniGrigi);
+        WinControlTests.Field<BarEditItem>(form, "barEditItem2").EditValue = Msg(DPMsg_ScanIns.rgbtnCCITT4);
+        WinControlTests.Field<BarEditItem>(form, "edDPI").EditValue = 300;
+        WinControlTests.Field<BarEditItem>(form, "cbSaveAsPdf").EditValue = true;
         Click(form, "btSalvaCfg");
         form.Close();
       });
@@ -113,7 +108,7 @@ namespace CsTests
       object[] read = null;
       Run(file, form =>
       {
-        read = new[] { "RadioGroupPagine", "rgNumColors", "barEditItem2", "edDPI", "cbSaveAsPdf" }.Select(n => Field<BarEditItem>(form, n).EditValue).ToArray();
+        read = new[] { "RadioGroupPagine", "rgNumColors", "barEditItem2", "edDPI", "cbSaveAsPdf" }.Select(n => WinControlTests.Field<BarEditItem>(form, n).EditValue).ToArray();
         form.Close();
       });
       Assert.Equal(new object[] { 3, Msg(DPMsg_ScanIns.rgbtnToniGrigi), Msg(DPMsg_ScanIns.rgbtnCCITT4), 300, true }, read);
@@ -125,12 +120,12 @@ namespace CsTests
       Fresh();
       var said = Run(Path.Combine(Dir, "doc.tif"), form =>
       {
-        var compressions = Field<RepositoryItemComboBox>(form, "repositoryItemComboBox7");
+        var compressions = WinControlTests.Field<RepositoryItemComboBox>(form, "repositoryItemComboBox7");
         var compression = Controls(form).OfType<ComboBoxEdit>().First(c => c.Properties == compressions);
-        Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnMaxColori);
+        WinControlTests.Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnMaxColori);
         compression.SelectedIndex = 4;                                                         // Rle: refused
         compression.SelectedIndex = 0;
-        Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnBianco);
+        WinControlTests.Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnBianco);
         compression.SelectedIndex = 4;                                                         // accepted
         form.Close();
       });

@@ -12,7 +12,7 @@ namespace CsTests
 {
   public class WinControlTests
   {
-    static T Field<T>(object owner, string name)
+    internal static T Field<T>(object owner, string name)
     {
       return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
     }
