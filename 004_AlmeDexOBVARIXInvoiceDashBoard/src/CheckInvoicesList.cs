@@ -27,14 +27,11 @@ using PdfSharp;
 using DevExpress.Pdf;
 using DevExpress.XtraPdfViewer;
 
-using AlmeDex.OBVARIX.XmlUtils;
-using AlmeDex.OBVARIX.InvoiceXmlUtils;
 
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 
 using AlmeDex.OBVARIX;
-using AlmeDex.OBVARIX.Common;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.Database;
 

@@ -1,6 +1,5 @@
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
-using DPSDataBase;
 using System;
 using System.Data;
 using System.Diagnostics;
@@ -8,8 +7,7 @@ using System.Security.Authentication;
 using DevExpress.XtraEditors;
 using System.Windows.Forms;
 using DevExpress.XtraSpreadsheet.Commands;
-using SolraLix.IMAPServer;
-using DPSUtlClass;
+using static SolraLix.IMAPServer;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

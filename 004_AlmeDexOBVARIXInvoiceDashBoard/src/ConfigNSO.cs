@@ -12,7 +12,6 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using System.Security.Authentication;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Properties;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

@@ -7,7 +7,6 @@ using DevExpress.XtraEditors;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.Utility;
 using AlmeDex.OBVARIX.Database;
 using DevExpress.XtraTreeList.Columns;
 

@@ -28,7 +28,6 @@ using AlmeDex.OBVARIX.FEP;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Utl;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

@@ -11,11 +11,8 @@ using System.Xml;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {
-    public class MainDll
+    public partial class MainDll
     {
-        [DllImport("user32.dll", EntryPoint = "SetParent")]
-        public static extern IntPtr SetParent(IntPtr hWndChild, IntPtr hWndNewParent);
-
         /// <summary>
         /// Return codes: 0 means success, or "found" for QX and "has attachments" for QA. 1 means
         /// no file on disk, or no attachments for QA. Negative values are errors: -1 missing

@@ -6,7 +6,6 @@ using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.Utils;
 
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard

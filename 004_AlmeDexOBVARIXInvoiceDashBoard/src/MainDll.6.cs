@@ -11,13 +11,12 @@ using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
 
-using AlmeDex.OBVARIX.Invoice.DashBoard.FE;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls ;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {
-	public class MainDll
+	public partial class MainDll
 	{
 		// lista delle form aperte (per il blocco delle icone nella dashboard)
 		// null se non ancora aperta

@@ -16,13 +16,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
     /// Classe contenente le funzioni pubbliche disponibili alla shell per le
     /// fatture elettroniche
     /// </summary>
-    public class MainDll
+    public partial class MainDll
     {
-        /// <summary>
-        /// elenco dei forms aperte
-        /// </summary>
-        public static List<IntPtr> openForm = null;
-
         /// <summary>
         /// Funzione per ripristinare le fatture
         /// </summary>

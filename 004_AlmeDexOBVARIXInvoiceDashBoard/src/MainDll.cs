@@ -6,14 +6,11 @@ using System.Windows.Forms;
 
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.Invoice.DashBoard.ParameterClass;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using System.Xml;
 using System.Diagnostics;
 using System.Reflection;
-using AlmeDex.OBVARIX.DataBaseUtl;
-using AlmeDex.OBVARIX.Utility;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

@@ -8,9 +8,6 @@ using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.Mail;
-using AlmeDex.OBVARIX.Utility;
-using AlmeDex.SigNet.Xml;
 using DevExpress.Spreadsheet;
 using DevExpress.XtraRichEdit;
 using DevExpress.XtraEditors;
@@ -22,7 +19,6 @@ using DevExpress.XtraTab;
 using DevExpress.XtraTreeList;
 using DevExpress.XtraTreeList.Nodes;
 using DevExpress.XtraSpreadsheet.Import.Csv;
-using Sla.Archivio;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

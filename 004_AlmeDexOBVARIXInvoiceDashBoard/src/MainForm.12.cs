@@ -17,25 +17,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {
     public partial class MainForm : DevExpress.XtraBars.Ribbon.RibbonForm
     {
-        private DataModule dmodule = null;
-        public uint ParentHandle;
-        private Dictionary<string, string> RenamedFiles;
-        private XtraTabControl tabControlMain;
-        private BarButtonItem btApplyFilter;
-        private IMAPServer imapServer;
-        private XtraTabPage xtraTabOrdNSO;
-        private IMAPServer imapServerNSO;
-
-        /// <summary>
-        /// Imposta il focus sulla finestra passata per handle
-        /// </summary>
-        /// <param name="hWnd">Handle della finestra su cui mettere il focus</param>
-        [DllImport("User32.dll")]
-        public static extern int SetForegroundWindow(int hWnd);
-
-        private string SendMailTo = "";
-        private bool ShowImapDownlReport = false;
-
         /// <summary>
         /// Handler for the receive button. It takes one of two paths: relay/shared-folder download
         /// with an import report, or mail download when no HUB is in use. Both paths end with a

@@ -1,7 +1,7 @@
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Logger;
 using SolraLix;
-using SolraLix.IMAPServer;
+using static SolraLix.IMAPServer;
 using Ionic.Zip;
 using MailKit;
 using MimeKit;

@@ -1,5 +1,4 @@
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.Invoice.DashBoardLib;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.Utilities;
 using DevExpress.XtraBars;
@@ -18,12 +17,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {
     public partial class MainForm : DevExpress.XtraBars.Ribbon.RibbonForm
     {
-        private AlmeDex.OBVARIX.DashBoard.Common.DataModule dmodule;
-        Dictionary<string, string> RenamedFiles = new Dictionary<string, string>();
-
-        private SolraLix.IMAPServer imapServer;
-        private SolraLix.MailMessage mailMessage;
-
 
 //per  i documenti NSO  - preordini
 

@@ -28,15 +28,11 @@ using MimeKit;
 using MimeKit.Text;
 using Ionic.Zip;
 
-using _DrareZo;
 
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
-using AlmeDex.OBVARIX.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Database;
-using AlmeDex.OBVARIX.FEPlib;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.MailLib;
 #endregion IMPORT
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard

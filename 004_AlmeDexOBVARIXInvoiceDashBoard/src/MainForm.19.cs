@@ -1,8 +1,6 @@
 #region Namespaces
 
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Utility;
-using AlmeDex.OBVARIX.Invoice.Utility;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -14,7 +12,6 @@ using AlmeDex.OBVARIX.Invoice;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.Database;
-using AlmeDex.OBVARIX.Utility;
 
 using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraEditors;

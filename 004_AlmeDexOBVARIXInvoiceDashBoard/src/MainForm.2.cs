@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Threading;
 using System.Text;
 using System.Windows.Forms;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Dialogs;
 using System.Data.Odbc;
 using System.Drawing;
 using System.Security;
@@ -17,8 +16,6 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraBars;
 using DevExpress.Utils;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Properties;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Forms;
 using DevExpress.XtraBars.Ribbon;
 
 using MimeKit;
@@ -26,16 +23,9 @@ using MailKit.Net.Imap;
 using MailKit.Search;
 using MailKit.Security;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Dialogs.Settings;
 using SolraLix;
 using DevExpress.XtraPdfViewer.Native;
 using Ionic.Zip;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities.ResultManager;
-using DPSLogger;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Dialogs.NoteSpese;
-using DPSDataBase;
-using AlmeDex.OBVARIX.Invoice.SdIWSCli.Reports.InvoicePrintable;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Dialogs.ContabChangeStatus;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

@@ -5,7 +5,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.Utl;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using DevExpress.Spreadsheet;
 using DevExpress.XtraTreeList;
@@ -14,14 +13,8 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraPdfViewer;
 using DevExpress.XtraReports.UI;
 using DevExpress.XtraRichEdit.API.Native;
-using AlmeDex.OBVARIX.DashBoard.Common.WinCtl;
 using Ionic.Zip;
 
-using AlmeDex.OBVARIX.Invoice.DashBoard.XsltPrv;
-using AlmeDex.OBVARIX.MailLib;
-using AlmeDex.OBVARIX.Data.DataBase;
-using AlmeDex.OBVARIX.DashBoard.Common.WinCtl.Invoice;
-using AlmeDex.PANM.FEPlugin;
 using DevExpress.XtraCharts;
 #endregion
 

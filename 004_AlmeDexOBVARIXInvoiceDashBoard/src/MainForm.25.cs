@@ -5,11 +5,7 @@ using System.ComponentModel;
 using System.Xml.Serialization;
 using System.Runtime.InteropServices;
 
-using DPSUtlClass;
-using DPSDataBase;
-using DPSLogger;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.Invoice.DashBoard.FEFatPA;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

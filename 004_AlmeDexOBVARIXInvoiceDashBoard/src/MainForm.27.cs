@@ -10,18 +10,14 @@ using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.Invoice;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Struct;
 using AlmeDex.OBVARIX.DashBoard.Common;
 
 using System.Xml;
 
 
 using SolraLix;
-using DPFEPlib;
 
-using AttachListUtl;
 
-using AlmeDex.OBVARIX.Invoice.DashBoard.Classi;
 
 using DevExpress.Utils;
 using DevExpress.Spreadsheet;

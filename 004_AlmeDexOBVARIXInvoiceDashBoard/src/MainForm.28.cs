@@ -1,16 +1,11 @@
 using System;
 using System.Windows.Forms;
 
-using DPSDataBase;
 using DevExpress.XtraBars;
 using DevExpress.XtraPdfViewer;
 using DevExpress.XtraEditors;
 using DevExpress.XtraRichEdit.API.Native;
-using DPSUtlClass;
-using DPInvoiceDashBoardUtl;
 using DevExpress.XtraPrinting;
-using DPInvoiceDashBoard.Forms;
-using DPDashBoardWinCtl.Forms;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard  {
   public partial class MainForm : DevExpress.XtraBars.Ribbon.RibbonForm {

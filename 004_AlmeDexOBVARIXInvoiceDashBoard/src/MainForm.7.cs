@@ -26,7 +26,6 @@ using DevExpress.XtraPdfViewer;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Calls;
 using DevExpress.Spreadsheet;
  
 

@@ -18,7 +18,6 @@ using DevExpress.XtraTreeList.Nodes;
 using DevExpress.XtraTreeList.Columns;
 using DevExpress.XtraTreeList.Menu;
 using DevExpress.XtraCharts;
-using DevExpress.Printing;
 using DevExpress.XtraPrintingLinks;
 using DevExpress.XtraLayout.Customization;
 using DevExpress.XtraTab;
@@ -33,10 +32,8 @@ using DevExpress.Pdf;
 
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.DashBoard.Controls;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 
-using DPSFEPlib;
 using AlmeDex.OBVARIX.Database;
 using SolraLix;
 

@@ -16,7 +16,6 @@ using DevExpress.XtraReports.UI;
 using DevExpress.XtraTreeList;
 using DevExpress.XtraTreeList.Columns;
 
-using AlmeDex.OBVARIX.Database.SQL;
 using DevExpress.XtraTreeList.Nodes;
 using DevExpress.XtraBars.Ribbon;
 using DevExpress.XtraBars.Docking2010.Customization;
@@ -28,12 +27,8 @@ using AlmeDex.OBVARIX.DashBoard.Common;
 using System.Timers;
 using AlmeDex.OBVARIX.Database;
 using System.Security.Policy;
-using AlmeDex.OBVARIX.Invoice.DashBoard.PrintForm;
 using SolraLix;
-using AlmeDex.OBVARIX.OBVARIXInvoiceFE.BLL.Classes;
 using DevExpress.XtraCharts;
-using DPSLogger;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Util;
 using DevExpress.Office.Layout;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard

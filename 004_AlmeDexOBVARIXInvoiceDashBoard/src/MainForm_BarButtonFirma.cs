@@ -7,7 +7,6 @@ using System.Text;
 using System.Linq;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.DashBoard.Common.Windows;
 using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Invoice;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
@@ -19,9 +18,8 @@ using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraLayout;
 using DevExpress.XtraTreeList;
 using DevExpress.XtraTreeList.Nodes;
-using AlmeDex.OBVARIX.DashBoard.Common.Controls;
 using SolraLix;
-using SolraLix.MailExtraData;
+using static SolraLix.MailExtraData;
 using static AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard

@@ -24,7 +24,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         public enum ViewerTypeEnum
         {
             DevExpress,
-            WindowsViewer
+            WindowsViewer,
+            // the names the callers use for the same two viewers
+            DevExViewer = DevExpress, DEVEXPRESS = DevExpress, DEVEXVIEWER = DevExpress, AS_APP_VIEWER = DevExpress,
+            WINDOWS = WindowsViewer, WINVIEWER = WindowsViewer, AS_WINDOWS_VIEWER = WindowsViewer
         }
 
         public static void ViewPdfFromStream(ViewerTypeEnum viewerType, MemoryStream pdf, string Title, IntPtr parentHandle = new IntPtr(),  bool isMultiMonitor = false, string skinName = "Office 2013 Dark Gray")

@@ -6,23 +6,14 @@ using System.Windows.Forms;
 using DevExpress.XtraBars;
 using DevExpress.XtraBars.Ribbon;
 using AlmeDex.OBVARIX.DashBoard.Common;
-using AlmeDex.OBVARIX.Diagramma.Utility;
-using AlmeDex.OBVARIX.FEInterface;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
-using AlmeDex.OBVARIX.ObvaRixInterface;
 using AlmeDex.OBVARIX.Database;
-using AlmeDex.OBVARIX.DashBoard.DBInterface;
 using System.Collections.Generic;
-using InvoiceForm = AlmeDex.OBVARIX.Invoice.DashBoard.Utilities.InvoiceForm;
 using System.Data;
-using AlmeDex.OBVARIX.FEUtil;
 using System.Security.Cryptography.X509Certificates;
-using SendMail = AlmeDex.OBVARIX.Invoice.DashBoard.Utilities.SendMail;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Forms;
 using DevExpress.XtraEditors;
-using AlmeDex.OBVARIX.Invoice.DashBoard.Forms.GestFatturazPPAContabZCZSETT;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {
