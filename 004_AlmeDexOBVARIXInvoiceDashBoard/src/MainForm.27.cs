@@ -16,6 +16,7 @@ using System.Xml;
 
 
 using SolraLix;
+using MailKit;
 
 
 

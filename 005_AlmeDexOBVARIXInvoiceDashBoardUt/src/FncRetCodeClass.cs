@@ -8,7 +8,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
         /// <summary>
         /// Success is 0 under every internal version, unlike the other outcome codes.
         /// </summary>
-        public static int Success = 0;
+        public const int Success = 0;
 
         /// <summary>
         /// XML is validated but with warning

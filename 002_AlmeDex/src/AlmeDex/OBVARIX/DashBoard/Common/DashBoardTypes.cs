@@ -19,7 +19,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
         public string DataRic;
         public string DescrNotif;
         public bool Esito;
-        public string Messaggio;
+        public string Errore;
         public string NumFat;
         public string DataFat;
         public string RegIva;
@@ -29,7 +29,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             DataRic = dataRic;
             DescrNotif = descrNotif;
             Esito = esito;
-            Messaggio = messaggio;
+            Errore = messaggio;
             NumFat = numFat;
             DataFat = dataFat;
             RegIva = regIva;
