@@ -4,5 +4,3 @@ namespace DevExpress.XtraLayout.Utils { internal static class NamespaceMarker { 
 namespace DevExpress.XtraLayout.Customization { internal static class NamespaceMarker { } }
 namespace DevExpress.XtraDialogs { internal static class NamespaceMarker { } }
 namespace DevExpress.Tab.Native { internal static class NamespaceMarker { } }
-namespace DevExpress.XtraSplashScreen { internal static class NamespaceMarker { } }
-namespace DevExpress.Printing { internal static class NamespaceMarker { } }
