@@ -16,6 +16,7 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraBars;
 using DevExpress.Utils;
+using AlmeDex.OBVARIX.Invoice.DashBoard.Properties;
 using DevExpress.XtraBars.Ribbon;
 
 using MimeKit;

@@ -8,6 +8,7 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Controls;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
+using AlmeDex.OBVARIX.Invoice.DashBoard.Properties;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

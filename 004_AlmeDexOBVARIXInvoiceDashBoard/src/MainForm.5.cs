@@ -5,6 +5,7 @@ using DevExpress.XtraBars.Ribbon;
 using DevExpress.XtraEditors.ButtonPanel;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.FEP;
+using AlmeDex.OBVARIX.Invoice.DashBoard.Properties;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using System.Collections.Generic;
 
