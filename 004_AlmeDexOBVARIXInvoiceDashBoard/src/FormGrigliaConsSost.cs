@@ -28,6 +28,7 @@ using AlmeDex.OBVARIX.FEP;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
+using static AlmeDex.OBVARIX.Invoice.DashBoard.CheckBoxDrawing;
 
 namespace AlmeDex.OBVARIX.Invoice.DashBoard
 {

@@ -27,6 +27,7 @@ using AlmeDex.OBVARIX.Invoice.DashBoard.WinControls;
 using AlmeDex.OBVARIX.Logger;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using DevExpress.Spreadsheet;
+using static AlmeDex.OBVARIX.Invoice.DashBoard.CheckBoxDrawing;
  
 
 
