@@ -14,7 +14,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
     /// Entry points for a host application that may pass its own window handle so each form opens
     /// as a child of the host window.
     /// </summary>
-    public class StandAloneConfig
+    public class DPStdnAlnCfg
     {
 
         [DllImport("user32.dll")]
