@@ -14,6 +14,8 @@ namespace DevExpress.XtraEditors
         {
             Host(box);
             Size = new System.Drawing.Size(75, 19);
+            // a new check box is unchecked: unchecking it again is no change and raises no CheckedChanged
+            base.EditValue = Properties.ValueUnchecked;
             box.CheckedChanged += (s, e) =>
             {
                 if (box.Checked != Checked) TakeUserValue(box.Checked ? Properties.ValueChecked : Properties.ValueUnchecked);
