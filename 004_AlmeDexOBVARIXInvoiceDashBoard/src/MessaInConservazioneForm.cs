@@ -17,8 +17,66 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
     /// deposited in the storage folder of the configuration (VARHUBConseSostOUTPath), where the Var Hub takes it; its
     /// outcomes come back later as PdV/RdV files, read by FormGrigliaConsSost.
     /// </summary>
-    public static class MessaInConservazioneForm
+    public class MessaInConservazioneForm : DevExpress.XtraEditors.XtraForm
     {
+        private readonly DataModule dmodule;
+        private readonly DevExpress.XtraEditors.RadioGroup rgTipoReg = new DevExpress.XtraEditors.RadioGroup();
+        private readonly DevExpress.XtraEditors.DateEdit edDaData = new DevExpress.XtraEditors.DateEdit();
+        private readonly DevExpress.XtraEditors.DateEdit edAData = new DevExpress.XtraEditors.DateEdit();
+
+        /// <summary>
+        /// The window of a new send (MainDll.DoInvoiceStorageVH): the register (sales by invoice date, purchases
+        /// by receipt date) and the period, then "Invia" sends what GetInvoiceToStorageList (and, for purchases,
+        /// GetInvoiceAnotMTtoList) finds with DoSendToStoreVH.
+        /// </summary>
+        public MessaInConservazioneForm(DataModule dm)
+        {
+            dmodule = dm;
+            base.Text = "Fattura Elettronica Pro - Invio in conservazione";
+            FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
+            ClientSize = new System.Drawing.Size(360, 170);
+            rgTipoReg.Properties.Items.Add(new DevExpress.XtraEditors.Controls.RadioGroupItem("V", "Fatture emesse"));
+            rgTipoReg.Properties.Items.Add(new DevExpress.XtraEditors.Controls.RadioGroupItem("A", "Fatture ricevute"));
+            rgTipoReg.SelectedIndex = 0;
+            rgTipoReg.SetBounds(12, 12, 336, 30);
+            DateTime month = new DateTime(DateTime.Today.Year, DateTime.Today.Month, 1).AddMonths(-1);
+            edDaData.EditValue = month;
+            edAData.EditValue = month.AddMonths(1).AddDays(-1);
+            edDaData.SetBounds(100, 54, 120, 22);
+            edAData.SetBounds(100, 84, 120, 22);
+            var btInvia = new DevExpress.XtraEditors.SimpleButton { Text = "Invia" };
+            var btChiudi = new DevExpress.XtraEditors.SimpleButton { Text = "Chiudi" };
+            btInvia.SetBounds(176, 128, 80, 28);
+            btChiudi.SetBounds(268, 128, 80, 28);
+            btInvia.Click += (s, e) => Invia();
+            btChiudi.Click += (s, e) => Close();
+            Controls.AddRange(new System.Windows.Forms.Control[] { rgTipoReg,
+                new DevExpress.XtraEditors.LabelControl { Text = "Dalla data", Location = new System.Drawing.Point(12, 57) }, edDaData,
+                new DevExpress.XtraEditors.LabelControl { Text = "Alla data", Location = new System.Drawing.Point(12, 87) }, edAData, btInvia, btChiudi });
+            FormClosing += (s, e) => MainDll.CloseWindowsForm(Handle);
+        }
+
+        private void Invia()
+        {
+            string tipoReg = (string)rgTipoReg.EditValue;
+            DateTime from = (DateTime)edDaData.EditValue, to = (DateTime)edAData.EditValue;
+            DataSet invoices = null, annot = null;
+            string message = "";
+            Cursor = System.Windows.Forms.Cursors.WaitCursor;
+            int ret = dmodule.GetInvoiceToStorageList(ref invoices, tipoReg, from.ToString("yyyyMMdd"), to.ToString("yyyyMMdd"));
+            if (ret == 0 && tipoReg == "A")
+                ret = dmodule.GetInvoiceAnotMTtoList(ref annot, tipoReg, from.ToString("yyyyMMdd"), to.ToString("yyyyMMdd"));
+            if (ret != 0)
+                message = "Errore reperimento dati fatture (codice " + ret + ").";
+            else
+                ret = DoSendToStoreVH(dmodule, invoices, tipoReg, from, to, false, ref message, annot, "", (uint)Handle.ToInt64(), dmodule.ConfigData.SkinName);
+            Cursor = System.Windows.Forms.Cursors.Default;
+            if (ret == 0)
+                WinControls.WinControl.DPMessage("Documenti inviati in conservazione.", "Fattura Elettronica Pro");
+            else
+                WinControls.WinControl.DPErrorMessage(message, "Fattura Elettronica Pro");
+        }
+
         /// <summary>
         /// Sends the documents of dsInvoices (the INVOICEINDEX table of GetInvoiceToStorageList or
         /// GetInvoiceToStorageListFromIDCons: invoices joined to their notifications) and of dsAnnot (the
