@@ -1,6 +1,7 @@
 // Stands in for DevExpress (DevExpress.Utils flyout panels): a panel hidden until ShowPopup, which places it on its
 // OwnerControl by Options.AnchorType (Manual: at Options.Location) and brings it to the front; a row of
-// OptionsButtonPanel.Buttons raises ButtonClick.
+// OptionsButtonPanel.Buttons above the content raises ButtonClick, and with Options.CloseOnOuterClick a mouse button
+// pressed outside the open panel hides it.
 using System;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -87,13 +88,53 @@ namespace DevExpress.Utils
             if (e.Cancel) return;
             if (OwnerControl != null && Parent != null)
                 Location = PopupLocation();
+            if (Options.CloseOnOuterClick && !IsPopupOpen) Application.AddMessageFilter(outerClick ?? (outerClick = new OuterClickFilter(this)));
             IsPopupOpen = true;
             Visible = true;
             BringToFront();
         }
 
         public void HidePopup() { HidePopup(false); }
-        public void HidePopup(bool immediate) { IsPopupOpen = false; Visible = false; }
+
+        public void HidePopup(bool immediate)
+        {
+            if (outerClick != null) Application.RemoveMessageFilter(outerClick);
+            IsPopupOpen = false;
+            Visible = false;
+        }
+
+        OuterClickFilter outerClick;
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && outerClick != null) Application.RemoveMessageFilter(outerClick);
+            base.Dispose(disposing);
+        }
+
+        /// <summary>Hides the open panel when a mouse button goes down outside it.</summary>
+        sealed class OuterClickFilter : IMessageFilter
+        {
+            const int WM_LBUTTONDOWN = 0x201, WM_RBUTTONDOWN = 0x204, WM_MBUTTONDOWN = 0x207;
+            readonly FlyoutPanel panel;
+
+            public OuterClickFilter(FlyoutPanel panel) { this.panel = panel; }
+
+            public bool PreFilterMessage(ref Message m)
+            {
+                if ((m.Msg == WM_LBUTTONDOWN || m.Msg == WM_RBUTTONDOWN || m.Msg == WM_MBUTTONDOWN) && panel.IsPopupOpen
+                    && !panel.RectangleToScreen(panel.ClientRectangle).Contains(Control.MousePosition))
+                    panel.BeginInvoke((Action)panel.HidePopup);   // after the filters have run, as it takes this one away
+                return false;
+            }
+        }
+
+        /// <summary>Keeps the button row last among the panel's controls, so that it docks first and a content docked to
+        /// fill the panel takes the room under it.</summary>
+        protected override void OnControlAdded(ControlEventArgs e)
+        {
+            base.OnControlAdded(e);
+            if (e.Control != buttonRow) buttonRow.SendToBack();
+        }
 
         /// <summary>Where the panel opens: on its owner's bounds, in its parent's coordinates.</summary>
         Point PopupLocation()

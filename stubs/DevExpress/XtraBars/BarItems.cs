@@ -1,7 +1,7 @@
 // Stands in for DevExpress (DevExpress.XtraBars item kinds): buttons are tool strip buttons (a drop-down button opens
-// its pop-up menu), check items are checked buttons, static items are labels, edit items host the editor their
-// repository item makes, list and sub items are drop-down buttons, a button group is a small tool strip of its own, and
-// a pop-up menu is a context menu strip.
+// its pop-up menu), check items are checked buttons (one at a time within a GroupIndex), static items are labels, edit
+// items host the editor their repository item makes, list and sub items are drop-down buttons, a button group is a small
+// tool strip of its own, and a pop-up menu is a context menu strip.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -39,18 +39,33 @@ namespace DevExpress.XtraBars
     {
         bool isChecked;
 
-        /// <summary>A click turns Checked over, raising CheckedChanged, then raises ItemClick.</summary>
+        /// <summary>A click turns Checked over, raising CheckedChanged, then raises ItemClick. Checking an item of a
+        /// group (GroupIndex not 0) unchecks the check items of the same group linked beside it, and a click on the
+        /// checked one leaves it checked.</summary>
         public bool Checked
         {
             get { return isChecked; }
-            set { if (isChecked == value) return; isChecked = value; Changed(); CheckedChanged?.Invoke(this, new ItemClickEventArgs(this, null)); }
+            set
+            {
+                if (isChecked == value) return;
+                isChecked = value;
+                Changed();
+                if (value && GroupIndex != 0)
+                    foreach (var link in Links)
+                        foreach (var other in link.Owner)
+                            if (other.Item is BarCheckItem item && item != this && item.GroupIndex == GroupIndex) item.Checked = false;
+                CheckedChanged?.Invoke(this, new ItemClickEventArgs(this, null));
+            }
         }
+
+        /// <summary>The group of check items of which one at a time is checked; 0 is none.</summary>
+        public int GroupIndex { get; set; }
 
         public event ItemClickEventHandler CheckedChanged;
 
         protected override void OnItemClick(BarItemLink link)
         {
-            Checked = !Checked;
+            if (!(isChecked && GroupIndex != 0)) Checked = !Checked;
             base.OnItemClick(link);
         }
 
