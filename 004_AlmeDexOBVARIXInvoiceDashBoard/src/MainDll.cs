@@ -168,6 +168,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
             try
             {
+                // Initialize connects without reading the schema, which CreateTables looks the tables up in.
+                MainDllUtl.dataModule.dbConnection1.RefreshSchema();
                 retval = MainDllUtl.dataModule.CreateTables(false);
             }
             catch (Exception e)

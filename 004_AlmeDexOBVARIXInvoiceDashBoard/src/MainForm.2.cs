@@ -43,11 +43,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             // this method.
             this.dpiX = g.DpiX;
             this.dpiY = g.DpiY;
-            IntPtr hdc = Graphics.FromHwnd(IntPtr.Zero).GetHdc();
+            Graphics screen = Graphics.FromHwnd(IntPtr.Zero);
+            IntPtr hdc = screen.GetHdc();
             // VERTRES and DESKTOPVERTRES are read as local values and are discarded when the
             // method returns.
             int VERTRES = GetDeviceCaps(hdc, 10);
             int DESKTOPVERTRES = GetDeviceCaps(hdc, 117);
+            // A device context still held when the Graphics is finalized makes its release fail.
+            screen.ReleaseHdc(hdc);
+            screen.Dispose();
         }
 
         #endregion gestione doppio schermo

@@ -123,6 +123,8 @@ namespace DevExpress.XtraTab
                 for (int i = base.TabPages.Count - 1; i >= 0; i--)
                     if (!(base.TabPages[i] is XtraTabPage p) || !TabPages.Contains(p)) base.TabPages.RemoveAt(i);
                 if (selected != null && base.TabPages.Contains(selected)) SelectedTab = selected;
+                // Mono's TabControl keeps the page it shows by index: after a removal the selected page may stay hidden
+                foreach (Control page in base.TabPages) page.Visible = page == SelectedTab;
             }
             finally { syncing--; }
             RaiseIfChanged();
