@@ -84,9 +84,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             dm.dbTableNoteXml.SetFieldValue("STATONOT", "0");
             dm.dbTableNoteXml.SetFieldValue("IDSDI", Node(reader, "IdentificativoSdI"));
             dm.dbTableNoteXml.SetFieldValue("DATANOTIF", !string.IsNullOrEmpty(date) ? date : DateTime.Now.ToString("yyyyMMdd"));
-            dm.dbTableNoteXml.SetFieldValue("DTRICSDI", Node(reader, "DataOraRicezione"));
-            dm.dbTableNoteXml.SetFieldValue("DTCONSSDI", Node(reader, "DataOraConsegna"));
-            dm.dbTableNoteXml.SetFieldValue("DTDISPOS", Node(reader, "DataOraMessaADisposizione"));
+            dm.dbTableNoteXml.SetFieldValue("DTRICSDI", NodeDate(reader, "DataOraRicezione"));
+            dm.dbTableNoteXml.SetFieldValue("DTCONSSDI", NodeDate(reader, "DataOraConsegna"));
+            dm.dbTableNoteXml.SetFieldValue("DTDISPOS", NodeDate(reader, "DataOraMessaADisposizione"));
             dm.dbTableNoteXml.SetFieldValue("ISZIPFILE", isZip ? "S" : "N");
             dm.dbTableNoteXml.SetFieldValue("FILEXML", content);
             dm.dbTableNoteXml.SetFieldValue("STATO", "S");
@@ -274,6 +274,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         {
             XmlNode node = param.SelectSingleNode("/PARAM/" + element);
             return node != null ? node.InnerText.Trim() : "";
+        }
+
+        /// <summary>A date-time of the message (2024-03-15T10:00:00...) as the grids read it, yyyyMMdd.</summary>
+        private static string NodeDate(XmlReaderClass reader, string element)
+        {
+            string date = Node(reader, element).Replace("-", "");
+            return date.Length > 8 ? date.Substring(0, 8) : date;
         }
 
         private static string Node(XmlReaderClass reader, string element)

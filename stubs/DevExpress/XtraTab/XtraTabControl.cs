@@ -70,7 +70,8 @@ namespace DevExpress.XtraTab
 
         public XtraTabPage SelectedTabPage
         {
-            get { return SelectedTab as XtraTabPage; }
+            // Mono's TabControl can keep an index past its last tab, where WinForms answers no tab
+            get { return SelectedIndex >= 0 && SelectedIndex < base.TabPages.Count ? SelectedTab as XtraTabPage : null; }
             set { if (value != null && value.PageVisible) SelectedTab = value; }
         }
 
