@@ -43,7 +43,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
             InitializeComponent();
             attachedFiles = _attachedFiles;
-            foreach (DBTableObj dbtRow in dmodule.dbTableCfg.Select("CODICE = " + DataModule.CFGSKINNAME.ToString() + " OR CODICE = " + DataModule.CFGLANGUAGE.ToString()))
+            // Select gives null when neither row exists yet (the dashboard writes them when it first opens)
+            foreach (DBTableObj dbtRow in dmodule.dbTableCfg.Select("CODICE = " + DataModule.CFGSKINNAME.ToString() + " OR CODICE = " + DataModule.CFGLANGUAGE.ToString()) ?? new List<DBTableObj>())
             {
                 if (Convert.ToInt32(dbtRow.GetFieldValue("CODICE")) == DataModule.CFGSKINNAME)
                 {

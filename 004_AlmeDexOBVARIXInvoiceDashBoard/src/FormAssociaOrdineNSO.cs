@@ -140,7 +140,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         {
                             newRow[treeListOrder.Columns["colDataOrd"].AbsoluteIndex] = "";
                         }
-                        if ((val = entry.GetFieldValue("DTRICFAT", false)) != null)
+                        if ((val = entry.GetFieldValue("DTRICORD", false)) != null)
                         {
                             newRow[treeListOrder.Columns["colDtRicOrd"].AbsoluteIndex] = !String.IsNullOrEmpty(val.ToString().Trim()) ? val.ToString().Substring(6, 2) + "/" + val.ToString().Substring(4, 2) + "/" + val.ToString().Substring(0, 4) : "";
                         }

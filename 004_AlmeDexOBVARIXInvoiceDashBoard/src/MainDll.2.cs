@@ -643,19 +643,20 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             System.IO.File.Delete(tmpHtml);
                             if (wkActn.ToUpper().Equals("S"))
                             {
+                                string pdfFile = Path.Combine(Path.GetDirectoryName(fileXml), Path.GetFileName(fileXml).ToUpper().Replace(".XML", ".PDF"));
                                 // inserito Try per renderla immune ad altri processi esterni che stanno accedendo al file
                                 try
                                 {
-                                    // S saves the PDF next to the source file with .XML replaced
-                                    // by .PDF in the uppercased path. It only works when a file
-                                    // name was given.
-                                    System.IO.File.Move(tmpPdf, fileXml.ToUpper().Replace(".XML", ".PDF"));
+                                    // S saves the PDF next to the source file, its name
+                                    // uppercased with .XML replaced by .PDF; the folder keeps its
+                                    // case. It only works when a file name was given.
+                                    System.IO.File.Move(tmpPdf, pdfFile);
                                     System.IO.File.Delete(tmpPdf);
                                     System.IO.File.Delete(tmpFileXml);
                                 }
                                 catch (Exception exc)
                                 {
-                                    DPSLogger.WriteLog(DPSLogger.LogLevel.OBVARIX_ERROR, "Salvataggio file pdf: " + fileXml.ToUpper().Replace(".XML", ".PDF") + " fallito, eccezione: " + exc.Message + " (RetVal = -4)");
+                                    DPSLogger.WriteLog(DPSLogger.LogLevel.OBVARIX_ERROR, "Salvataggio file pdf: " + pdfFile + " fallito, eccezione: " + exc.Message + " (RetVal = -4)");
 
                                     return -4;
                                 }

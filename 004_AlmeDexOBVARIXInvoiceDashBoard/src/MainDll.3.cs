@@ -62,8 +62,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             Boolean updateData = !String.IsNullOrEmpty(numprotoc) && !String.IsNullOrEmpty(dataprotoc) &&
                                 !String.IsNullOrEmpty(tipoprotoc) && !String.IsNullOrEmpty(tdocnum);
 
-            // idTestata stays empty unless a single matching order or a dialog choice provides
-            // one. stato stays empty when the order came from the dialog.
+            // idTestata stays empty unless a single matching order provides one.
             string idTestata = "", stato = "";
             // azzera i campi della tabella nso
             MainDllUtl.dataModule.dbTableTestaNso.ClearAllFieldsValue();
@@ -188,19 +187,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     var retVal = form.RetVal;
                     form.Dispose();
                     form = null;
-                    // The dialog's RetVal is the chosen IDTESTATA when it is zero or more. It is
-                    // used only when protocol data was passed. Otherwise even a valid id such as
-                    // 42 is returned as is and nothing is written.
-                    if (retVal >= 0 && updateData)
-                    {
-                        // select ha avuto buon esito, restitutui l'id testata selezionato
-                        idTestata = String.Concat(retVal);
-                    }
-                    else
-                    {
-                        // mancato aggancio 
-                        return retVal;
-                    }
+                    // The dialog links the order the user picks itself (its fields, UPDCOUNT and
+                    // the history row), so its RetVal is the outcome: 0 linked, or a negative
+                    // code when it failed or was cancelled.
+                    return retVal;
                 }
                 else
                 {
@@ -243,8 +233,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 MainDllUtl.dataModule.dbTableRigheXml.ClearAllFieldsValue();
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("IDTESTATA", idTestata);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("IDRIGA", riga);
-                // Stores the status read before this change, or an empty string if the order was
-                // picked in the dialog or reading the status failed.
+                // Stores the status read before this change, or an empty string if reading the
+                // status failed.
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT", stato);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", stato);
                 // The operation code is 140 written as two hex digits, giving "8C".
