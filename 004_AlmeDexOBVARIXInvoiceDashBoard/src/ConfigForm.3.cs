@@ -407,10 +407,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 if (imapServer1.IsConnected) imapServer1.DisConnect();
                 // protocollo di sicurezza
                 SslProtocols ssl = SslProtocols.Tls12 | SslProtocols.Tls11 | SslProtocols.Tls;
-                // The stored protocol name is compared upper-cased and trimmed, so "tls12" and "
-                // TLS12 " both select TLS 1.2. Any unknown value falls back to TLS 1.0, 1.1 and
-                // 1.2 combined.
-                switch (dmodule.ConfigData.NSOProtocolSrv.ToUpper().Trim())
+                // The protocol chosen for this mailbox on screen (the one OK saves) is compared
+                // upper-cased and trimmed, so "tls12" and " TLS12 " both select TLS 1.2. Any
+                // unknown value falls back to TLS 1.0, 1.1 and 1.2 combined.
+                switch (Convert.ToString(cbProtocol.EditValue).ToUpper().Trim())
                 {
                     case "DEFAULT":
                         ssl = SslProtocols.Default;

@@ -306,7 +306,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     imapServer1.DisConnect();
                 }
                 SslProtocols prot = SslProtocols.Ssl2;
-                switch (dmodule.ConfigData.NSOProtocolSrv.ToUpper().Trim())
+                // il protocollo mostrato (quello del server in uso, che OK salva)
+                switch (Convert.ToString(cbProtocolNSO.EditValue).ToUpper().Trim())
                 {
                     case "DEFAULT":
                         prot = SslProtocols.Default;
