@@ -443,7 +443,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
 			spreadsheetControl1.Cursor = Cursors.Default;
 			this.Cursor = Cursors.Default;
-			sheet.Range["A3:F3"].Merge(MergeCellsMode.IgnoreIntersections);
 
 			if (totRiCtrl == 0)
 			{

@@ -1,8 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Xml;
 using System.Windows.Forms;
-using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
 using AlmeDex.OBVARIX.Logger;
 
@@ -64,29 +64,37 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "InvoiceAssociation - Eccezione in lettura dei parametri: " + e.Message);
                 return FncRetCodeClass.ErrorReadingParameterString;
             }
-            // NUMMOVCO is written by the posting (SaveProt), a number the host chose: only digits are taken.
-            List<DBTableObj> rows = long.TryParse(num, out long movco) && (tipo == "A" || tipo == "V")
-                ? MainDllUtl.dataModule.dbTableTestaXml.Select("NUMMOVCO = '" + movco + "' AND TIPOREG = '" + tipo + "' AND STATO = 'S'")
-                : null;
-            if (rows == null || rows.Count == 0)
+            // The invoices that the posting (SaveProt) linked to the entry, IDTESTATA with what the list shows.
+            List<object[]> rows = new List<object[]>();
+            using (IDbCommand cmd = Query("SELECT IDTESTATA, NUMFAT, DATAFAT, TIPO FROM TESTAXML WHERE NUMMOVCO = ? AND TIPOREG = ? AND STATO = 'S' ORDER BY IDTESTATA", num, tipo))
+            using (IDataReader reader = cmd.ExecuteReader())
+            {
+                while (reader.Read())
+                {
+                    object[] row = new object[4];
+                    reader.GetValues(row);
+                    rows.Add(row);
+                }
+            }
+            if (rows.Count == 0)
                 return -6;
 
             InvoiceListForm form = new InvoiceListForm();
             for (int i = 0; i < rows.Count; i++)
             {
-                string data = Convert.ToString(rows[i].GetFieldValue("DATAFAT"));
+                string data = Convert.ToString(rows[i][2]);
                 form.InvoiceListElements.Add(i, new InvoiceListElement
                 {
-                    numfat = Convert.ToString(rows[i].GetFieldValue("NUMFAT")),
+                    numfat = Convert.ToString(rows[i][1]),
                     datafat = data.Length == 8 ? data.Substring(6, 2) + "/" + data.Substring(4, 2) + "/" + data.Substring(0, 4) : data,
-                    tipo = Convert.ToString(rows[i].GetFieldValue("TIPO")),
+                    tipo = Convert.ToString(rows[i][3]),
                     acq_ven = tipo
                 });
             }
             if (parentHandle > 0)
                 SetParent(form.Handle, (IntPtr)parentHandle);
             int retVal = form.ShowDialog() == DialogResult.OK && form.ItemKeyRetVal >= 0
-                ? Convert.ToInt32(rows[form.ItemKeyRetVal].GetFieldValue("IDTESTATA")) : -7;
+                ? Convert.ToInt32(rows[form.ItemKeyRetVal][0]) : -7;
             form.Dispose();
             return retVal;
         }

@@ -63,10 +63,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             DataSet invoices = null, annot = null;
             string message = "";
             Cursor = System.Windows.Forms.Cursors.WaitCursor;
+            // -1 is an empty list: received invoices without a notification may still be there to send, and with both
+            // lists empty DoSendToStoreVH answers that there is nothing to send.
             int ret = dmodule.GetInvoiceToStorageList(ref invoices, tipoReg, from.ToString("yyyyMMdd"), to.ToString("yyyyMMdd"));
-            if (ret == 0 && tipoReg == "A")
-                ret = dmodule.GetInvoiceAnotMTtoList(ref annot, tipoReg, from.ToString("yyyyMMdd"), to.ToString("yyyyMMdd"));
-            if (ret != 0)
+            if (ret >= -1 && tipoReg == "A")
+                ret = Math.Min(ret, dmodule.GetInvoiceAnotMTtoList(ref annot, tipoReg, from.ToString("yyyyMMdd"), to.ToString("yyyyMMdd")));
+            if (ret < -1)
                 message = "Errore reperimento dati fatture (codice " + ret + ").";
             else
                 ret = DoSendToStoreVH(dmodule, invoices, tipoReg, from, to, false, ref message, annot, "", (uint)Handle.ToInt64(), dmodule.ConfigData.SkinName);

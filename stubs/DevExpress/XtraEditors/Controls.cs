@@ -143,9 +143,12 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A horizontal line across its width.</summary>
-    public class SeparatorControl : Control
+    public class SeparatorControl : Control, ISupportInitialize
     {
         public SeparatorControl() { SetStyle(ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true); }
+
+        public void BeginInit() { }
+        public void EndInit() { }
 
         protected override void OnPaint(PaintEventArgs e)
         {
@@ -155,7 +158,9 @@ namespace DevExpress.XtraEditors
         }
     }
 
-    public class ListBoxControl : ListBox
+    public class ListBoxControl : ListBox, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
     }
 }

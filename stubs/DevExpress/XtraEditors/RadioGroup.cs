@@ -70,6 +70,9 @@ namespace DevExpress.XtraEditors
                 panel.Controls.Add(radio);
             }
             if (selectedIndex >= items.Count) selectedIndex = -1;
+            // an EditValue set before the items (as designers do) selects its item once it is there
+            for (int i = 0; i < items.Count && selectedIndex < 0 && EditValue != null; i++)
+                if (Equals(items[i].Value, EditValue)) selectedIndex = i;
             base.OnPropertiesChanged();
             LayoutItems();
         }

@@ -55,9 +55,16 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             dbConnectionBersaglio.ConnectionType = dbConnection1.ConnectionType;
             dbConnectionBersaglio.ConnectionString = odbc_bersaglio;
 
+            // Connect reports a failure by its return value (it throws only in design mode).
             try
             {
-                dbConnectionBersaglio.Connect(false);
+                if (dbConnectionBersaglio.Connect(false) != 0)
+                {
+                    DPSLogger.WriteLog(DPSLogger.LogLevel.Error, "Connessione database bersaglio fallita.");
+                    return -3;
+                }
+                // the target's creation steps are logged beside the company's
+                dbConnectionBersaglio.UpdateRelease.PathToLog = dbConnection1.UpdateRelease.PathToLog;
             }
             catch(Exception e)
             {
@@ -91,17 +98,6 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                             allTableNames.Add(((DBTableObj)comp).TableName);
                             log = log + Environment.NewLine + "Tabella : " + ((DBTableObj)comp).TableName + Environment.NewLine;
                             ((DBTableObj)comp).dbConnection = dbConnectionBersaglio;
-                            // For CFGFATEL and PECCFG any existing rows in the target are deleted
-                            // first, so the copy below does not add to them; this runs even when
-                            // action is 0 and no data is copied.
-                            if (((DBTableObj)comp).TableName.Equals("CFGFATEL") || ((DBTableObj)comp).TableName.Equals("PECCFG"))
-                            {
-                                if (((DBTableObj)comp).TableExists() == 0)
-                                {
-                                    ((DBTableObj)comp).Delete();
-                                }
-                            }
-
                             if (action == 0 || action == 2)
                             {
                                 if ( ((DBTableObj)comp).TableName.Equals("CFG") || ((DBTableObj)comp).TableName.Equals("FEPHUBRE") || 
@@ -144,14 +140,14 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                                 // when the target is already past release 16 and at
                                                 // most 25, because step 30 sets the release to 25
                                                 // and makes steps from 16 onward run again.
-                                                dbTableCfg.dbConnection.UpdateRelease.UpdRelSql.Remove(30); //la 30 setta la release a 25 causando l'esecuzione della 16 e successive
+                                                ((DBTableObj)comp).dbConnection.UpdateRelease.UpdRelSql.Remove(30); //la 30 setta la release a 25 causando l'esecuzione della 16 e successive
                                             }
-                                            // DoUpdateRel is read as nonzero on success here, the
-                                            // opposite of CreateTable, where 0 means success; the
-                                            // failure text reports retcre, which is always 0 at
-                                            // this point.
-                                            if (dbTableCfg.dbConnection.DoUpdateRel() != 0)
+                                            // The steps were queued on the target connection, which
+                                            // runs them; DoUpdateRel returns 0 on success, and a
+                                            // failure stops the copy as a failed create does.
+                                            if ((retcre = ((DBTableObj)comp).dbConnection.DoUpdateRel()) == 0)
                                             {
+                                                ((DBTableObj)comp).dbConnection.RefreshSchema();
                                                 log = log + "Creazione/aggiornamento tabella : Eseguita con successo" + Environment.NewLine;
                                             }
                                             else
@@ -187,6 +183,16 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                             {
                                 List<DBTableObj> lastSelected = null;
                                 ((DBTableObj)comp).dbConnection = dbConnectionBersaglio;
+                                // For CFGFATEL and PECCFG the rows in the target (those it had, or
+                                // the defaults its creation just wrote) are deleted first, so the
+                                // copy does not add to them.
+                                if (((DBTableObj)comp).TableName.Equals("CFGFATEL") || ((DBTableObj)comp).TableName.Equals("PECCFG"))
+                                {
+                                    if (((DBTableObj)comp).TableExists() == 0)
+                                    {
+                                        ((DBTableObj)comp).Delete();
+                                    }
+                                }
                                 IDbTransaction trans = ((DBTableObj)comp).dbConnection.StartTransaction();
 
                                 countRecordRead = 0;
@@ -322,18 +328,12 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                             {
                                                 log = log + "Inserimento record in tabella " + ((DBTableObj)comp).TableName + " fallita.";
                                                 retval = -2;
-                                                // A failed insert does not advance lastIdInserted,
-                                                // so the next pass starts again from the last row
-                                                // that did go in; the loop relies on a later row
-                                                // succeeding or the source running out.
-                                                continue;
                                             }
                                             try
                                             {
-                                                // lastIdInserted is updated only after a successful
-                                                // insert; if IDN cannot be read, the break leaves
-                                                // just the current batch, and the do loop reads
-                                                // again from the previous IDN.
+                                                // A row that failed is passed over too, so the next
+                                                // pass reads on from it; if IDN cannot be read, the
+                                                // break leaves just the current batch.
                                                 lastIdInserted = Convert.ToInt32(table.GetFieldValue("IDN"));
                                             }
                                             catch (Exception e)
