@@ -410,7 +410,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 // The stored protocol name is compared upper-cased and trimmed, so "tls12" and "
                 // TLS12 " both select TLS 1.2. Any unknown value falls back to TLS 1.0, 1.1 and
                 // 1.2 combined.
-                switch (dmodule.ConfigData.NSOProtocolSrv.ToUpper().Trim())
+                switch (dmodule.ConfigData.ProtocolSrv1.ToUpper().Trim())
                 {
                     case "DEFAULT":
                         ssl = SslProtocols.Default;

@@ -371,7 +371,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
 		private System.Security.Authentication.SslProtocols SetProtocol(string protocol)
 		{
-			switch (dmodule.ConfigData.ProtocolSrv1.ToUpper().Trim())
+			switch (protocol.ToUpper().Trim())
 			{
 				case "DEFAULT": return System.Security.Authentication.SslProtocols.Default;
 				case "NONE": return System.Security.Authentication.SslProtocols.None;

@@ -458,9 +458,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                         imapServerNSO.MarkingOperation = TimingMarkingOperation.NoOperation;
 
-                        // The NSO download writes its results into imapServer.ImapDownlResults
-                        // rather than into imapServerNSO's own results. This clears the shared
-                        // counters.
+                        // The NSO mailbox counts the messages it reads in its own results, and
+                        // the import counts the files in imapServer.ImapDownlResults, as for the
+                        // invoice mailbox. Both are cleared.
+                        imapServerNSO.ImapDownlResults.Clear();
                         imapServer.ImapDownlResults.Clear();
 
                         int DownlRetVal = imapServerNSO.DownloadMessage(dmodule.ConfigData.NSOImapFolderName.Trim());

@@ -150,7 +150,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
         private void imapServerNSO_OnDownloadMessage(object sender, SolraLix.IMAPServer.OnDownlMessageEventArgs e) {
             bool writeMsgReadFlag = true;
-            imapServer.ImapDownlResults.MailDownlOk++;
+            imapServerNSO.ImapDownlResults.MailDownlOk++;
             String attachName;
 
             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Download msg : " + e.mailMessage.eMailMsg.Subject + " del " + e.mailMessage.eMailMsg.Date.ToString("dd-MM-yyyy HH:mm"));
@@ -206,21 +206,21 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             //Visuallizzazione report di acquisizione
             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Download completato : visualizzazione report");
             if (this.ShowImapDownlReport) {
-
-
+                // The counters of the messages are those of the NSO mailbox, which read them; the counters of the
+                // files are kept in imapServer's results, where the import counts for either mailbox.
                 msgReport = "<p style = \"text-align: center;\"><strong>Report download email</strong></p>" + "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Data e ora esecuzione                   : " +
                           DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email gestite                    : " + e.TotalDownloaded.ToString() + ".<br/></span>" +
-                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email scaricate correttamente    : " + imapServer.ImapDownlResults.MailDownlOk.ToString() + ".<br/></span>" +
-                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email non scaricate              : " + imapServer.ImapDownlResults.MailDownlFailed.ToString() + ".<br/></span>" +
+                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email scaricate correttamente    : " + imapServerNSO.ImapDownlResults.MailDownlOk.ToString() + ".<br/></span>" +
+                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email non scaricate              : " + imapServerNSO.ImapDownlResults.MailDownlFailed.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml elaborati               : " + imapServer.ImapDownlResults.XmlTotalReaded.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml elaborati correttamente : " + imapServer.ImapDownlResults.XmlElaborated.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml non elaborati           : " + imapServer.ImapDownlResults.XmlWithError.ToString() + ".<br/></span></p>";
 
 
-                if (this.imapServer.ImapDownlResults.ErrorMailDownl.Count > 0) {
+                if (this.imapServerNSO.ImapDownlResults.ErrorMailDownl.Count > 0) {
                     msgReport += "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Errori riscontrati in fase di download delle email : <br/></span>";
-                    foreach (string errDwn in imapServer.ImapDownlResults.ErrorMailDownl) {
+                    foreach (string errDwn in imapServerNSO.ImapDownlResults.ErrorMailDownl) {
                         msgReport += "<p style=\"text-align: left;\"><span style=\"color: #000000;\">" + errDwn + "<br/></span>";
                     }
                     msgReport += "</p>";

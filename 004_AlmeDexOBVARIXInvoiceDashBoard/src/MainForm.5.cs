@@ -56,11 +56,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                     // string means the values may be saved.
                     dmodule.dbTablePECCfg.ValidateDataTable(ref ErrorMessage);
                     if (string.IsNullOrEmpty(ErrorMessage)) {
-                        // The configuration is treated as a single row. With no rows a new one is
-                        // inserted, otherwise the first row found is updated by its IDN.
+                        // The configuration is treated as a single row. With no rows (Select gives
+                        // null) a new one is inserted, otherwise the first row found is updated by its IDN.
                         PECCfgRows = dmodule.dbTablePECCfg.Select(null, true, null);
                         try {
-                            if (PECCfgRows.Count == 0) {
+                            if (PECCfgRows == null || PECCfgRows.Count == 0) {
                                 dmodule.dbTablePECCfg.Insert(null);
                             }
                             else {

@@ -4948,6 +4948,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             // 
             // smtpServer
             // 
+            this.smtpServer.Message = this.mailMessage;
             this.smtpServer.OnError += new SolraLix.SMTPServer.OnErrorEventHandler(this.smtpServer_OnError);
             this.smtpServer.OnSendComplete += new SolraLix.SMTPServer.OnSendCompleteEventHandler(this.smtpServer_OnSendComplete);
             this.smtpServer.OnSendError += new SolraLix.SMTPServer.OnSendErrorEventHandler(this.smtpServer_OnSendError);
@@ -4955,6 +4956,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             // imapServer
             // 
             this.imapServer.OnDownloadMessage += new SolraLix.IMAPServer.OnDownloadMessageEventHandler(this.imapServer_OnDownloadMessage);
+            this.imapServer.OnDownloadComplete += new SolraLix.IMAPServer.OnDownloadCompleteEventHandler(this.imapServer_OnDownloadComplete);
             // 
             // imapServerNSO
             // 

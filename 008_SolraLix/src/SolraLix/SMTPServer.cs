@@ -695,10 +695,11 @@ namespace SolraLix
                 }
 
                 // BodyBuilder reads each file from disk; a missing file throws and the send ends
-                // with code 3.
+                // with code 3. The attachment is named after the file, so a path written with
+                // backslashes (as the callers write them) takes this system's separator first.
                 foreach (string strAttc in Message.Attachments)
                 {
-                    bodyBuilder.Attachments.Add(strAttc);
+                    bodyBuilder.Attachments.Add(strAttc.Replace('\\', Path.DirectorySeparatorChar));
                 }
 
                 eMail.Body = bodyBuilder.ToMessageBody();
@@ -707,7 +708,7 @@ namespace SolraLix
                 {
                     // Example: "C:\out\INV001.pdf" gives "INV001.eml". The value stays on
                     // HistoryName for later sends.
-                    HistoryName = Path.GetFileNameWithoutExtension(Message.Attachments[0]) + ".eml";
+                    HistoryName = Path.GetFileNameWithoutExtension(Message.Attachments[0].Replace('\\', Path.DirectorySeparatorChar)) + ".eml";
                 }
 
                 // Sending comes before the history copy and status updates, so a failed send
