@@ -98,7 +98,8 @@ namespace CsTests
         WinControlTests.Field<BarEditItem>(form, "RadioGroupPagine").EditValue = 3;
         WinControlTests.Field<BarEditItem>(form, "rgNumColors").EditValue = Msg(DPMsg_ScanIns.rgbtnToniGrigi);
         WinControlTests.Field<BarEditItem>(form, "barEditItem2").EditValue = Msg(DPMsg_ScanIns.rgbtnCCITT4);
-        WinControlTests.Field<BarEditItem>(form, "edDPI").EditValue = 300;
+        var dpi = WinControlTests.Field<RepositoryItemTextEdit>(form, "repositoryItemTextEdit2");
+        Controls(form).OfType<TextEdit>().First(t => t.Properties == dpi).MaskBox.Text = "300"; // typed in "Risoluzione DPI"
         WinControlTests.Field<BarEditItem>(form, "cbSaveAsPdf").EditValue = true;
         Click(form, "btSalvaCfg");
         form.Close();

@@ -20,7 +20,7 @@ namespace DevExpress.XtraEditors
         public TextEdit()
         {
             Host(box);
-            box.TextChanged += (s, e) => TakeUserValue(box.Text);
+            box.TextChanged += (s, e) => TakeUserValue(Properties.Mask.ValueOf(box.Text, EditValue));
             box.KeyPress += (s, e) => { if (Properties.Mask.Refuses(e.KeyChar)) e.Handled = true; };
         }
 
