@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
@@ -117,6 +118,35 @@ namespace CsTests
       Assert.True(File.Exists(Path.Combine(c2, "rejected", "IT09876543210_00001.xml")));
       Assert.Equal(new[] { "0", "-4" }, Column(DatabaseFixture.MariaDb, "SELECT RETCOD FROM FEPIMPFE ORDER BY IDN").ToArray());
       Assert.Equal(2, Column(sqlite, "SELECT RETCOD FROM FEPIMPFE WHERE NOMEXML = 'fattura.xml'").Count);
+    }
+
+    [Fact]
+    public void TickWithBothWorkersOnOneCompanyImportsEachFileOnce()
+    {
+      string c1 = Path.Combine(work, "one");
+      Directory.CreateDirectory(c1);
+      string sqlite = "Driver=SQLite3;Database=" + Path.Combine(work, "one.db3") + ";";
+      var cfg = new ServiceCfg { TimerInterval = 60 };
+      cfg.CompanyItems.Add(new CompanyItem(1, "Uno", sqlite, c1));
+      cfg.Serialize(Path.Combine(SvcDir, Utility.SvcCfgXmlName));
+      File.WriteAllText(Path.Combine(c1, "IT01234567890_00001.xml"), Invoice("A-1"));
+      File.WriteAllText(Path.Combine(c1, "IT01234567890_00002.xml"), Invoice("A-2"));
+
+      var service = new DashBoardService();
+      const BindingFlags Member = BindingFlags.Instance | BindingFlags.NonPublic;
+      typeof(DashBoardService).GetMethod("OnStart", Member).Invoke(service, new object[] { new[] { "-d" } });
+      // both workers wait the same time and then reach the one company together
+      typeof(DashBoardService).GetField("m_delay", Member).SetValue(service, TimeSpan.FromSeconds(1));
+      typeof(DashBoardService).GetMethod("TheTimer_Elapsed", Member).Invoke(service, new object[] { null, null });
+      typeof(DashBoardService).GetMethod("OnStop", Member).Invoke(service, null);
+
+      // one worker took the company: each file imported and logged once, its release recorded once, and at most one
+      // worker's line for it in the debug log (which may drop a line that two threads write at once)
+      Assert.Equal(new[] { "IT01234567890_00001", "IT01234567890_00002" }, Column(sqlite, "SELECT NOMEXML FROM TESTAXML ORDER BY NOMEXML").ToArray());
+      Assert.Equal(new[] { "0", "0" }, Column(sqlite, "SELECT RETCOD FROM FEPIMPFE").ToArray());
+      Assert.Empty(Directory.GetFileSystemEntries(c1));
+      Assert.Single(new ServiceCfgDB().Deserialize(Path.Combine(SvcDir, Utility.SvcCfgXml2Name)).CompanyItemsDB);
+      Assert.InRange(File.ReadAllLines(Path.Combine(SvcDir, Utility.SvcLogFileName)).Count(l => l.EndsWith("(1) : VerDB (CfgDB) = -1")), 0, 1);
     }
 
     [Fact]

@@ -295,12 +295,16 @@ namespace LorbeLor
                 {
                     break;
                 }
-                if (ci.GetIsProcessing())
+                // The test and the claim are one step, so that two workers cannot both take a company.
+                lock (ci)
                 {
-                    continue; //già in elaborazione
-                }
+                    if (ci.GetIsProcessing())
+                    {
+                        continue; //già in elaborazione
+                    }
 
-                ci.SetOnProcessing(true);
+                    ci.SetOnProcessing(true);
+                }
 
                 //accedo al database
                 string paramTest = "<PARAM><CONTYPE>odbc</CONTYPE><STRCOM></STRCOM><STRDIT>" + ci.ConnStr + "</STRDIT ><SER></SER><CODDIT></CODDIT><ESER></ESER><USER>SPPSVC</USER><IDFIS></IDFIS><KEY1></KEY1><KEY2></KEY2><KEY3></KEY3><FLAGS></FLAGS></PARAM>";
