@@ -146,14 +146,18 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.WinControls
 				else
 					sqlQuery = sqlQuery + this.table.TableName.ToUpper() + " ";
 			}
-			sqlQuery += "GROUP BY ";
-			for (int j = 0; j < this.table.Fields.Count; j++)
+			// grouped and ordered by the chosen field; with none chosen the rows come as the table holds them
+			if (searchFieldIndex >= 0)
 			{
-				if (this.table.Fields[j].IsAutoIncrementable == false && this.rgSearchFor.SelectedIndex >= 0)
-					sqlQuery = sqlQuery + this.table.Fields[j].Name + ", ";
+				sqlQuery += "GROUP BY ";
+				for (int j = 0; j < this.table.Fields.Count; j++)
+				{
+					if (this.table.Fields[j].IsAutoIncrementable == false && this.rgSearchFor.SelectedIndex >= 0)
+						sqlQuery = sqlQuery + this.table.Fields[j].Name + ", ";
+				}
+				sqlQuery = sqlQuery.Substring(0, sqlQuery.Length - 2) + " ";
+				sqlQuery = sqlQuery + "ORDER BY " + this.table.Fields[searchFieldIndex].Name + " ";
 			}
-			sqlQuery = sqlQuery.Substring(0, sqlQuery.Length - 2) + " ";
-			sqlQuery = sqlQuery + "ORDER BY " + this.table.Fields[searchFieldIndex].Name + " ";
 
 			if (this.table.dbConnection.DBMS.ToLower().Contains("mysql") || this.table.dbConnection.DBMS.ToLower().Contains("postgresql")
 				|| this.table.dbConnection.DBMS.ToLower().Contains("sqlite") || this.table.dbConnection.DBMS.ToLower().Contains("mariadb"))

@@ -60,9 +60,9 @@ public class InvoiceStatusDetailForm : XtraForm
     private ImageList imageListSignal;
 
     /// <summary>
-    /// sql must return the invoice rows: column 4 is the number, column 2 a yyyyMMdd date, column 1
-    /// the status code. sql2 is optional and supplies NOTE_IDSDI. dataSet left null means "nothing
-    /// to show".
+    /// sql must return the invoice rows, the header's columns named HEADER_ and the row's ROW_
+    /// (HEADER_NUMFAT, HEADER_DATAFAT as yyyyMMdd, HEADER_STATOFAT). sql2 is optional and supplies
+    /// NOTE_IDSDI. dataSet left null means "nothing to show".
     /// </summary>
     public InvoiceStatusDetailForm(AlmeDex.OBVARIX.DashBoard.Common.DataModule dmodule, string sql, string sql2, string skinname)
     {
@@ -122,12 +122,12 @@ public class InvoiceStatusDetailForm : XtraForm
             {
                 Convert.ToString(this.dataSet.Tables[0].Rows[0][6]);
                 Convert.ToString(this.dataSet.Tables[0].Rows[0][21]);
-                this.lNumfatt.Text = Convert.ToString(this.dataSet.Tables[0].Rows[0][4]);
-                string str2 = Convert.ToString(this.dataSet.Tables[0].Rows[0][2]);
+                this.lNumfatt.Text = Convert.ToString(this.dataSet.Tables[0].Rows[0]["HEADER_NUMFAT"]);
+                string str2 = Convert.ToString(this.dataSet.Tables[0].Rows[0]["HEADER_DATAFAT"]);
                 // Turns yyyyMMdd into dd/MM/yyyy, e.g. "20010203" becomes "03/02/2001". A value
                 // shorter than 8 characters makes Substring throw.
                 this.lDataFat.Text = str2.Substring(6, 2) + "/" + str2.Substring(4, 2) + "/" + str2.Substring(0, 4);
-                this.lStatoFat.Text = AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(this.dataSet.Tables[0].Rows[0][1]), this.dModule.ConfigData);
+                this.lStatoFat.Text = AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(this.dataSet.Tables[0].Rows[0]["HEADER_STATOFAT"]), this.dModule.ConfigData);
                 // The warning icon and red background are chosen by matching words in the
                 // localized status description, not by the status code.
                 if (this.lStatoFat.Text.Trim().ToLower().Contains("errore") || this.lStatoFat.Text.Trim().ToLower().Contains("rifiutata") || this.lStatoFat.Text.Trim().ToLower().Contains("scartata"))

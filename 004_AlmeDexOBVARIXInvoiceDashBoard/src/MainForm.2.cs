@@ -265,14 +265,14 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             dmodule.dbTablePECCfg.SetDisplayName("IMAPPORT1", Resources.ResourceManager.GetString("DisplayImapPort1", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SMTPSRV1", Resources.ResourceManager.GetString("DisplaySmtpSrv1", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SMTPPORT1", Resources.ResourceManager.GetString("DisplaySmtpPort1", this.cul));
-            dmodule.dbTablePECCfg.SetDisplayName("SRVUSR1", Resources.ResourceManager.GetString("DisplaySrvUser1", this.cul));
+            dmodule.dbTablePECCfg.SetDisplayName("SRVUSER1", Resources.ResourceManager.GetString("DisplaySrvUser1", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SRVPWD1", Resources.ResourceManager.GetString("DisplaySrvPwd1", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("DELMSG1", Resources.ResourceManager.GetString("DisplayDelMsg1", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("IMAPSRV2", Resources.ResourceManager.GetString("DisplayImapSrv2", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("IMAPPORT2", Resources.ResourceManager.GetString("DisplayImapPort2", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SMTPSRV2", Resources.ResourceManager.GetString("DisplaySmtpSrv2", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SMTPPORT2", Resources.ResourceManager.GetString("DisplaySmtpPort2", this.cul));
-            dmodule.dbTablePECCfg.SetDisplayName("SRVUSR2", Resources.ResourceManager.GetString("DisplaySrvUser2", this.cul));
+            dmodule.dbTablePECCfg.SetDisplayName("SRVUSER2", Resources.ResourceManager.GetString("DisplaySrvUser2", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("SRVPWD2", Resources.ResourceManager.GetString("DisplaySrvPwd2", this.cul));
             dmodule.dbTablePECCfg.SetDisplayName("DELMSG2", Resources.ResourceManager.GetString("DisplayDelMsg2", this.cul));
             // SDI1SEND and SDISTDN take the display names for the first-send and standard SdI

@@ -381,11 +381,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 {
                     case "fatture emesse":
                     case "documenti emessi":
+                    case "documenti emesse":
                         inv_tipo = 1; // Solo emesse
                         value_status = "Solo emesse";
                         break;
                     case "fatture scartate":
                     case "documenti scartati":
+                    case "documenti scartate":
                         inv_tipo = 1; // Solo scartate
                         value_status = "Solo scartate";
                         break;
@@ -396,6 +398,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         break;
                     case "fatture in attesa notifica":
                     case "documenti attesa notifica":
+                    case "documenti in attesa notifica":
                         inv_tipo = 1; // In attesa di notifica
                         value_status = "In attesa di notifica";
                         break;
@@ -414,6 +417,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         value_status = "Solo rifiutate PA";
                         break;
                     case "fatture pa mancata consegna":
+                    case "fatture pa mancata consegna temp./def.":
                         inv_tipo = 2; //Solo mancata consegna PA
                         value_status = "Solo mancata consegna PA";
                         break;

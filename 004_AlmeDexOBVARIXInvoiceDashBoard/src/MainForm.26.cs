@@ -54,9 +54,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             else if (tabControlMain.SelectedTabPage == xtraTabAutoFatture)
                 curTree = treeListAutoFatture;
 
-            // curTree is chosen only by the tabs listed above, and the whole method then works on
-            // the nodes ticked in that tree.
-            List<TreeListNode> allCheckedNodes = curTree.GetAllCheckedNodes();
+            // curTree is chosen only by the tabs listed above (the summary page has none), and the
+            // whole method then works on the nodes ticked in that tree.
+            List<TreeListNode> allCheckedNodes = curTree != null ? curTree.GetAllCheckedNodes() : new List<TreeListNode>();
 
             // caso di nessun documento selezionato
             if (allCheckedNodes.Count == 0)

@@ -334,7 +334,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             List<TreeListNode> checkedNodes;
             TreeListNode tnFattura = null;
 
-            checkedNodes = tlXml.GetAllCheckedNodes();
+            // the summary page has no list
+            checkedNodes = tlXml != null ? tlXml.GetAllCheckedNodes() : new List<TreeListNode>();
             if (checkedNodes.Count == 1) {
                 tnFattura = checkedNodes[0];
             } else if (checkedNodes.Count == 0) {

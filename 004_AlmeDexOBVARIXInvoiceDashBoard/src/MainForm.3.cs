@@ -33,6 +33,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 oTreeList = treeListOrdNSO;
             else if (tabControlMain.SelectedTabPage == xtraTabAutoFatture)
                 oTreeList = treeListAutoFatture;
+            // the summary page has no list
+            if (oTreeList == null)
+                return;
 
             // Usable width leaves room for the vertical scroll bar, so proportional columns don't
             // force a horizontal one. Example: a 1000 px client area with a 17 px scroll bar gives

@@ -90,8 +90,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
 
             TreeListNode selectedNode = null;
-            // Exactly one checked row is required: none or several stop here with a message.
-            List<TreeListNode> selNodes = activeTreeList.GetAllCheckedNodes();
+            // Exactly one checked row is required: none (or no list, as on the summary page) or
+            // several stop here with a message.
+            List<TreeListNode> selNodes = activeTreeList != null ? activeTreeList.GetAllCheckedNodes() : new List<TreeListNode>();
             if (selNodes.Count != 1)
             {
                 if (selNodes.Count == 0)

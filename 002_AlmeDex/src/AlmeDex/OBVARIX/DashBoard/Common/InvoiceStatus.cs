@@ -14,11 +14,11 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
         /// <summary>Digit written at a position. The callers use several names for the same digit.</summary>
         public enum ValoreStato
         {
-            DaContabilizzare = 0,
+            DaContabilizzare = 0, NEXT = 0,
             StatoError = 1, Errore = 1, InvioEsitoFallito = 1,
             StatoWarning = 2, StatoContabilizzazione = 2, PREL = 2, Negativo = 2,
             StatoOk = 3, SetOn = 3, CONTABILIZZATA = 3, TrattatoDalSistema = 3, INVIO = 3, Positivo = 3, Abilitato = 3,
-            ConsegnatoAAruba = 4, NEXT = 4, StatoNoXml = 4,
+            ConsegnatoAAruba = 4, StatoNoXml = 4,
             ConsegnaVarHubOK = 7,
             ConsegnaVarHubKO = 8
         }
