@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.DotNetBridge4;
@@ -26,17 +25,7 @@ namespace CsTests
     public BridgeActionTests()
     {
       Directory.CreateDirectory(work);
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      string param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml")).Replace("/tmp/erphost", work).Replace("company01.db3", "company.db3");
+      string param = BridgeTests.CompanyParam(work);
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
     }

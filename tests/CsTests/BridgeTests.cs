@@ -19,7 +19,7 @@ namespace CsTests
   [Collection("Database")]
   public class BridgeTests : IDisposable
   {
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
+    internal static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string work = Path.Combine(Path.GetTempPath(), "BridgeTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 
@@ -34,8 +34,9 @@ namespace CsTests
         bridge.Execute(5, "", 0);
     }
 
-    /// <summary>The host's PARAM for a SQLite company of this test, its database files made from the ERP stand-in.</summary>
-    string Param(string company = "company.db3")
+    /// <summary>The host's PARAM (examples/ErpHost/param.xml) for a SQLite company in the folder work, its database
+    /// files (common.db3 and the company's) made from the ERP stand-in.</summary>
+    internal static string CompanyParam(string work, string company = "company.db3")
     {
       foreach (string file in new[] { "common.db3", "company.db3" })
       {
@@ -51,6 +52,8 @@ namespace CsTests
         .Replace("/tmp/erphost/common.db3", Path.Combine(work, "common.db3"))
         .Replace("/tmp/erphost/company01.db3", Path.Combine(work, company));
     }
+
+    string Param(string company = "company.db3") => CompanyParam(work, company);
 
     /// <summary>Stores a sample invoice as the host does (SaveXML, 110).</summary>
     void Save(string name, string tipo)

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Net;
 using System.Net.Security;
 using System.Security.Cryptography.X509Certificates;
-using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
@@ -26,7 +25,6 @@ namespace CsTests
   public class ConfigTests : IDisposable
   {
     const string Host = "127.0.0.1", User = "fep@pec.test", Password = "fep-pass";
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string work = Path.Combine(Path.GetTempPath(), "ConfigTests21-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     readonly string param;
@@ -43,19 +41,7 @@ namespace CsTests
     public ConfigTests()
     {
       Directory.CreateDirectory(work);
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml"))
-        .Replace("/tmp/erphost/common.db3", Path.Combine(work, "common.db3"))
-        .Replace("/tmp/erphost/company01.db3", Path.Combine(work, "company.db3"));
+      param = BridgeTests.CompanyParam(work);
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
       // every message box the screens raise is answered Yes (or OK) and its text kept

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
@@ -43,19 +42,7 @@ namespace CsTests
       Directory.CreateDirectory(work);
       // the local settings (last filter, viewer, style sheet) go to a folder of the test's own
       Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(work, "config"));
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml"))
-        .Replace("/tmp/erphost/common.db3", Path.Combine(work, "common.db3"))
-        .Replace("/tmp/erphost/company01.db3", Path.Combine(work, "company.db3"));
+      param = BridgeTests.CompanyParam(work);
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
       foreach (string name in new[] { "IT01234567890_00001", "IT01234567890_00002", "IT01234567890_00003", "IT01234567890_00004" })

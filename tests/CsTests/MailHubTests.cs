@@ -9,7 +9,6 @@ using System.Net.Sockets;
 using System.Reflection;
 using System.Security.Cryptography.X509Certificates;
 using System.Text;
-using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
@@ -106,19 +105,7 @@ namespace CsTests
     /// </summary>
     void Company()
     {
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      string param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml"))
-        .Replace("/tmp/erphost/common.db3", Path.Combine(work, "common.db3"))
-        .Replace("/tmp/erphost/company01.db3", Path.Combine(work, "company.db3"))
+      string param = BridgeTests.CompanyParam(work)
         .Replace("<CODDIT>01</CODDIT>", "<CODDIT>19</CODDIT>");
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));

@@ -50,19 +50,7 @@ namespace CsTests
     /// (SaveXML, 110): each is a sample file name, or name=content.</summary>
     void Company(params string[] invoices)
     {
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      string param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml"))
-        .Replace("/tmp/erphost/common.db3", Path.Combine(work, "common.db3"))
-        .Replace("/tmp/erphost/company01.db3", Path.Combine(work, "company.db3"));
+      string param = BridgeTests.CompanyParam(work);
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
       foreach (string invoice in invoices)

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
@@ -47,21 +46,11 @@ namespace CsTests
     /// files through the SQLite ODBC driver.</summary>
     void Open(bool odbc = false)
     {
-      foreach (string file in new[] { "common.db3", "company.db3" })
-      {
-        var conn = new DBConnection();
-        Assert.Equal(0, conn.Connect(DBConnType.SQLite, Path.Combine(work, file)));
-        var table = new DBTableObj { dbConnection = conn };
-        foreach (string statement in Regex.Replace(File.ReadAllText(Path.Combine(Root, "stubs", "ErpDatabase", "erp.sql")), "--.*", "").Split(';'))
-          if (statement.Trim().Length > 0)
-            table.ExecuteNoQuery(statement, true);
-        conn.DisConnect();
-      }
-      string db = odbc ? "Driver=SQLite3;Database=" + work + "/" : work + "/";
-      string param = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "param.xml"))
-        .Replace("<CONTYPE>SQLITE</CONTYPE>", odbc ? "<CONTYPE>ODBC</CONTYPE>" : "<CONTYPE>SQLITE</CONTYPE>")
-        .Replace("/tmp/erphost/common.db3", db + "common.db3" + (odbc ? ";" : ""))
-        .Replace("/tmp/erphost/company01.db3", db + "company.db3" + (odbc ? ";" : ""));
+      string param = BridgeTests.CompanyParam(work);
+      if (odbc)
+        foreach (string file in new[] { "common.db3", "company.db3" })
+          param = param.Replace("<CONTYPE>SQLITE</CONTYPE>", "<CONTYPE>ODBC</CONTYPE>")
+            .Replace(Path.Combine(work, file), "Driver=SQLite3;Database=" + Path.Combine(work, file) + ";");
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
     }
