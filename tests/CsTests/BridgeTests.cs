@@ -164,9 +164,7 @@ namespace CsTests
         Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Text == "Fattura Elettronica Pro");
         if (box == null) return;
         timer.Stop();
-        // the message box keeps its text in a field of its own
-        shown = string.Join(" ", box.GetType().GetFields(System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-          .Where(f => f.FieldType == typeof(string)).Select(f => f.GetValue(box)));
+        shown = WinControlTests.MessageText(box);
         box.Close();
       };
       timer.Start();

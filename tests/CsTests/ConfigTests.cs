@@ -3,9 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
-using System.Net;
-using System.Net.Security;
-using System.Security.Cryptography.X509Certificates;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
 using AlmeDex.OBVARIX.Database;
@@ -33,9 +30,7 @@ namespace CsTests
 
     static ConfigTests()
     {
-      // the test server's own certificate is trusted here (MailKit asks ServicePointManager)
-      string hash = new X509Certificate2("/tmp/almedex-mail/cert.pem").GetCertHashString();
-      ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, errors) => errors == SslPolicyErrors.None || cert.GetCertHashString() == hash;
+      MailTests.TrustTestServers();
     }
 
     public ConfigTests()
@@ -49,7 +44,7 @@ namespace CsTests
       {
         foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm" && f.Visible).ToList())
         {
-          shown.Add((string)box.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(box));
+          shown.Add(WinControlTests.MessageText(box));
           box.DialogResult = DialogResult.Yes;
         }
       };

@@ -4,10 +4,8 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
-using System.Net.Security;
 using System.Net.Sockets;
 using System.Reflection;
-using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using System.Threading;
 using System.Windows.Forms;
@@ -52,9 +50,7 @@ namespace CsTests
 
     static MailHubTests()
     {
-      // the test servers' own certificate is trusted here (MailKit asks ServicePointManager)
-      string hash = new X509Certificate2("/tmp/almedex-mail/cert.pem").GetCertHashString();
-      ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, errors) => errors == SslPolicyErrors.None || cert.GetCertHashString() == hash;
+      MailTests.TrustTestServers();
     }
 
     public MailHubTests()

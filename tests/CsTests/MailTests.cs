@@ -30,7 +30,12 @@ namespace CsTests
 
     static MailTests()
     {
-      // the test servers' own certificate is trusted here (MailKit asks ServicePointManager)
+      TrustTestServers();
+    }
+
+    /// <summary>Trusts the local mail servers' own certificate (MailKit asks ServicePointManager).</summary>
+    internal static void TrustTestServers()
+    {
       string hash = new X509Certificate2("/tmp/almedex-mail/cert.pem").GetCertHashString();
       ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, errors) => errors == SslPolicyErrors.None || cert.GetCertHashString() == hash;
     }

@@ -96,9 +96,7 @@ namespace CsTests
         {
           if (open.GetType().Name == "MessageBoxForm")
           {
-            // the message box keeps its text in a field of its own
-            shown.Add(string.Join(" ", open.GetType().GetFields(BindingFlags.NonPublic | BindingFlags.Instance)
-              .Where(f => f.FieldType == typeof(string)).Select(f => f.GetValue(open))));
+            shown.Add(WinControlTests.MessageText(open));
             Button yes = open.Controls.OfType<Button>().FirstOrDefault(b => b.DialogResult == DialogResult.Yes || b.Text == "Yes")
                       ?? open.Controls.OfType<Button>().First();
             yes.PerformClick();

@@ -81,9 +81,7 @@ namespace CsTests
         }
         Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Text == "Fattura Elettronica Pro");
         if (box == null) return;
-        // the message box keeps its text in a field of its own
-        shown?.Invoke(string.Join(" ", box.GetType().GetFields(BindingFlags.NonPublic | BindingFlags.Instance)
-          .Where(f => f.FieldType == typeof(string)).Select(f => f.GetValue(box))));
+        shown?.Invoke(WinControlTests.MessageText(box));
         box.Close();
       };
       timer.Start();

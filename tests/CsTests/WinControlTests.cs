@@ -17,6 +17,12 @@ namespace CsTests
       return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
     }
 
+    /// <summary>The text of a message box: Mono's keeps it in a field of its own, not in a control.</summary>
+    internal static string MessageText(Form box)
+    {
+      return (string)box.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box);
+    }
+
     static void Raise(Control control, string onEvent, EventArgs e)
     {
       typeof(Control).GetMethod(onEvent, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { e });
