@@ -302,51 +302,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         }
 
         /// <summary>
-        /// Stores what the download of the invoice mailbox left in the work folders (the invoices wait in FepApp, the
-        /// notifications in FepNotif), as imapServerNSO_OnDownloadComplete does for the NSO mailbox, then shows the
-        /// download report; a pass run with ShowImapDownlReport off (the first of two, MainForm.12) shows none and
-        /// turns it back on.
+        /// The end of the invoice mailbox's download: stores the invoices and notifications it left in the work
+        /// folders and shows the report, as the NSO mailbox's does (StoreMailDownload).
         /// </summary>
         void imapServer_OnDownloadComplete(object sender, SolraLix.IMAPServer.OnDownloadCompleteEventArgs e)
         {
-            if (GetFR_NotifFromPath(Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathApp + "\\" + dmodule.ConfigData.CodDitta) == 0)
-            {
-                InsertDataFromDir(Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathFR + "\\" + dmodule.ConfigData.CodDitta, Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathNotif + "\\" + dmodule.ConfigData.CodDitta, "", "");
-            }
-            if (!ShowImapDownlReport)
-            {
-                ShowImapDownlReport = true;
-                return;
-            }
-            SolraLix.IMAPDownlResult results = imapServer.ImapDownlResults;
-            string msgReport = "<p style = \"text-align: center;\"><strong>Report download email</strong></p>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Data e ora esecuzione                   : " + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email gestite                    : " + e.TotalDownloaded.ToString() + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email scaricate correttamente    : " + results.MailDownlOk.ToString() + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email non scaricate              : " + results.MailDownlFailed.ToString() + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale fatture acquisite                : " + results.InvoiceOK.ToString() + " su " + results.InvoiceTot.ToString() + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale notifiche acquisite              : " + results.NotifOK.ToString() + " su " + results.NotifTot.ToString() + ".<br/></span>" +
-                "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml non elaborati           : " + results.XmlWithError.ToString() + ".<br/></span></p>";
-            foreach (string errDwn in results.ErrorMailDownl)
-            {
-                msgReport += "<p style=\"text-align: left;\"><span style=\"color: #000000;\">" + errDwn + "<br/></span></p>";
-            }
-            msgReport += "<table style=\"height: 49px;\" border=\"0\" width=\"100%\" cellspacing=\"3\" cellpadding=\"3\">";
-            msgReport += "<tr><td><strong>Id email</strong></td><td><strong>Oggetto email</strong></td><td><strong>Data</strong></td><td><strong>File Xml</strong></td><td><strong>Esito</strong></td></tr>";
-            foreach (SolraLix.CXmlError err in results.XmlReadError)
-            {
-                msgReport += "<tr style=\"background-color: " + (err.Readed ? "white" : "OrangeRed") + "\"><td>" + err.Uid.ToString() + "</td><td>" + err.Subject + "</td><td>" + err.Data + "</td><td>" + Path.GetFileName(err.FileXmlName) + "</td><td>" + (err.Readed ? "Elaborato con successo" : err.Error) + "</td></tr>";
-            }
-            msgReport += "</table>";
-
-            ViewValidateResultForm rep = new ViewValidateResultForm(msgReport, dmodule, this);
-            rep.Text = "Fattura Elettronica Pro - Report ricezione email";
-            rep.ShowDialog(this);
-            if (ParentHandle > 0)
-            {
-                SetForegroundWindow(Convert.ToInt32(ParentHandle));
-            }
-            rep.Dispose();
+            StoreMailDownload(imapServer, e, "Fattura Elettronica Pro - Report ricezione email");
         }
     }
 }

@@ -198,6 +198,17 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         }
 
         private void imapServerNSO_OnDownloadComplete(object sender, SolraLix.IMAPServer.OnDownloadCompleteEventArgs e) {
+            StoreMailDownload(imapServerNSO, e, "Fattura Elettronica Pro - Report ricezione email - ordini NSO");
+            //Applicazione filtro griglia
+            btApplyFilter_ItemClick(btApplyFilter, new ItemClickEventArgs(btApplyFilter, btApplyFilter.Links[0]));
+        }
+
+        /// <summary>
+        /// The end of a mailbox's download (the NSO one, or the invoice one for imapServer_OnDownloadComplete): stores
+        /// what it left in the work folders, then shows the download report with that mailbox's message counters,
+        /// unless the pass runs with ShowImapDownlReport off (the first of two, MainForm.12), which turns it back on.
+        /// </summary>
+        private void StoreMailDownload(SolraLix.IMAPServer mailbox, SolraLix.IMAPServer.OnDownloadCompleteEventArgs e, string caption) {
             string msgReport;
             //Importazione Fatture ricevute
             if (this.GetFR_NotifFromPath(Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathApp + "\\" + dmodule.ConfigData.CodDitta ) == 0) {
@@ -206,21 +217,21 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             //Visuallizzazione report di acquisizione
             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Download completato : visualizzazione report");
             if (this.ShowImapDownlReport) {
-                // The counters of the messages are those of the NSO mailbox, which read them; the counters of the
+                // The counters of the messages are those of the mailbox, which read them; the counters of the
                 // files are kept in imapServer's results, where the import counts for either mailbox.
                 msgReport = "<p style = \"text-align: center;\"><strong>Report download email</strong></p>" + "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Data e ora esecuzione                   : " +
                           DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email gestite                    : " + e.TotalDownloaded.ToString() + ".<br/></span>" +
-                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email scaricate correttamente    : " + imapServerNSO.ImapDownlResults.MailDownlOk.ToString() + ".<br/></span>" +
-                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email non scaricate              : " + imapServerNSO.ImapDownlResults.MailDownlFailed.ToString() + ".<br/></span>" +
+                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email scaricate correttamente    : " + mailbox.ImapDownlResults.MailDownlOk.ToString() + ".<br/></span>" +
+                          "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale email non scaricate              : " + mailbox.ImapDownlResults.MailDownlFailed.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml elaborati               : " + imapServer.ImapDownlResults.XmlTotalReaded.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml elaborati correttamente : " + imapServer.ImapDownlResults.XmlElaborated.ToString() + ".<br/></span>" +
                           "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Totale file xml non elaborati           : " + imapServer.ImapDownlResults.XmlWithError.ToString() + ".<br/></span></p>";
 
 
-                if (this.imapServerNSO.ImapDownlResults.ErrorMailDownl.Count > 0) {
+                if (mailbox.ImapDownlResults.ErrorMailDownl.Count > 0) {
                     msgReport += "<p style=\"text-align: left;\"><span style=\"color: #000000;\">Errori riscontrati in fase di download delle email : <br/></span>";
-                    foreach (string errDwn in imapServerNSO.ImapDownlResults.ErrorMailDownl) {
+                    foreach (string errDwn in mailbox.ImapDownlResults.ErrorMailDownl) {
                         msgReport += "<p style=\"text-align: left;\"><span style=\"color: #000000;\">" + errDwn + "<br/></span>";
                     }
                     msgReport += "</p>";
@@ -248,7 +259,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 msgReport += "</table></p>";
 
                 ViewValidateResultForm rep = new ViewValidateResultForm(msgReport, dmodule, this);
-                rep.Text = "Fattura Elettronica Pro - Report ricezione email - ordini NSO";
+                rep.Text = caption;
                 rep.ShowDialog(this);
 
                 if (this.ParentHandle > 0)
@@ -258,10 +269,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             } else {
                 this.ShowImapDownlReport = true;
             }
-            //Applicazione filtro griglia
-            btApplyFilter_ItemClick(btApplyFilter, new ItemClickEventArgs(btApplyFilter, btApplyFilter.Links[0]));
-
-
         }
 
         private void mYear_ItemClick(object sender, ItemClickEventArgs e) {
