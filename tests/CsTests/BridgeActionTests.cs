@@ -7,6 +7,7 @@ using AlmeDex.OBVARIX.Database;
 using AlmeDex.OBVARIX.DotNetBridge4;
 using AlmeDex.OBVARIX.Invoice.DashBoard;
 using AlmeDex.OBVARIX.Invoice.DashBoard.Utilities;
+using DevExpress.XtraEditors;
 using DevExpress.XtraTreeList;
 using Xunit;
 
@@ -132,11 +133,25 @@ namespace CsTests
       Assert.Equal(-2, bridge.Execute(150, "<PARAM><FILE>" + file + "</FILE></PARAM>", 0));
     }
 
-    /// <summary>Stores the sample NSO order as the manual import window does, and gives its IDTESTATA.</summary>
+    /// <summary>Stores the sample NSO order as the user does in the manual import window (62): the type, the file,
+    /// ">" to read it, a reception date, "Salva" (keeping the file); gives its IDTESTATA.</summary>
     object StoreOrder()
     {
-      Assert.Equal(0, MainDll.SetNSOorderToDB("<PARAM><FILE>" + Sample("IT01234567890_ORD1_A1") + "</FILE><STATUS>00000000</STATUS><INUM>ORD-1</INUM><IDATE>20240318</IDATE><DTRIC>20240319</DTRIC></PARAM>"));
-      return Row(MainDllUtl.dataModule.dbTableTestaNso, "NUMORD = 'ORD-1'").GetFieldValue("IDTESTATA");
+      Assert.Equal(0, bridge.Execute(62, "", 0));
+      var form = ToolWindowTests.Window<ManualImportXmlForm>();
+      var file = WinControlTests.Field<ButtonEdit>(form, "btXMLName");
+      using (var user = new ToolWindowTests.User())
+      {
+        WinControlTests.Field<ComboBoxEdit>(form, "cbXmlType").SelectedIndex = 3;      // Ordine NSO
+        file.Text = Sample("IT01234567890_ORD1_A1");
+        file.PerformClick(file.Properties.Buttons[1]);
+        WinControlTests.Field<DateEdit>(form, "edReceivedDate").EditValue = new DateTime(2024, 3, 19);
+        WinControlTests.Field<SimpleButton>(form, "btOK").PerformClick();
+        Assert.Contains(user.Said, t => t.Contains("Documento correttamente inserito"));
+      }
+      DBTableObj row = Row(MainDllUtl.dataModule.dbTableTestaNso, "NUMORD = 'ORD-1'");
+      Assert.Equal("20240318 20240319", row.GetFieldValue("DATAORD") + " " + row.GetFieldValue("DTRICORD"));
+      return row.GetFieldValue("IDTESTATA");
     }
 
     static string[] OrderFields(object idTestata)

@@ -69,7 +69,7 @@ namespace CsTests
       Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Sample("IT09876543210_00011") + "</FILE><TIPO>A</TIPO><NUM>2024000007</NUM><DTRIC>20240320</DTRIC></PARAM>", 0));
     }
 
-    static T Window<T>() where T : Form
+    internal static T Window<T>() where T : Form
     {
       Application.DoEvents();
       return Application.OpenForms.OfType<T>().Last();
@@ -102,7 +102,7 @@ namespace CsTests
     /// Answers the library's message boxes while it is alive: notes each text and presses Yes where yes(text)
     /// holds, else No or OK; closes the report window (ViewValidateResultForm) and confirms the invoice list.
     /// </summary>
-    sealed class User : IDisposable
+    internal sealed class User : IDisposable
     {
       public readonly List<string> Said = new List<string>();
       readonly Timer timer = new Timer { Interval = 150 };

@@ -107,12 +107,14 @@ namespace DevExpress.XtraEditors
             }
         }
 
-        /// <summary>Takes a value the user typed or picked in the working control.</summary>
+        /// <summary>Takes a value the user typed or picked in the working control, and shows the edit value when a
+        /// handler of the change has put another one in its place.</summary>
         protected void TakeUserValue(object value)
         {
             if (showing > 0) return;
             showing++;
             try { EditValue = value; } finally { showing--; }
+            if (!Equals(editValue, value)) ShowEditValue();
         }
 
         /// <summary>Shows EditValue in the working control without taking it back as the user's input.</summary>
