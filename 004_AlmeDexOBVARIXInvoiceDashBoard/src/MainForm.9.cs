@@ -152,7 +152,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         }
 
                         // A transaction is opened only in HUB mode; in mail mode xTr stays null. A
-                        // new one is started only when none exists yet or the previous one was
+                        // new one is started only when none exists yet (UpdateSendMailStatus ends
+                        // the one it is given, which is then dropped) or the previous one was
                         // ended by a rollback.
                         if (xTr == null || (xTr.Connection == null && !dmodule.dbTableTestaXml.dbConnection.IsActiveTransaction))
                         {
@@ -407,6 +408,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 MailReport.mailList[MailReport.mailList.Count - 1].SetValue(5, fileErr);
                                 MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, false);
                                 UpdateSendMailStatus(idTestata, false, fileErr, "", xTr);
+                                xTr = null;
                                 continue;
                             }
                             // In mail mode the file is written to the temp folder and sent from
@@ -447,6 +449,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                         MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, true);
                                         ++MailReport.SendedMail;
                                         UpdateSendMailStatus(idTestata, true, null, "", xTr);
+                                        xTr = null;
                                     }
                                     else
                                     {
@@ -465,6 +468,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                     MailReport.mailList[MailReport.mailList.Count - 1].SetValue(5, "Errore scrittura file : " + ex.Message);
                                     MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, false);
                                     UpdateSendMailStatus(idTestata, false, ex.Message, "", xTr);
+                                    xTr = null;
                                     continue;
                                 }
                             }

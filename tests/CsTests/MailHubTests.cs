@@ -306,13 +306,22 @@ namespace CsTests
       Setting(DataModule.CFGVARHUBSRVIP, "127.0.0.1", 0);
       Setting(DataModule.CFGVARHUBSRVPORT, null, port);
 
+      // two invoices in one go: each takes a transaction of its own
+      const string second = "IT01234567890_00002";
+      File.Copy(Data(second), Path.Combine(work, second + ".xml"));
+      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Path.Combine(work, second + ".xml") + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+
       MainForm form = Dashboard();
       Check(form, "FT-1");
+      Check(form, "FT-2");
       Click(form, "btSendEmail");
-      Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report consegna fatture ad HUB") && s.Contains("Fatture consegnate : 1"));
-      Assert.Equal(File.ReadAllBytes(Data(Invoice)), File.ReadAllBytes(Path.Combine(fe, Invoice + ".xml")));
-      Assert.Equal('4', InvoiceStatus.GetStatus(Status(Invoice), InvoiceStatus.StatoFatturaIndex.SENDER));
-      Assert.Equal("5A Consegnata a Var Hub, in attesa spedizione", History(Invoice).Last());
+      Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report consegna fatture ad HUB") && s.Contains("Fatture consegnate : 2"));
+      foreach (string sent in new[] { Invoice, second })
+      {
+        Assert.Equal(File.ReadAllBytes(Data(sent)), File.ReadAllBytes(Path.Combine(fe, sent + ".xml")));
+        Assert.Equal('4', InvoiceStatus.GetStatus(Status(sent), InvoiceStatus.StatoFatturaIndex.SENDER));
+        Assert.Equal("5A Consegnata a Var Hub, in attesa spedizione", History(sent).Last());
+      }
 
       Copy(Data(Received), waiting);
       Copy(Data(Invoice + "_RC_001"), waiting);
