@@ -18,7 +18,6 @@ namespace CsTests
   [Collection("Database")]
   public class BridgeActionTests : IDisposable
   {
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string work = Path.Combine(Path.GetTempPath(), "BridgeActionTests17-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 
@@ -41,7 +40,7 @@ namespace CsTests
     string Sample(string name)
     {
       string file = Path.Combine(work, name + ".xml");
-      File.Copy(Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml"), file, true);
+      File.Copy(BridgeTests.Data(name), file, true);
       return file;
     }
 

@@ -20,6 +20,9 @@ namespace CsTests
   public class BridgeTests : IDisposable
   {
     internal static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
+
+    /// <summary>A sample document of examples/ErpHost/data.</summary>
+    internal static string Data(string name) => Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml");
     readonly string work = Path.Combine(Path.GetTempPath(), "BridgeTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 
@@ -59,7 +62,7 @@ namespace CsTests
     void Save(string name, string tipo)
     {
       string file = Path.Combine(work, name + ".xml");
-      File.Copy(Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml"), file);
+      File.Copy(Data(name), file);
       Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>" + tipo + "</TIPO></PARAM>", 0));
     }
 

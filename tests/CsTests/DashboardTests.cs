@@ -21,7 +21,6 @@ namespace CsTests
   [Collection("Database")]
   public class DashboardTests : IDisposable
   {
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string work = Path.Combine(Path.GetTempPath(), "DashboardTests18-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     /// <summary>The texts of the modal windows answered so far, in order.</summary>
@@ -85,7 +84,7 @@ namespace CsTests
     void Save(string name, string tipo)
     {
       string file = Path.Combine(work, name + ".xml");
-      string xml = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml"));
+      string xml = File.ReadAllText(BridgeTests.Data(name));
       if (name.EndsWith("_00001"))
         xml = xml.Replace("</FatturaElettronicaBody>", "<Allegati><NomeAttachment>nota.txt</NomeAttachment><FormatoAttachment>TXT</FormatoAttachment>" +
           "<DescrizioneAttachment>Nota di consegna</DescrizioneAttachment><Attachment>Y29uc2VnbmEgYWwgbWFnYXp6aW5v</Attachment></Allegati></FatturaElettronicaBody>");

@@ -39,7 +39,6 @@ namespace CsTests
   public class MailHubTests : IDisposable
   {
     const string Host = "127.0.0.1", Mailbox = "fep@pec.test", Password = "fep-pass", Invoice = "IT01234567890_00001", Received = "IT09876543210_00011";
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string run = Guid.NewGuid().ToString("N").Substring(0, 8);
     readonly string work;
     readonly DotNetBridge4 bridge = new DotNetBridge4();
@@ -105,14 +104,19 @@ namespace CsTests
         .Replace("<CODDIT>01</CODDIT>", "<CODDIT>19</CODDIT>");
       Assert.Equal(0, bridge.Execute(3, param, 0));
       Assert.Equal(0, bridge.Execute(0, param, 0));
-      File.Copy(Data(Invoice), Path.Combine(work, Invoice + ".xml"));
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Path.Combine(work, Invoice + ".xml") + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+      Store(Invoice);
       // unsigned B2B invoices may be sent, and each notification stored is applied to its invoice
       Setting(DataModule.CFGSENDB2BNOSIGN, null, 1);
       Setting(DataModule.CFGENABLEPROCESSESNOTIF, null, 1);
     }
 
-    static string Data(string name) => Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml");
+    /// <summary>Stores a sample issued invoice as the host does (SaveXML).</summary>
+    void Store(string name)
+    {
+      string file = Path.Combine(work, name + ".xml");
+      File.Copy(BridgeTests.Data(name), file);
+      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+    }
 
     /// <summary>A row of the company configuration (CFGFATEL), then the configuration read again as Initialize reads it.</summary>
     static void Setting(int code, string sdata, double ndata)
@@ -250,7 +254,7 @@ namespace CsTests
       var content = new MemoryStream();
       file.Content.DecodeTo(content);
       // a text part, sent with the mail's line ends
-      Assert.Equal(File.ReadAllText(Data(Invoice)), Encoding.UTF8.GetString(content.ToArray()).Replace("\r\n", "\n"));
+      Assert.Equal(File.ReadAllText(BridgeTests.Data(Invoice)), Encoding.UTF8.GetString(content.ToArray()).Replace("\r\n", "\n"));
       // the message sent is kept with its id, which the certified-mail receipts refer to
       DBTableObj sent = Row(MainDllUtl.dataModule.dbTableFepEml, "IDTESTATA > 0");
       Assert.Equal(mail.MessageId, sent.GetFieldValue("IDMSG").ToString().Trim());
@@ -268,8 +272,8 @@ namespace CsTests
       mail.From.Add(MailboxAddress.Parse(sdi));
       mail.To.Add(MailboxAddress.Parse(Mailbox));
       var body = new BodyBuilder { TextBody = "Fattura e ricevuta" };
-      body.Attachments.Add(Data(Received));
-      body.Attachments.Add(Data(Invoice + "_RC_001"));
+      body.Attachments.Add(BridgeTests.Data(Received));
+      body.Attachments.Add(BridgeTests.Data(Invoice + "_RC_001"));
       mail.Body = body.ToMessageBody();
       using (var smtp = new SmtpClient())
       {
@@ -297,7 +301,7 @@ namespace CsTests
       free.Start();
       int port = ((IPEndPoint)free.LocalEndpoint).Port;
       free.Stop();
-      hub = Process.Start(new ProcessStartInfo("mono", string.Join(" ", Path.Combine(Root, "build", "VarHub.exe"), port, waiting, download)) { UseShellExecute = false, RedirectStandardOutput = true });
+      hub = Process.Start(new ProcessStartInfo("mono", string.Join(" ", Path.Combine(BridgeTests.Root, "build", "VarHub.exe"), port, waiting, download)) { UseShellExecute = false, RedirectStandardOutput = true });
       Assert.StartsWith("Var Hub on 127.0.0.1:" + port, hub.StandardOutput.ReadLine());
       Setting(DataModule.CFGENABLEVARHUB, null, 1);
       Setting(DataModule.CFGVARHUBFEFOLDER, fe, 0);
@@ -308,8 +312,7 @@ namespace CsTests
 
       // two invoices in one go: each takes a transaction of its own
       const string second = "IT01234567890_00002";
-      File.Copy(Data(second), Path.Combine(work, second + ".xml"));
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Path.Combine(work, second + ".xml") + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+      Store(second);
 
       MainForm form = Dashboard();
       Check(form, "FT-1");
@@ -318,13 +321,13 @@ namespace CsTests
       Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report consegna fatture ad HUB") && s.Contains("Fatture consegnate : 2"));
       foreach (string sent in new[] { Invoice, second })
       {
-        Assert.Equal(File.ReadAllBytes(Data(sent)), File.ReadAllBytes(Path.Combine(fe, sent + ".xml")));
+        Assert.Equal(File.ReadAllBytes(BridgeTests.Data(sent)), File.ReadAllBytes(Path.Combine(fe, sent + ".xml")));
         Assert.Equal('4', InvoiceStatus.GetStatus(Status(sent), InvoiceStatus.StatoFatturaIndex.SENDER));
         Assert.Equal("5A Consegnata a Var Hub, in attesa spedizione", History(sent).Last());
       }
 
-      Copy(Data(Received), waiting);
-      Copy(Data(Invoice + "_RC_001"), waiting);
+      Copy(BridgeTests.Data(Received), waiting);
+      Copy(BridgeTests.Data(Invoice + "_RC_001"), waiting);
       Click(Dashboard(54), "btRiceviEmail");
 
       Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report acquisizione fatture/ordini NSO/notifiche da HUB"));

@@ -25,7 +25,6 @@ namespace CsTests
   public class SignEventTests : IDisposable
   {
     const string CardKey = @"Software\Cyberia\ZapCard\Plugins\StandInCard";
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     readonly string work = Path.Combine(Path.GetTempPath(), "SignEventTests20-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     readonly List<string> events = new List<string>();
@@ -57,7 +56,7 @@ namespace CsTests
       {
         string[] parts = invoice.Split(new[] { '|' }, 2);
         string file = Path.Combine(work, parts[0] + ".xml");
-        File.Copy(Path.Combine(Root, "examples", "ErpHost", "data", parts[0] + ".xml"), file);
+        File.Copy(BridgeTests.Data(parts[0]), file);
         Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE>" + (parts.Length > 1 ? parts[1] : "<TIPO>V</TIPO>") + "</PARAM>", 0));
       }
     }
@@ -128,7 +127,7 @@ namespace CsTests
     [Fact]
     public void CheckingAValidAndABrokenInvoiceReportsOneError()
     {
-      string broken = File.ReadAllText(Path.Combine(Root, "examples", "ErpHost", "data", "IT01234567890_00001.xml"))
+      string broken = File.ReadAllText(BridgeTests.Data("IT01234567890_00001"))
         .Replace("<Divisa>EUR</Divisa>", "").Replace(">00001<", ">00005<").Replace("FT-1", "FT-5");
       Company("IT01234567890_00001");
       File.WriteAllText(Path.Combine(work, "IT01234567890_00005.xml"), broken);

@@ -19,7 +19,6 @@ namespace CsTests
   [Collection("Database")]
   public class ToolWindowTests : IDisposable
   {
-    static readonly string Root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..");
     // the list of the documents sent to storage is written there by the program (ConsSostReport\ID.pdf)
     static readonly string ReportDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlmeDexOBVARIX", "DPDashBoard", "ConsSostReport");
     readonly string work = Path.Combine(Path.GetTempPath(), "ToolWindowTests-i22-" + Guid.NewGuid().ToString("N"));
@@ -59,7 +58,7 @@ namespace CsTests
     string Sample(string name)
     {
       string file = Path.Combine(work, name + ".xml");
-      File.Copy(Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml"), file, true);
+      File.Copy(BridgeTests.Data(name), file, true);
       return file;
     }
 
