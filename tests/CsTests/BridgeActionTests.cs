@@ -37,12 +37,7 @@ namespace CsTests
     }
 
     /// <summary>A sample document copied into the test's folder.</summary>
-    string Sample(string name)
-    {
-      string file = Path.Combine(work, name + ".xml");
-      File.Copy(BridgeTests.Data(name), file, true);
-      return file;
-    }
+    string Sample(string name) => BridgeTests.Sample(work, name);
 
     static DBTableObj Row(DBTableObj table, string where) => table.Select(where).Single();
 
@@ -101,7 +96,7 @@ namespace CsTests
     [Fact]
     public void SaveProtLinksAReceivedInvoiceToItsEntryAndCancelProtUndoesIt()
     {
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Sample("IT09876543210_00011") + "</FILE><TIPO>A</TIPO></PARAM>", 0));
+      BridgeTests.Store(bridge, Sample("IT09876543210_00011"), "<TIPO>A</TIPO>");
       Assert.Equal(0, bridge.Execute(130, "<PARAM><FILE>IT09876543210_00011.xml</FILE><NUM>2024000050</NUM><PNUM>17</PNUM><PDAT>20240312</PDAT><REG>A1</REG></PARAM>", 0));
       DBTableObj row = Row(MainDllUtl.dataModule.dbTableTestaXml, "NOMEXML = 'IT09876543210_00011'");
       Assert.Equal(new object[] { "2024000050", "17", "20240312", "A1", "00330000" },

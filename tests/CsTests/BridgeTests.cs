@@ -23,6 +23,18 @@ namespace CsTests
 
     /// <summary>A sample document of examples/ErpHost/data.</summary>
     internal static string Data(string name) => Path.Combine(Root, "examples", "ErpHost", "data", name + ".xml");
+
+    /// <summary>A sample document of examples/ErpHost/data copied into a test's work folder.</summary>
+    internal static string Sample(string work, string name)
+    {
+      string file = Path.Combine(work, name + ".xml");
+      File.Copy(Data(name), file, true);
+      return file;
+    }
+
+    /// <summary>Stores a document as the host does (SaveXML, 110), with the PARAM's other elements.</summary>
+    internal static void Store(DotNetBridge4 bridge, string file, string tags) =>
+      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE>" + tags + "</PARAM>", 0));
     readonly string work = Path.Combine(Path.GetTempPath(), "BridgeTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 
@@ -59,12 +71,7 @@ namespace CsTests
     string Param(string company = "company.db3") => CompanyParam(work, company);
 
     /// <summary>Stores a sample invoice as the host does (SaveXML, 110).</summary>
-    void Save(string name, string tipo)
-    {
-      string file = Path.Combine(work, name + ".xml");
-      File.Copy(Data(name), file);
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>" + tipo + "</TIPO></PARAM>", 0));
-    }
+    void Save(string name, string tipo) => Store(bridge, Sample(work, name), "<TIPO>" + tipo + "</TIPO>");
 
     static MainForm Dashboard(int menuId) => Application.OpenForms.OfType<MainForm>().Last(f => f.MenuId == menuId);
 

@@ -89,7 +89,7 @@ namespace CsTests
         xml = xml.Replace("</FatturaElettronicaBody>", "<Allegati><NomeAttachment>nota.txt</NomeAttachment><FormatoAttachment>TXT</FormatoAttachment>" +
           "<DescrizioneAttachment>Nota di consegna</DescrizioneAttachment><Attachment>Y29uc2VnbmEgYWwgbWFnYXp6aW5v</Attachment></Allegati></FatturaElettronicaBody>");
       File.WriteAllText(file, xml);
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>" + tipo + "</TIPO></PARAM>", 0));
+      BridgeTests.Store(bridge, file, "<TIPO>" + tipo + "</TIPO>");
     }
 
     static DataModule Data => MainDllUtl.dataModule;

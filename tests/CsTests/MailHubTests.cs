@@ -111,12 +111,7 @@ namespace CsTests
     }
 
     /// <summary>Stores a sample issued invoice as the host does (SaveXML).</summary>
-    void Store(string name)
-    {
-      string file = Path.Combine(work, name + ".xml");
-      File.Copy(BridgeTests.Data(name), file);
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>V</TIPO></PARAM>", 0));
-    }
+    void Store(string name) => BridgeTests.Store(bridge, BridgeTests.Sample(work, name), "<TIPO>V</TIPO>");
 
     /// <summary>A row of the company configuration (CFGFATEL), then the configuration read again as Initialize reads it.</summary>
     static void Setting(int code, string sdata, double ndata)

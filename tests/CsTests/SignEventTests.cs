@@ -55,9 +55,7 @@ namespace CsTests
       foreach (string invoice in invoices)
       {
         string[] parts = invoice.Split(new[] { '|' }, 2);
-        string file = Path.Combine(work, parts[0] + ".xml");
-        File.Copy(BridgeTests.Data(parts[0]), file);
-        Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE>" + (parts.Length > 1 ? parts[1] : "<TIPO>V</TIPO>") + "</PARAM>", 0));
+        BridgeTests.Store(bridge, BridgeTests.Sample(work, parts[0]), parts.Length > 1 ? parts[1] : "<TIPO>V</TIPO>");
       }
     }
 
@@ -131,7 +129,7 @@ namespace CsTests
         .Replace("<Divisa>EUR</Divisa>", "").Replace(">00001<", ">00005<").Replace("FT-1", "FT-5");
       Company("IT01234567890_00001");
       File.WriteAllText(Path.Combine(work, "IT01234567890_00005.xml"), broken);
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Path.Combine(work, "IT01234567890_00005.xml") + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+      BridgeTests.Store(bridge, Path.Combine(work, "IT01234567890_00005.xml"), "<TIPO>V</TIPO>");
       MainForm form = Open(50, 0);
       Check(form, "treeListFirmaFatt", "FT-1");
       Check(form, "treeListFirmaFatt", "FT-5");

@@ -55,17 +55,12 @@ namespace CsTests
     }
 
     /// <summary>A sample invoice of examples/ErpHost/data, copied into the work folder.</summary>
-    string Sample(string name)
-    {
-      string file = Path.Combine(work, name + ".xml");
-      File.Copy(BridgeTests.Data(name), file, true);
-      return file;
-    }
+    string Sample(string name) => BridgeTests.Sample(work, name);
 
     /// <summary>Stores the received sample invoice as the host does (SaveXML, 110), posted to entry 2024000007.</summary>
     void SaveReceived()
     {
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Sample("IT09876543210_00011") + "</FILE><TIPO>A</TIPO><NUM>2024000007</NUM><DTRIC>20240320</DTRIC></PARAM>", 0));
+      BridgeTests.Store(bridge, Sample("IT09876543210_00011"), "<TIPO>A</TIPO><NUM>2024000007</NUM><DTRIC>20240320</DTRIC>");
     }
 
     internal static T Window<T>() where T : Form
@@ -187,7 +182,7 @@ namespace CsTests
     public void CheckInvoicesListMarksTheInvoicesOfTheCsvThatAreAndAreNotStored()
     {
       Open();
-      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + Sample("IT01234567890_00001") + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+      BridgeTests.Store(bridge, Sample("IT01234567890_00001"), "<TIPO>V</TIPO>");
       Check("Tipo documento;Numero fattura / Documento;Data emissione;Identificativo cliente;Identificativo fornitore;Sdi/file;Data consegna;Data ricezione\n" +
             "TD01 - fattura;'FT-1';15/03/2024;'09876543210';;4100001;15/03/2024;\n" +
             "TD01 - fattura;'FT-9';20/03/2024;'09876543210';;4100009;21/03/2024;\n", "Marzo");
