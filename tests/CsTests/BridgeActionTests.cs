@@ -65,6 +65,12 @@ namespace CsTests
         new[] { "NUMFAT", "DATAFAT", "TIPOREG", "REGIVA", "NUMMOVCO", "STATO" }.Select(f => row.GetFieldValue(f).ToString().Trim()));
       Assert.Equal(new[] { "00 00000000" }, History(row.GetFieldValue("IDTESTATA")));
       Assert.Equal(0, bridge.Execute(120, "<PARAM><NUM>2024000001</NUM><TYPE>QX</TYPE></PARAM>", 0));
+
+      // a declaration in single quotes with a further attribute after the encoding
+      file = Sample("IT01234567890_00002");
+      File.WriteAllText(file, File.ReadAllText(file).Replace("<?xml version=\"1.0\" encoding=\"UTF-8\"?>", "<?xml version='1.0' encoding='utf-8' standalone='yes'?>"));
+      Assert.Equal(0, bridge.Execute(110, "<PARAM><FILE>" + file + "</FILE><TIPO>V</TIPO></PARAM>", 0));
+      Assert.Equal("FT-2", Row(MainDllUtl.dataModule.dbTableTestaXml, "NOMEXML = 'IT01234567890_00002'").GetFieldValue("NUMFAT").ToString().Trim());
     }
 
     [Fact]

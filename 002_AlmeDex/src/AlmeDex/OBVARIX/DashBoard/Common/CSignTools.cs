@@ -55,8 +55,8 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                     else
                     {
                         // This branch handles values without a second double quote, such as
-                        // ='utf-8'. It drops two leading characters and one trailing character.
-                        encoding = encoding.Substring(2, encoding.Length - 3).ToUpper();
+                        // ='utf-8'. It drops two leading characters and keeps the text up to the closing quote.
+                        encoding = encoding.Substring(2).Split('\'')[0].ToUpper();
                     }
                 }
                 return encoding;
@@ -94,7 +94,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                     }
                     else
                     {
-                        encoding = encoding.Substring(2, encoding.Length - 3).ToUpper();
+                        encoding = encoding.Substring(2).Split('\'')[0].ToUpper();
                     }
                 }
                 // The name is already upper-cased, so "utf-8" also takes the raw-bytes path.
@@ -154,7 +154,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                         }
                         else
                         {
-                            encoding = encoding.Substring(2, encoding.Length - 3).ToUpper();
+                            encoding = encoding.Substring(2).Split('\'')[0].ToUpper();
                         }
                     }
 
