@@ -103,9 +103,9 @@ namespace AlmeDex.OBVARIX.DashBoard.Common {
 		/// </summary>
 		public CXmlIndexFileBase DeserializzaBase(string datafile) {
 			try {
-				FileStream fs = new FileStream(datafile, FileMode.Open);
+				using (FileStream fs = new FileStream(datafile, FileMode.Open))
 				// A null resolver stops external entities and DTDs from being fetched.
-				XmlReader reader = new XmlTextReader(fs) { XmlResolver = null };
+				using (XmlReader reader = new XmlTextReader(fs) { XmlResolver = null }) {
 				XmlSerializer ser = new XmlSerializer(typeof(CXmlIndexFileBase));
 
 				CXmlIndexFileBase fe = (CXmlIndexFileBase) ser.Deserialize(reader);
@@ -113,6 +113,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common {
 				fs.Close();
 				
 				return fe;
+				}
 			}
 			catch (Exception e) {
 				Clear();
