@@ -137,6 +137,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
             }
             catch (Exception e)
             {
+                if (file != null)
+                    file.Close();
                 return null;
             }
         }
@@ -246,6 +248,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
             }
             catch (Exception e)
             {
+                if (file != null)
+                    file.Close();
                 return null;
             }
         }

@@ -191,7 +191,8 @@ namespace AlmeDex.OBVARIX.SyriRex
             }
             catch (Exception)
             {
-
+                if (reader != null)
+                    reader.Close();
             }
             return null;
         }

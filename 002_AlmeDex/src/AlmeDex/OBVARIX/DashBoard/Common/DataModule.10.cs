@@ -74,18 +74,19 @@ namespace AlmeDex.OBVARIX.DashBoard.Common {
                 /// </summary>
                 public CLocalConfigData Deserializza(string datafile) {
                     try {
-                        FileStream fs = new FileStream(datafile, FileMode.Open);
+                        using (FileStream fs = new FileStream(datafile, FileMode.Open))
                         // DTD processing is prohibited and no resolver is set, so a file
                         // containing a DTD throws here and ends up in the catch block as a failed
                         // load.
-                        XmlReader xtr = new XmlTextReader(fs) { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null };
-                        XmlSerializer xmls = new XmlSerializer(typeof(CLocalConfigData));
-                        // XmlSerializer maps only public fields and properties, so the protected
-                        // exceptMsg is never read from or written to the file.
-                        CLocalConfigData retData = (CLocalConfigData)xmls.Deserialize(xtr);
-                        xtr.Close();
-                        fs.Close();
-                        return retData;
+                        using (XmlReader xtr = new XmlTextReader(fs) { DtdProcessing = DtdProcessing.Prohibit, XmlResolver = null }) {
+                            XmlSerializer xmls = new XmlSerializer(typeof(CLocalConfigData));
+                            // XmlSerializer maps only public fields and properties, so the protected
+                            // exceptMsg is never read from or written to the file.
+                            CLocalConfigData retData = (CLocalConfigData)xmls.Deserialize(xtr);
+                            xtr.Close();
+                            fs.Close();
+                            return retData;
+                        }
                     }
                     catch (Exception ex) {
                         // Clear runs before the message is stored, so the error text survives and

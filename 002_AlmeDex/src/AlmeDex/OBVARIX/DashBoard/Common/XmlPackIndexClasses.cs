@@ -142,8 +142,8 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             }
             catch (Exception)
             {
-                // On failure the reader is not closed here, so the file may stay open until it is
-                // collected.
+                if (sr != null)
+                    sr.Close();
                 return null;
             }
 
