@@ -889,8 +889,8 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                         DPSLogger.WriteLog(DPSLogger.LogLevel.DEBUG, "Query selezione update passo 52 - sql = " + Sql);
 
                         IDataReader outDbReader = null;
-                        // When the query fails, hasRows keeps its earlier value. If it was true,
-                        // the loop runs the same query again with no limit.
+                        // When the query fails, hasRows is cleared and the loop ends for this
+                        // registry type.
                         if (dbTableTestaXml.ExecuteQuery(Sql, ref outDbReader, true) == 0)
                         {
                             dataSet.Clear();
@@ -945,6 +945,11 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                 dbTableTestaXml.dbConnection.WriteUpdateInLog(string.Format("                Ciclo {0} : fallito aggiornamento record. {1} [su {2} record] errori", cicli, errori, dataSet.Tables[0].Rows.Count), false, false);
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, string.Format("Aggiornamento records fallito. {0} errori", errori));
                             }
+                        }
+                        else
+                        {
+                            hasRows = false;
+                            DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Query selezione update passo 52 fallita : " + dbTableTestaXml.GetLastSqlError());
                         }
                     } while (hasRows == true);
                 }
@@ -1085,6 +1090,11 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                             dbTableTestaNso.dbConnection.WriteUpdateInLog(string.Format("                Ciclo {0} : fallito aggiornamento record. {1} [su {2} record] errori", cicli, errori, dataSet.Tables[0].Rows.Count), false, false);
                             DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, string.Format("Aggiornamento records fallito. {0} errori", errori));
                         }
+                    }
+                    else
+                    {
+                        hasRows = false;
+                        DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Query selezione update passo 54 fallita : " + dbTableTestaNso.GetLastSqlError());
                     }
                 } while (hasRows == true);
 
