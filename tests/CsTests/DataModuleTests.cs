@@ -138,6 +138,17 @@ namespace CsTests
     }
 
     [Fact]
+    public void TheStandAloneYearListGivesTheInvoiceYears()
+    {
+      DataModule dm = Open(NewSqliteFile());
+      AddInvoice(dm, "B2B-1", "V", "N", "20240110");
+      AddInvoice(dm, "B2B-OLD", "V", "N", "20231231");
+      var years = new List<string>();
+      Assert.Equal(0, dm.GetYearListStandAlone(ref years));
+      Assert.Equal(new[] { "2024", "2023" }, years);
+    }
+
+    [Fact]
     public void InvoiceStatusSetsOneDigitPerPositionAndJudgesIt()
     {
       string st = "00000000";

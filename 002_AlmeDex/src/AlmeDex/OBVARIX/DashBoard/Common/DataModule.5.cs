@@ -141,7 +141,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                     DPSLogger.WriteLog(DPSLogger.LogLevel.WARN, "Errore inserimento : retval = " + retval);
                 }
 
-                return 0;
+                return retval;
             }
             catch (Exception e1)
             {
@@ -365,11 +365,11 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             String sql = "";
             if (dbTableTestaXml.dbConnection.DBMS.ToLower().Contains("sql server"))
             {
-                sql = "SELECT DISTINCT(SUBSTRING(" + dbTableTestaXml.TableName.ToUpper() + ".DATAORD, 1, 4)) AS YEAR FROM " + dbTableTestaXml.TableName.ToUpper() + " ORDER BY SUBSTRING(" + dbTableTestaXml.TableName.ToUpper() + ".DATAORD, 1, 4) DESC";
+                sql = "SELECT DISTINCT(SUBSTRING(" + dbTableTestaXml.TableName.ToUpper() + ".DATAFAT, 1, 4)) AS YEAR FROM " + dbTableTestaXml.TableName.ToUpper() + " ORDER BY SUBSTRING(" + dbTableTestaXml.TableName.ToUpper() + ".DATAFAT, 1, 4) DESC";
             }
             else
             {
-                sql = "SELECT DISTINCT(SUBSTR(" + dbTableTestaXml.TableName.ToUpper() + ".DATAORD, 1, 4)) AS YEAR FROM " + dbTableTestaXml.TableName.ToUpper() + " ORDER BY SUBSTR(" + dbTableTestaXml.TableName.ToUpper() + ".DATAORD, 1, 4) DESC";
+                sql = "SELECT DISTINCT(SUBSTR(" + dbTableTestaXml.TableName.ToUpper() + ".DATAFAT, 1, 4)) AS YEAR FROM " + dbTableTestaXml.TableName.ToUpper() + " ORDER BY SUBSTR(" + dbTableTestaXml.TableName.ToUpper() + ".DATAFAT, 1, 4) DESC";
             }
 
             IDataReader reader = null;
