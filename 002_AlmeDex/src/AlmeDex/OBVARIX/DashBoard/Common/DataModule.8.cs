@@ -91,14 +91,24 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                 return "";
             }
             IDataReader reader = null;
-            dbTableRigheXml.ExecuteQuery("SELECT MIN(IDRIGA) AS MINIDRIGA FROM RIGHEXML WHERE IDTESTATA = " + idt.ToString(), ref reader);
-            // MIN over no matching rows still returns one row with a null value. Its ToString()
-            // gives "", so a header with no rows also returns "".
-            if (reader.Read())
+            try
             {
-                return reader["MINIDRIGA"].ToString().Trim();
+                dbTableRigheXml.ExecuteQuery("SELECT MIN(IDRIGA) AS MINIDRIGA FROM RIGHEXML WHERE IDTESTATA = " + idt.ToString(), ref reader);
+                // MIN over no matching rows still returns one row with a null value. Its ToString()
+                // gives "", so a header with no rows also returns "".
+                if (reader.Read())
+                {
+                    return reader["MINIDRIGA"].ToString().Trim();
+                }
+                return "";
             }
-            return "";
+            finally
+            {
+                if (reader != null)
+                {
+                    reader.Dispose();
+                }
+            }
         }
         /// <summary>
         /// recupero sottoconto di movco a seconda del numero di registrazione
