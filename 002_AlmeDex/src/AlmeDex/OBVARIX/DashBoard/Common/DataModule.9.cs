@@ -502,8 +502,8 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                             }
                             else if (Convert.ToInt32(dtRow.GetFieldValue("CODICE", false)) == CFGNSOVARHUBSRVIP)
                             {
-                                // Not trimmed, so surrounding blanks are kept.
-                                NSOVARHUBSrvDedicato = Convert.ToString(dtRow.GetFieldValue("SDATA", false));
+                                // Trimmed, so surrounding blanks are removed.
+                                NSOVARHUBSrvDedicato = Convert.ToString(dtRow.GetFieldValue("SDATA", false)).Trim();
                             }
                             else if (Convert.ToInt32(dtRow.GetFieldValue("CODICE", false)) == CFGNSOVARHUBSRVPORT)
                             {
