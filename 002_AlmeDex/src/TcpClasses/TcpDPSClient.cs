@@ -94,7 +94,16 @@ namespace TcpClasses
                 Byte[] data = System.Text.Encoding.ASCII.GetBytes(message);
                 NetworkStream stream = client.GetStream();
 
-                stream.Write(data, 0, data.Length);
+                try
+                {
+                    stream.Write(data, 0, data.Length);
+                }
+                catch (System.IO.IOException e)
+                {
+                    stream.Close();
+                    client.Close();
+                    return String.Empty;
+                }
 
                 // Only one Read of up to 1024 bytes is done, so a longer reply is cut at whatever
                 // that read returned.
