@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Net.Sockets;
 using System.Threading;
 using System.Text;
@@ -59,31 +60,47 @@ namespace TcpClasses
 
         private void ClientConnection(object client)
         {
-            using (NetworkStream l_netStream = ((TcpClient)client).GetStream())
+            try
             {
-                // A client that sends nothing within 5000 ms gets no reply and its connection is
-                // dropped.
-                if (DataAvailable(l_netStream, 5000))
+                using (NetworkStream l_netStream = ((TcpClient)client).GetStream())
                 {
-                    byte[] receivedBytes = new byte[4096];
-                    // One Read only; a request longer than 4096 bytes or split across packets is
-                    // handled as just the first chunk.
-                    int bytesRead = l_netStream.Read(receivedBytes, 0, receivedBytes.Length);
-
-                    if (bytesRead > 0)
+                    // A client that sends nothing within 5000 ms gets no reply and its connection is
+                    // dropped.
+                    if (DataAvailable(l_netStream, 5000))
                     {
-                        ASCIIEncoding encoder = new ASCIIEncoding();
-                        string GetDataString = encoder.GetString(receivedBytes, 0, bytesRead);
+                        byte[] receivedBytes = new byte[4096];
+                        // One Read only; a request longer than 4096 bytes or split across packets is
+                        // handled as just the first chunk.
+                        int bytesRead = l_netStream.Read(receivedBytes, 0, receivedBytes.Length);
 
-                        // Throws if no handler is subscribed to TcpMessage, since the event is
-                        // invoked without a null check.
-                        string sendResult = TcpMessage(GetDataString);
+                        if (bytesRead > 0)
+                        {
+                            ASCIIEncoding encoder = new ASCIIEncoding();
+                            string GetDataString = encoder.GetString(receivedBytes, 0, bytesRead);
 
-                        byte[] intTob = encoder.GetBytes("Server received: " + sendResult);
-                        l_netStream.Write(intTob, 0, intTob.Length);
-                        l_netStream.Flush();
+                            // With no handler subscribed to TcpMessage the client gets no reply.
+                            DelegateMessage handler = TcpMessage;
+                            if (handler == null)
+                            {
+                                return;
+                            }
+                            string sendResult = handler(GetDataString);
+
+                            byte[] intTob = encoder.GetBytes("Server received: " + sendResult);
+                            l_netStream.Write(intTob, 0, intTob.Length);
+                            l_netStream.Flush();
+                        }
                     }
                 }
+            }
+            catch (IOException)
+            {
+            }
+            catch (SocketException)
+            {
+            }
+            catch (InvalidOperationException)
+            {
             }
         }
 
