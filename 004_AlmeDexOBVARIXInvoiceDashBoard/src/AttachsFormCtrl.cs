@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using AlmeDex.OBVARIX.DashBoard.Common;
@@ -217,7 +218,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 int ipanelTotalHeight = (Attachs.Count >= 5) ? (Attachs.Count / 2) : Attachs.Count;
                 int i = 0;
                 panelAttachDetails.Visible = this.ShowHeaderPanel;
-                foreach (Control ctl in panelBase.Controls)
+                foreach (Control ctl in panelBase.Controls.Cast<Control>().ToList())
                 {
                     if (ctl is AttachItem)
                     {
@@ -284,7 +285,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     }
                     else
                     {
-                        panelBase.Size = new Size(iPanelW * ((this.Attachs.Count / ipanelTotalHeight) + 0) + 20, ipanelTotalHeight * iPanelH + (10));
+                        panelBase.Size = new Size(iPanelW * ((this.Attachs.Count / ipanelTotalHeight) + iPanelModulo) + 20, ipanelTotalHeight * iPanelH + (10));
                         pBaseSize = new Size(iPanelW * ((this.Attachs.Count / ipanelTotalHeight) + iPanelModulo) + 20, ipanelTotalHeight * iPanelH + (10));
                     }
                 }
