@@ -652,6 +652,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     Error = true;
 
                     WinControls.WinControl.DPErrorMessage("Errore salvataggio dati configurazione generale : " + ex.Message, "Fattura Elettronica Pro");
+
+                    dmodule.dbTablePECCfg.dbConnection.DoRollBack(ref dbTrans);
                 }
 
                 // The form closes only on full success; on any error it stays open with the user's
