@@ -261,6 +261,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione lettura configurazione : " + ex.Message);
                 ResumeLayout();
+                WinControl.DPErrorMessage("Eccezione lettura configurazione : " + ex.Message);
+                Close();
             }
         }
 

@@ -294,6 +294,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione lettura configurazione : " + ex.Message);
                 this.ResumeLayout();
+                WinControl.DPErrorMessage("Eccezione lettura configurazione : " + ex.Message, "Fattura Elettronica Pro");
+                this.Close();
             }
         }
 
