@@ -220,7 +220,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         double retNum;
                         // Runs in the same transaction after the field update, so a failure here
                         // also undoes the STATOORD change.
-                        if (dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1", true, transaction) != 0)
+                        if (dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1 WHERE IDTESTATA = " + vIDTestata, true, transaction) != 0)
                         {
                             DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Aggiornamento dei dati fallito: " + dataModule.lastSqlError + " (RetVal = -4)");
                             dataModule.dbTableTestaNso.dbConnection.DoRollBack(ref transaction);
