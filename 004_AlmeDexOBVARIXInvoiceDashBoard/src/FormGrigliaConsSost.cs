@@ -283,12 +283,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
             else
             {
-                // Columns whose caption contains "totale" or "numero" compare as numbers after the
-                // last two characters of the text are dropped. For example "1500" compares as 15.
-                // Text shorter than two characters throws.
+                // Columns whose caption contains "totale" or "numero" compare as numbers parsed
+                // from the whole text. For example "1500" compares as 1500.
                 if ((e.Column.Caption.ToLower()).Contains("totale") || (e.Column.Caption.ToLower()).Contains("numero"))
                 {
-                    e.Result = (int)(Math.Truncate(Convert.ToDouble(e.Node1.GetDisplayText(e.Column.AbsoluteIndex).Substring(0, e.Node1.GetDisplayText(e.Column.AbsoluteIndex).Length - 2)) * 100 - Convert.ToDouble(e.Node2.GetDisplayText(e.Column.AbsoluteIndex).Substring(0, e.Node2.GetDisplayText(e.Column.AbsoluteIndex).Length - 2)) * 100));
+                    e.Result = Convert.ToDouble(e.Node1.GetDisplayText(e.Column.AbsoluteIndex)).CompareTo(Convert.ToDouble(e.Node2.GetDisplayText(e.Column.AbsoluteIndex)));
                     return;
                 }
                 else
@@ -535,6 +534,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (String.IsNullOrEmpty(fileType))
                 return -2;
 
+            IDbTransaction tr = null;
             try
             {
                 var files = System.IO.Directory.GetFiles(sourceDir, "*.xml");
@@ -684,7 +684,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         // One transaction covers the batch row, the header rows and the log line.
                         // A failure at any step rolls all three back, so states in the different
                         // tables stay in step.
-                        IDbTransaction tr = dmodule.dbTableConserVH.dbConnection.StartTransaction();
+                        tr = dmodule.dbTableConserVH.dbConnection.StartTransaction();
 
 
                         // A batch already at state 6 keeps its state when a later PdV outcome
@@ -742,7 +742,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         else
                         {
                             dmodule.dbTableTestaXml.ClearAllFieldsValue();
-                            if (fileType.Equals("PdV"))
+                            if (fileType.Equals("PdV") && !statoCons.Equals("6"))
                             {
                                 dmodule.dbTableTestaXml.SetFieldValue("CONSOSTSTATO", retString.Equals("00") ? "3" : "2");
                             }
@@ -793,9 +793,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                     dmodule.dbTableRigheXml.SetFieldValue("ANNOTAZIONI", "Esito messa in conservazione : " + retDescr);
                                 }
 
-                                // The package id is always cut with the 15/4 rule, whichever file
-                                // type or label form is being handled.
-                                dmodule.dbTableRigheXml.SetFieldValue("IDCONSOST", etichetta.Substring(15, etichetta.Length - 19));
+                                // The package id is the one read from the database row, whichever
+                                // file type or label form is being handled.
+                                dmodule.dbTableRigheXml.SetFieldValue("IDCONSOST", idConserStr);
                                 dmodule.dbTableRigheXml.SetFieldValue("UTENTE", dmodule.ConfigData.User);
                                 dmodule.dbTableRigheXml.SetFieldValue("ULT_AGG", System.DateTime.Now.ToString("yyyyMMdd"));
                                 if (dmodule.dbTableRigheXml.Insert(tr) != 0)
@@ -826,6 +826,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             catch (Exception ex)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERR, "HandleReportFile eccezione generica : " + ex.Message);
+                if (tr != null)
+                {
+                    dmodule.dbTableConserVH.dbConnection.DoRollBack(ref tr);
+                }
                 return -4;
             }
 

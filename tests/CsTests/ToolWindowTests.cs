@@ -243,8 +243,10 @@ namespace CsTests
       Assert.Equal(new[] { "4|1" }, Company("SELECT CONSOSTSTATO || '|' || IDCONSOST FROM TESTAXML"));
     }
 
-    [Fact]
-    public void StorageSummaryShowsTheBatchAndImportsItsDeliveryOutcome()
+    [Theory]
+    [InlineData("erp_pack_index_1.xml")]
+    [InlineData("erp_pack_1.zip")]
+    public void StorageSummaryShowsTheBatchAndImportsItsDeliveryOutcome(string label)
     {
       Open();
       using (var user = new User())
@@ -257,7 +259,7 @@ namespace CsTests
 
         // the outcome of the package's validation, as the Var Hub leaves it in the PdV folder
         File.WriteAllText(Path.Combine(work, "pdv", "IdV_erp_pack_1.xml"),
-          "<IdV><SelfDescription><SourceIdV><Path>erp_pack_index_1.xml</Path></SourceIdV></SelfDescription>" +
+          "<IdV><SelfDescription><SourceIdV><Path>" + label + "</Path></SourceIdV></SelfDescription>" +
           "<VdV><MoreInfo><Result><ReturnCode>00</ReturnCode><ReturnString>Pacchetto accettato</ReturnString></Result></MoreInfo></VdV></IdV>");
         Call(form, "btRiceviVH_ItemClick", null, null);
         Assert.Contains(user.Said, t => t.Contains("Report elaborazione esiti"));
