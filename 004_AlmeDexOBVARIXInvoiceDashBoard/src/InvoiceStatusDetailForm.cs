@@ -215,7 +215,7 @@ public class InvoiceStatusDetailForm : XtraForm
         else
         {
             // Reached when the constructor left dataSet null. Closing here triggers FormClosing,
-            // which sets DialogResult to OK.
+            // which keeps DialogResult as Abort.
             this.DialogResult = DialogResult.Abort;
             this.Close();
         }
@@ -275,11 +275,12 @@ public class InvoiceStatusDetailForm : XtraForm
     }
 
     /// <summary>
-    /// Runs on every close, so it overrides the Abort set in Shown with OK.
+    /// Runs on every close and sets OK, except that the Abort set in Shown is kept.
     /// </summary>
     private void InvoiceStatusDetailForm_FormClosing(object sender, FormClosingEventArgs e)
     {
-        this.DialogResult = DialogResult.OK;
+        if (this.DialogResult != DialogResult.Abort)
+            this.DialogResult = DialogResult.OK;
     }
 
     private void btNotes_Click(object sender, EventArgs e)
