@@ -221,7 +221,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (MainDllUtl.dataModule.dbTableTestaNso.Update("IDTESTATA = " + idTestata, dbTransaction) == 0)
             {
                 //Increment Updatecount
-                if (MainDllUtl.dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + MainDllUtl.dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1", true, dbTransaction) != 0)
+                if (MainDllUtl.dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + MainDllUtl.dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1 WHERE IDTESTATA = " + idTestata, true, dbTransaction) != 0)
                 {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Aggiornamento dei dati fallito: " + MainDllUtl.dataModule.lastSqlError + " (RetVal = -4)");
                     MainDllUtl.dataModule.dbTableTestaNso.dbConnection.DoRollBack(ref dbTransaction);

@@ -184,7 +184,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 // A non-zero result from ExecuteNoQuery is treated as a failure and rolls back the
                 // header update already made.
-                if (MainDllUtl.dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + MainDllUtl.dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1", true, dataTransaction) != 0)
+                if (MainDllUtl.dataModule.dbTableTestaNso.ExecuteNoQuery("UPDATE " + MainDllUtl.dataModule.dbTableTestaNso.TableName.ToUpper() + " SET UPDCOUNT = UPDCOUNT + 1 WHERE IDTESTATA = " + idTestataNSO, true, dataTransaction) != 0)
                 {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Aggiornamento dei dati fallito: " + MainDllUtl.dataModule.lastSqlError + " (RetVal = -4)");
                     MainDllUtl.dataModule.dbTableTestaNso.dbConnection.DoRollBack(ref dataTransaction);

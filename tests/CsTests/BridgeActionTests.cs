@@ -164,6 +164,9 @@ namespace CsTests
     public void SaveNumOrderLinksAnOrderToAHostDocumentAndCancelProtNSOUndoesIt()
     {
       object id = StoreOrder();
+      // another order, whose update counter neither action touches
+      DBTableObj orders = MainDllUtl.dataModule.dbTableTestaNso;
+      Assert.Equal(0, orders.ExecuteNoQuery("INSERT INTO " + orders.TableName + " (IDTESTATA, UPDCOUNT) VALUES (999, 0)", true));
       string link = "<PARAM><NUM>DOC-77</NUM><PNUM>12</PNUM><PDAT>20240320</PDAT><TPROT>OV</TPROT><EPSC>0201</EPSC><EPIPA>UFABCD</EPIPA><NUMNSO>ORD-1</NUMNSO><DTNSO>20240318</DTNSO></PARAM>";
       Assert.Equal(0, bridge.Execute(170, link, 0));
       Assert.Equal(new[] { "00000006", "DOC-77", "OV", "12", "20240320" }, OrderFields(id));
@@ -173,6 +176,7 @@ namespace CsTests
       Assert.Equal(new[] { "00000003", "", "", "", "" }, OrderFields(id));
       Assert.Equal(new[] { "82 00000003", "8C 00000003", "96 00000003" }, History(id));
       Assert.Equal(-2, bridge.Execute(180, "<PARAM><NUM>DOC-77</NUM></PARAM>", 0));
+      Assert.Equal("0", Row(orders, "IDTESTATA = 999").GetFieldValue("UPDCOUNT").ToString());
     }
 
     [Fact]
