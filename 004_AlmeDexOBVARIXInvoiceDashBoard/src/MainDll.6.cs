@@ -391,7 +391,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 			try
 			{
 				// potrebbe essere già stata chiusura in modo programmatico
-				((Form)Control.FromHandle(handle)).Dispose();
+				Form frm = (Form)Control.FromHandle(handle);
+				if ( frm != null )
+					frm.Dispose();
 
 				// Remove drops only the first occurrence, and FindIndex then drops a second one,
 				// so a handle registered twice is removed twice at most.
@@ -424,13 +426,17 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 			{
 				Form f = null;
 
-				// The loop body removes no entry itself; it ends only if closing or disposing the
-				// form takes its handle out of openForm.
+				// The loop body removes only a handle whose form is already gone; any other entry
+				// leaves openForm only when closing or disposing its form takes it out.
 				while ( openForm.Count > 0 )
 				{
 					// Forms are closed from the last registered to the first.
 					f = (Form)Control.FromHandle(openForm[openForm.Count-1]);					
-					
+					if ( f == null )
+					{
+						openForm.RemoveAt(openForm.Count-1);
+						continue;
+					}
 					f.Close();
 					f.Dispose();
 				}
