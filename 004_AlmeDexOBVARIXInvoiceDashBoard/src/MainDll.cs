@@ -469,7 +469,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     // "2019-03-15" becomes "20190315", which is then shown as "15/03/2019". The
                     // substrings assume at least eight characters remain.
                     string dFattura = vXmlReaderClass.GetNodeValue("FatturaElettronicaBody/DatiGenerali/DatiGeneraliDocumento/Data", "", "").ToString().Trim().Replace("-", "");
-                    if (!string.IsNullOrEmpty(dFattura))
+                    if (dFattura.Length >= 8)
                     {
                         dFattura = dFattura.Substring(6, 2) + "/" + dFattura.Substring(4, 2) + "/" + dFattura.Substring(0, 4);
                     }
