@@ -53,6 +53,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 						{
 							DPSLogger.WriteLog(DPSLogger.LogLevel.Error, "Errore copiando il file " + AlmeDex.OBVARIX.Invoice.DashBoard.MainDll.paramXml.GetXmlElementValue("rsi") + " - " + ex2.Message);
 						}
+						if (xmlOk)
 						try
 						{
 							System.IO.File.Delete(path + "\\" + AlmeDex.OBVARIX.Invoice.DashBoard.MainDll.paramXml.GetXmlElementValue("rsi"));
@@ -91,6 +92,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 									DPSLogger.WriteLog(DPSLogger.LogLevel.Error, "Errore copiando il file " + fileName + ". " + ex2.Message);
 									imapServer.ImapDownlResults.XmlWithError++;
 									imapServer.ImapDownlResults.XmlReadError.Add(new SolraLix.CXmlError(MailKit.UniqueId.Invalid, System.IO.Path.GetFileName(fileName), "Ricevuto da HUB", DateTime.Now.ToString("dd/MM/yyyy"), false, "errore spostando il file : " + exx.Message, -1));
+									continue;
 								}
 								try
 								{
