@@ -62,6 +62,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 //file ZIP - lo decomprimo
                 MainDll.CreateTmpPath4DownlMail(dmodule.ConfigData.CodDitta);
+                if (!IsInsideFolder(Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathApp + "\\" + dmodule.ConfigData.CodDitta + "\\" + txtPart.FileName,
+                                    Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathApp + "\\" + dmodule.ConfigData.CodDitta))
+                {
+                    DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Percorso file non valido : " + txtPart.FileName);
+                    readMailDone = false;
+                    sttmp.Dispose();
+                    xmlIndex.Dispose();
+                    return;
+                }
                 //creo il file nella cartella temporanea e lo scrivo
                 try
                 {
@@ -126,7 +135,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             xmlIndex.Serializza(sNewFileName + ".index");
                             if (b1)
                             {
-                                RenamedFiles.Add(Path.GetFileNameWithoutExtension(ze.FileName), Path.GetFileNameWithoutExtension(sNewFileName));
+                                RenamedFiles[Path.GetFileNameWithoutExtension(ze.FileName)] = Path.GetFileNameWithoutExtension(sNewFileName);
                                 b1 = false;
                             }
                             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Salvati file : ");
@@ -160,7 +169,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             if (RenamedFiles.ContainsKey(sFiles[0] + "_" + sFiles[1]))
                             {
                                 sNewFileName = Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathApp + "\\" + dmodule.ConfigData.CodDitta + "\\"
-                                               + RenamedFiles[sFiles[0] + "_" + sFiles[1]] + "_" + sFiles[2] + "_" + sFiles[3];       //FEP
+                                               + RenamedFiles[sFiles[0] + "_" + sFiles[1]] + "_" + sFiles[2] + "_" + sFiles[3] + Path.GetExtension(ze.FileName);       //FEP
                             }
                             else
                             {
@@ -265,7 +274,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         }
                         if (b1)
                         {
-                            RenamedFiles.Add(Path.GetFileNameWithoutExtension(txtPart.FileName), Path.GetFileNameWithoutExtension(sNewFileName));
+                            RenamedFiles[Path.GetFileNameWithoutExtension(txtPart.FileName)] = Path.GetFileNameWithoutExtension(sNewFileName);
                             b1 = false;
                         }
                     }
@@ -338,6 +347,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             System.Diagnostics.Trace.WriteLine(sNewFileName);
                             System.Diagnostics.Trace.WriteLine(sNewFileName + ".index");
                             System.Diagnostics.Trace.Unindent();
+                            imapServer.ImapDownlResults.XmlWithError++;
+                            imapServer.ImapDownlResults.XmlReadError.Add(
+                                new CXmlError(e.Uid, txtPart.FileName, e.mailMessage.eMailMsg.Subject,
+                                                e.mailMessage.eMailMsg.Date.ToString("dd/MM/yyyy HH:mm:ss"),
+                                                i == 0, "Errore lettura xml : " + savemessage.Message, -1));
+                            readMailDone = false;
                         }
                         fsXml.Close();
                         fsXml.Dispose();
@@ -423,7 +438,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         string[] sFiles = Path.GetFileNameWithoutExtension(sNewFileName).Split('_');
                         if (RenamedFiles.ContainsKey(sFiles[0] + "_" + sFiles[1]))
                         {
-                            sNewFileName = Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathNotif + "\\" + dmodule.ConfigData.CodDitta + "\\" + RenamedFiles[sFiles[0] + "_" + sFiles[1]] + "_" + sFiles[2] + "_" + sFiles[3];       //FEP
+                            sNewFileName = Path.GetTempPath() + "\\" + MainDll.FepTmpSubPathNotif + "\\" + dmodule.ConfigData.CodDitta + "\\" + RenamedFiles[sFiles[0] + "_" + sFiles[1]] + "_" + sFiles[2] + "_" + sFiles[3] + Path.GetExtension(txtPart.FileName);       //FEP
                         }
                         else
                         {
@@ -438,7 +453,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             }
                             if (b1)
                             {
-                                RenamedFiles.Add(Path.GetFileNameWithoutExtension(txtPart.FileName), Path.GetFileNameWithoutExtension(sNewFileName));
+                                RenamedFiles[Path.GetFileNameWithoutExtension(txtPart.FileName)] = Path.GetFileNameWithoutExtension(sNewFileName);
                             }
                         }
                         txtPart.Content.DecodeTo(sttmp);
@@ -453,6 +468,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         System.Diagnostics.Trace.WriteLine(
                             "[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff")
                             + "] ImapGestioneEmail" + " - Decodifica allegato " + txtPart.FileName + " fallita : " + ex.Message);
+                        imapServer.ImapDownlResults.XmlWithError++;
+                        imapServer.ImapDownlResults.XmlReadError.Add(
+                            new CXmlError(e.Uid, txtPart.FileName, e.mailMessage.eMailMsg.Subject,
+                                            e.mailMessage.eMailMsg.Date.ToString("dd/MM/yyyy HH:mm:ss"),
+                                            i == 0, "Errore lettura xml : " + ex.Message, -1));
+                        readMailDone = false;
+                        sttmp.Dispose();
+                        xmlIndex.Dispose();
+                        return;
                     }
                 }
                 string messaggio = "";
