@@ -110,7 +110,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             // This records the original name and the new name, both without
                             // extension. A later notification for the same order can then find the
                             // renamed order through its first three underscore-separated parts.
-                            RenamedFiles.Add(Path.GetFileNameWithoutExtension(txtPart.FileName), Path.GetFileNameWithoutExtension(strFileName));
+                            RenamedFiles[Path.GetFileNameWithoutExtension(txtPart.FileName)] = Path.GetFileNameWithoutExtension(strFileName);
                             bloc = false;
                         }
 
@@ -160,11 +160,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             }
                             catch (Exception E)
                             {
-                                // A failure while decoding or writing the index is only logged.
-                                // The error counter and readMailDone are left unchanged here.
+                                // A failure while decoding or writing the index is logged and
+                                // counted as an error, and the mail is not marked as read.
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.LLERR, "Eccezione salvando file : " + E.Message);
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.LLERR, strFileName);
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.LLERR, strFileName + ".index");
+                                imapServer.ImapDownlResults.XmlWithError++;
+                                imapServer.ImapDownlResults.XmlReadError.Add(new SolraLix.CXmlError(e.Uid, txtPart.FileName, e.mailMessage.eMailMsg.Subject, e.mailMessage.eMailMsg.Date.ToString("dd/MM/yyyy HH:mm:ss"),
+                                            i == 0, "Errore lettura ordine xml : " + E.Message, -1));
+                                readMailDone = false;
                             }
 
                             // The stream is closed whether or not saving succeeded, so the file
@@ -205,7 +209,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             // this same form instance, because the map lives on the form.
                             if (RenamedFiles.ContainsKey(NameNoteSplit[0] + "_" + NameNoteSplit[1] + "_" + NameNoteSplit[2]))
                             {
-                                strFileName = RenamedFiles[NameNoteSplit[0] + "_" + NameNoteSplit[1] + "_" + NameNoteSplit[2]];
+                                strFileName = System.IO.Path.GetTempPath() + @"\" + MainDll.FepTmpSubPathApp + @"\" + dmodule.ConfigData.CodDitta + @"\" + RenamedFiles[NameNoteSplit[0] + "_" + NameNoteSplit[1] + "_" + NameNoteSplit[2]] + txtPart.FileName.Substring((NameNoteSplit[0] + "_" + NameNoteSplit[1] + "_" + NameNoteSplit[2]).Length);
                             }
                             else
                             {
@@ -219,20 +223,27 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             }
 
                             // The attachment is decoded into memory first, and the file is written
-                            // afterwards. If decoding fails, the write below still runs with
-                            // whatever the stream holds.
+                            // afterwards. If decoding fails, the error is counted and the write
+                            // below is skipped.
                             txtPart.Content.DecodeTo(mem_orig);
                             DPSLogger.WriteLog(DPSLogger.LogLevel.LLVERBOSE, "Decodifica allegato " + txtPart.FileName + " eseguita");
                         }
                         catch (Exception E)
                         {
                             DPSLogger.WriteLog(DPSLogger.LogLevel.LLERR, "Decodifica allegato " + txtPart.FileName + " fallita : " + E.Message);
+                            imapServer.ImapDownlResults.XmlWithError++;
+                            imapServer.ImapDownlResults.XmlReadError.Add(new SolraLix.CXmlError(e.Uid, txtPart.FileName, e.mailMessage.eMailMsg.Subject, e.mailMessage.eMailMsg.Date.ToString("dd/MM/yyyy HH:mm:ss"),
+                                        i == 0, "Errore lettura ordine xml : " + E.Message, -1));
+                            readMailDone = false;
+                            mem_orig.Dispose();
+                            wIndexFile.Dispose();
+                            return;
                         }
                     }
 
 
-                    // An error is recorded only when writing fails. A decode failure above is
-                    // logged but not counted.
+                    // Here an error is recorded only when writing fails. A decode failure above
+                    // is counted in its own handler and does not reach this point.
                     string TextErr="";
                     try
                     {
