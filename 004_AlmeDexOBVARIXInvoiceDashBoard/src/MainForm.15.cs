@@ -178,6 +178,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 													// row share this transaction, so both commit or both
 													// roll back.
 													trans = dmodule.dbTableRigheXml.dbConnection.StartTransaction();
+													try
+													{
 													string statofat = cur1.GetCurrentItem().GetFieldValue("STATOFAT").ToString();
 													// A non-zero code marks the delivery position KO,
 													// and zero marks it OK. Only the delivery position
@@ -234,6 +236,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 													dmodule.dbTableRigheXml.SetFieldValue("UTENTEOP", dmodule.ConfigData.User);
 													dmodule.dbTableRigheXml.SetFieldValue("UTENTE", dmodule.ConfigData.User);
 													dmodule.dbTableRigheXml.SetFieldValue("ULT_AGG", DateTime.Now.ToString("yyyyMMdd"));
+													}
+													catch
+													{
+														dmodule.dbTableTestaXml.dbConnection.DoRollBack(ref trans);
+														throw;
+													}
 													if (dmodule.dbTableRigheXml.Insert(trans) == 0)
 													{
 														DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Inserimento/aggiornamento dati eseguito correttamente");
@@ -427,7 +435,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 								// signed.
 								if (i == 1)
 								{
-									ext = filename.Trim().ToLower().EndsWith("p7m") ? "p7m" : "xml";
+									ext = fn.Trim().ToLower().EndsWith("p7m") ? "p7m" : "xml";
 									System.IO.File.Copy(path + "\\" + fn, fpa);
 								}
 								else
