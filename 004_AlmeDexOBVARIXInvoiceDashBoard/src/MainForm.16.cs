@@ -84,6 +84,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         void imapServer_OnDownloadMessage(object sender, SolraLix.IMAPServer.OnDownlMessageEventArgs e)
         {
             bool continueDelMessage = true;       //  Controlla se procedere con la cancellazione del messaggio
+            bool keepMessage = false;
             // The counter goes up before any processing, so it counts every downloaded message,
             // including ones that later fail.
             imapServer.ImapDownlResults.MailDownlOk++;
@@ -140,16 +141,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                 // This overwrites the false set above. The receipt message becomes eligible for
                 // marking and deletion only when its plain-text body mentions pec.fatturapa.it. A
-                // message with no plain-text part makes GetTextBody return null and ToLower throw.
-                continueDelMessage = e.mailMessage.eMailMsg.GetTextBody(TextFormat.Plain).ToLower().Contains("pec.fatturapa.it");
+                // message with no plain-text part is treated as not mentioning it.
+                continueDelMessage = (e.mailMessage.eMailMsg.GetTextBody(TextFormat.Plain) ?? "").ToLower().Contains("pec.fatturapa.it");
                 
 
                 // Two lookups are made: the header value as it is, and the same value with its
                 // first and last characters removed, so a stored IDMSG matches whether or not it
-                // kept its enclosing brackets. The Substring call needs at least two characters.
-                // An empty value, which is what is left when the header read fails, throws here,
-                // and the exception propagates out of the handler.
-                CDataCursor cursor = dmodule.dbTableFepEml.Select2("IDMSG = '" + strIDOriginale.Replace("'", "''") + "' OR IDMSG = '" + strIDOriginale.Substring(1, strIDOriginale.Length - 2).Replace("'", "''") + "'", null, false);
+                // kept its enclosing brackets. A value shorter than two characters, such as the
+                // empty value left when the header read fails, is used as it is for both lookups.
+                CDataCursor cursor = dmodule.dbTableFepEml.Select2("IDMSG = '" + strIDOriginale.Replace("'", "''") + "' OR IDMSG = '" + (strIDOriginale.Length >= 2 ? strIDOriginale.Substring(1, strIDOriginale.Length - 2) : strIDOriginale).Replace("'", "''") + "'", null, false);
                 if (!cursor.Eof)
                 {
                     IDTESTATA = cursor.GetCurrentItem().GetFieldValue("IDTESTATA", false).ToString();
@@ -244,8 +244,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 string allnames = "";
                 foreach (MimeEntity attach in e.mailMessage.eMailMsg.BodyParts)
                 {
-                    // Each body part resets the flag to true. Whatever the last processed part
-                    // leaves in it decides marking and deletion.
+                    // Each body part resets the flag to true. A part that cleared it keeps the
+                    // message from marking and deletion.
+                    keepMessage = keepMessage || !continueDelMessage;
                     continueDelMessage = true;      //  Riabilito la cancellazione per ogni allegato
                     if (!string.IsNullOrEmpty(attach.ContentType.Name))
                     {
@@ -253,9 +254,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     }
                     else
                     {
-                        // This cast assumes any part without a content-type name is a MimePart. A
-                        // multipart with no name would throw here.
-                        if (!string.IsNullOrEmpty(((MimePart)attach).FileName))
+                        // Only a MimePart can supply a file name here. Any other part without a
+                        // content-type name is skipped.
+                        if (attach is MimePart && !string.IsNullOrEmpty(((MimePart)attach).FileName))
                         {
                             allnames = ((MimePart)attach).FileName; 
                         }
@@ -276,8 +277,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         {
                             foreach (var item in ((MessagePart)attach).Message.Attachments)
                             {
-                                // Every inner attachment is cast to MimePart. A nested multipart
-                                // or message part would throw here.
+                                // Only MimePart attachments are processed. A nested message
+                                // part is skipped.
+                                if (!(item is MimePart))
+                                    continue;
                                 MimePart att = (MimePart)item;
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.DEBUG, "Lettura email " + e.mailMessage.eMailMsg.Subject);
                                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] RiceviEmail - lettura email " + e.mailMessage.eMailMsg.Subject);
@@ -290,7 +293,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
 
             //  Marca il messaggio come letto ed eventualmente lo cancella dal server
-            if (imapServer.MarkingOperation == TimingMarkingOperation.onExit && continueDelMessage)
+            if (imapServer.MarkingOperation == TimingMarkingOperation.onExit && continueDelMessage && !keepMessage)
             {
                 imapServer.ifolder.AddFlags(e.Uid, MessageFlags.Seen, true);
                 if (imapServer.DeleteMsgFromServer)
