@@ -309,6 +309,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                     DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Transazione avviata");
                                     System.Diagnostics.Trace.WriteLine(String.Concat("[", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "] btRiattiva - Transazione avviata"));
                                     bool sqlError = false;
+                                    try
+                                    {
                                     if (listTesta[0].Update("IDTESTATA = " + idtesta, transaction) < 0)
                                     {
                                         DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Update record testata fallita : " + dmodule.lastSqlError);
@@ -357,6 +359,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Inserimento riga eseguito");
                                             System.Diagnostics.Trace.WriteLine(String.Concat("[", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "] btRiattiva - Inserimento riga eseguito"));
                                         }
+                                    }
+                                    }
+                                    catch (Exception e6)
+                                    {
+                                        DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore update/insert data : " + e6.Message);
+                                        System.Diagnostics.Trace.WriteLine(String.Concat("[", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "] btRiattiva - Errore update/insert data : " + e6.Message));
+                                        sqlError = true;
                                     }
 
                                     // A failure in either step rolls back both, and the invoice is
@@ -428,6 +437,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             {
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore aggiornamento database: " + e7.Message);
                                 System.Diagnostics.Trace.WriteLine(String.Concat("[", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "] btRiattiva - Errore aggiornamento database: " + e7.Message));
+                                notRestorable += 1;
                             }
                         }
                         else
