@@ -154,11 +154,17 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Dt. " + dataric + " tipo " + descrnotif + ", Eccezione aggiornamento dati notifica EC->NE: " + ex1.Message);
                     Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] btElaboraNotifica - Dt. " + dataric + " tipo " + descrnotif + ", Eccezione aggiornamento dati notifica EC->NE: " + ex1.Message);
                     dmodule.dbTableNoteXml.dbConnection.DoRollBack(ref itran);
+                    notifReport.Add(new CNotificaReport(dataric, descrnotif, false, "Errore aggiornamento dati notifica EC->NE: " + ex1.Message, "", "", ""));
+                    totErrori++;
+                    return;
                 }
                 if (error) {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Dt. " + dataric + " tipo " + descrnotif + ", Errore aggiornamento dati notifica EC->NE: " + dmodule.lastSqlError);
                     Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] btElaboraNotifica - Dt. " + dataric + " tipo " + descrnotif + ", Errore aggiornamento dati notifica EC->NE: " + dmodule.lastSqlError);
                     dmodule.dbTableNoteXml.dbConnection.DoRollBack(ref itran);
+                    notifReport.Add(new CNotificaReport(dataric, descrnotif, false, "Errore aggiornamento dati notifica EC->NE: " + dmodule.lastSqlError, "", "", ""));
+                    totErrori++;
+                    return;
                 }
                 #endregion
             }
@@ -348,6 +354,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                             #region Fattura già inviata, la notifica non viene gestita
                             dmodule.dbTableNoteXml.ClearAllFieldsValue();
                             IDbTransaction itran = dmodule.dbTableNoteXml.dbConnection.StartTransaction();
+                            try {
                             dmodule.dbTableNoteXml.SetFieldValue("STATONOT", 3);
                             dmodule.dbTableNoteXml.SetFieldValue("UTENTEOP", dmodule.ConfigData.User);
                             dmodule.dbTableNoteXml.SetFieldValue("UTENTE", dmodule.ConfigData.User);
@@ -393,6 +400,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore gestione notifica senza modifica dello stato. " + dmodule.dbTableRigheXml.GetLastSqlError());
                                 dmodule.dbTableNoteXml.dbConnection.DoRollBack(ref itran);
                                 notifReport.Add(new CNotificaReport(dataric, descrnotif, false, "Record della fattura da associare alla notifica non trovato.", "", "", ""));
+                                totErrori++;
+                                continue;
+                            }
+                            } catch (Exception ex1) {
+                                DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore gestione notifica senza modifica dello stato. " + ex1.Message);
+                                dmodule.dbTableNoteXml.dbConnection.DoRollBack(ref itran);
+                                notifReport.Add(new CNotificaReport(dataric, descrnotif, false, "Errore gestione notifica senza modifica dello stato: " + ex1.Message, "", "", ""));
                                 totErrori++;
                                 continue;
                             }
