@@ -101,6 +101,8 @@ public partial class MainForm : RibbonForm
             labelGray.Location = new Point((int)Math.Round(39 * k, 0), (int)Math.Round(53 * k, 0));
             pictureYellow.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(80 * k, 0));
             labelYellow.Location = new Point((int)Math.Round(39 * k, 0), (int)Math.Round(85 * k, 0));
+            pictureYellow.Visible = true;
+            labelYellow.Visible = true;
 
             // second column
             pictureRed.Location = new Point((int)Math.Round(((int)(halfWidth) + incrLegend) * k, 0), (int)Math.Round(49 * k, 0));
@@ -121,6 +123,15 @@ public partial class MainForm : RibbonForm
 
             // second group
             labelFlag2.Text = "Firmata";
+            labelFlag2.Visible = true;
+            pictureGray2.Visible = true;
+            labelGray2.Visible = true;
+            pictureYellow2.Visible = true;
+            labelYellow2.Visible = true;
+            pictureRed2.Visible = true;
+            labelRed2.Visible = true;
+            pictureGreen2.Visible = true;
+            labelGreen2.Visible = true;
             labelGray2.Text = "Nessuna operazione";
             labelYellow2.Text = "Firma fallita (avvertim.)";
             labelRed2.Text = "Firma fallita (errori)";
@@ -179,6 +190,8 @@ public partial class MainForm : RibbonForm
             // 270.
             flyoutLegend.Height = (int)Math.Round(270 * k, 0);
             flyoutLegend.Refresh();
+            pictureYellow.Visible = true;
+            labelYellow.Visible = true;
             labelFlag1.Text = "Firmata";
             labelGray.Text = "Nessuna operazione";
             labelYellow.Text = "Firma fallita (avvertim.)";
@@ -215,6 +228,18 @@ public partial class MainForm : RibbonForm
             labelYellow2.Text = "Non consegnata a dest.";
             labelRed2.Text = "Scartata da SdI";
             labelGreen2.Text = "Consegnata a dest.";
+            picturePurple2.Visible = true;
+            labelPurple2.Visible = true;
+            pictureRed2.Visible = true;
+            labelRed2.Visible = true;
+            pictureYellow2.Visible = true;
+            labelYellow2.Visible = true;
+            labelFlag2.Visible = true;
+            pictureGray2.Visible = true;
+            labelGray2.Visible = true;
+            pictureGreen2.Visible = true;
+            labelGreen2.Visible = true;
+            edSendError2.Visible = true;
             // The purple flag means something different depending on whether VARHUB delivery is
             // configured. The purple-green flag exists only in VARHUB mode, and its label and
             // picture are shown or hidden together.
@@ -276,6 +301,8 @@ public partial class MainForm : RibbonForm
             // 350, to clear its lowest row at y = 314 to 319.
             flyoutLegend.Height = (int)Math.Round(350 * k, 0);
             flyoutLegend.Refresh();
+            pictureYellow.Visible = true;
+            labelYellow.Visible = true;
             labelFlag1.Text = "Firmata";
             labelGray.Text = "Nessuna operazione";
             labelYellow.Text = "Firma fallita (avvertim.)";
@@ -318,6 +345,20 @@ public partial class MainForm : RibbonForm
             labelPurpleGreen2.Visible = dmodule.ConfigData.UseVARHUB ? true : false;
             labelYellow2.Text = "Temp. mancata consegna";
             labelBlack2.Text = "Trasmessa, imp.recapito";
+            pictureBlack2.Visible = true;
+            labelBlack2.Visible = true;
+            labelFlag2.Visible = true;
+            pictureGray2.Visible = true;
+            labelGray2.Visible = true;
+            pictureYellow2.Visible = true;
+            labelYellow2.Visible = true;
+            pictureRed2.Visible = true;
+            labelRed2.Visible = true;
+            pictureGreen2.Visible = true;
+            labelGreen2.Visible = true;
+            picturePurple2.Visible = true;
+            labelPurple2.Visible = true;
+            edSendError2.Visible = true;
             // Blue has no sending meaning on this tab.
             labelBlue2.Visible = false;
             pictureBlue2.Visible = false;
@@ -354,6 +395,15 @@ public partial class MainForm : RibbonForm
             // Third group header at y = 265, below the deepest second-group row (236 to 241). Its
             // grid is gray and blue at 284, then green and red at 314.
             labelFlag3.Text = "Esito PA";
+            labelFlag3.Visible = true;
+            pictureGray3.Visible = true;
+            labelGray3.Visible = true;
+            pictureRed3.Visible = true;
+            labelRed3.Visible = true;
+            pictureGreen3.Visible = true;
+            labelGreen3.Visible = true;
+            pictureBlue3.Visible = true;
+            labelBlue3.Visible = true;
             labelGray3.Text = "Non inv./Att. notifica";
             labelRed3.Text = "Scartata da PA";
             labelGreen3.Text = "Accettata da PA";
@@ -422,6 +472,11 @@ public partial class MainForm : RibbonForm
             labelFlag2.Text = "Contabilizzata";
             labelGray2.Text = "Nessuna operazione";
             labelGreen2.Text = "Contabilizzata";
+            labelFlag2.Visible = true;
+            pictureGray2.Visible = true;
+            labelGray2.Visible = true;
+            pictureGreen2.Visible = true;
+            labelGreen2.Visible = true;
 
             // first column
             labelFlag2.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(120 * k, 0));
@@ -551,6 +606,14 @@ public partial class MainForm : RibbonForm
             labelBlack.Text = "Annullato";
             labelBlue.Text = "Registrato in OBVARIX";
             labelBlueX.Text = "Ordine di annullamento";
+            pictureYellow.Visible = true;
+            labelYellow.Visible = true;
+            pictureBlue.Visible = true;
+            labelBlue.Visible = true;
+            pictureBlack.Visible = true;
+            labelBlack.Visible = true;
+            pictureBlueX.Visible = true;
+            labelBlueX.Visible = true;
 
             // first column
             labelFlag1.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(29 * k, 0));
