@@ -482,8 +482,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     }
                     else
                     {
-                        currExpotedXml.Numfat = dCursor.GetCurrentItem().GetFieldValue("NUMFAT", false).ToString().Trim();
-                        currExpotedXml.DataFat = dCursor.GetCurrentItem().GetFieldValue("DATAFAT", false).ToString().Trim();
+                        currExpotedXml.Numfat = "";
+                        currExpotedXml.DataFat = "";
                         currExpotedXml.Signed = false;
                         currExpotedXml.SignError = tabControlMain.SelectedTabPage != xtraTabNotifiche ? InvoiceNotFound : "Notifica non disponibile nel db";
                         DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, currExpotedXml.SignError);
