@@ -24,14 +24,17 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
     {
         private void treeListInvioFE_CustomColumnSort(object sender, CustomColumnSortEventArgs e)
         {
-            // When either cell is empty, the result depends only on the sort direction and the two
-            // values are not compared.
-            if (String.IsNullOrEmpty(e.Node1.GetDisplayText(e.Column.AbsoluteIndex)) || String.IsNullOrEmpty(e.Node2.GetDisplayText(e.Column.AbsoluteIndex)))
+            // When either cell is empty, the result depends on which cell is empty and on the sort
+            // direction, and the two values are not compared. Two empty cells are equal.
+            bool empty1 = String.IsNullOrEmpty(e.Node1.GetDisplayText(e.Column.AbsoluteIndex));
+            bool empty2 = String.IsNullOrEmpty(e.Node2.GetDisplayText(e.Column.AbsoluteIndex));
+            if (empty1 || empty2)
             {
+                int emptyCmp = empty1 == empty2 ? 0 : (empty1 ? -1 : 1);
                 if (e.SortOrder==SortOrder.Ascending)
-                    e.Result = -1;
+                    e.Result = emptyCmp;
                 else if (e.SortOrder==SortOrder.Descending)
-                    e.Result = 1;
+                    e.Result = -emptyCmp;
 
                 return;
             }
