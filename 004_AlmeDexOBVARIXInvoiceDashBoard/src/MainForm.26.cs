@@ -470,11 +470,27 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             string strErrMsg = "";
                             string HTMLsource = XmlReaderClass.Xml2Html(XslSource, FileXmlBinary, ref strErrMsg);
 
-                            // A non-empty error message from Xml2Html is only logged. In that case
-                            // nothing is added to ReportInfo and no PDF is produced, so in merged
-                            // mode the document is simply missing from the output.
+                            // A non-empty error message from Xml2Html is logged and no PDF is
+                            // produced. In merged mode the document is listed in ReportInfo,
+                            // otherwise an error message is shown.
                             if (!String.IsNullOrEmpty(strErrMsg))
+                            {
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, strErrMsg);
+
+                                if (PrintReport)
+                                {
+                                    if (tabControlMain.SelectedTabPage == xtraTabOrdNSO)
+                                        ReportInfo.Add(String.Format("{0,-15} {1,-15} {2}", foundData[0].GetFieldValue("NUMORD", false).ToString().Trim(), foundData[0].GetFieldValue("DATAORD", false).ToString().Trim().Substring(6, 2) + "/" + foundData[0].GetFieldValue("DATAORD", false).ToString().Trim().Substring(4, 2) + "/" + foundData[0].GetFieldValue("DATAORD", false).ToString().Trim().Substring(0, 4), "Errore conversione documento Xml."));
+                                    else if (tabControlMain.SelectedTabPage == xtraTabNotifiche)
+                                        ReportInfo.Add(String.Format("{0,-34} {1,-15} {2}", foundData[0].GetFieldValue("TIPONOTIF", false).ToString().Trim(), foundData[0].GetFieldValue("DATANOTIF", false).ToString().Trim().Substring(6, 2) + "/" + foundData[0].GetFieldValue("DATANOTIF", false).ToString().Trim().Substring(4, 2) + "/" + foundData[0].GetFieldValue("DATANOTIF", false).ToString().Trim().Substring(0, 4), "Errore conversione documento Xml."));
+                                    else
+                                        ReportInfo.Add(String.Format("{0,-15} {1,-15} {2}", foundData[0].GetFieldValue("NUMFAT", false).ToString().Trim(), foundData[0].GetFieldValue("DATAFAT", false).ToString().Trim().Substring(6, 2) + "/" + foundData[0].GetFieldValue("DATAFAT", false).ToString().Trim().Substring(4, 2) + "/" + foundData[0].GetFieldValue("DATAFAT", false).ToString().Trim().Substring(0, 4), "Errore conversione documento Xml."));
+                                }
+                                else
+                                {
+                                    WinControl.DPErrorMessage("Errore in fase di conversione fatture xml.", WinCaption);
+                                }
+                            }
                             else
                             {
                                 // A null result counts as a failed conversion, while an empty
