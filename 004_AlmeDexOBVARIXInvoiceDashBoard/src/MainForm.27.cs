@@ -157,12 +157,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
             foreach (var attachment in e.mailMessage.eMailMsg.BodyParts) {
 
-                writeMsgReadFlag = true;
+                bool attachReadFlag = true;
 
                 attachName = "";
                 if (!string.IsNullOrEmpty(attachment.ContentType.Name)) {
                     attachName = attachment.ContentType.Name;
-                } else if (!string.IsNullOrEmpty(((MimeKit.MimePart)attachment).FileName)) {
+                } else if (attachment is MimeKit.MimePart && !string.IsNullOrEmpty(((MimeKit.MimePart)attachment).FileName)) {
                     attachName = ((MimeKit.MimePart)attachment).FileName;
                 }
 
@@ -176,19 +176,20 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     {
 
                         DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Lettura email " + e.mailMessage.eMailMsg.Subject);
-                        ImapGestioneEmailNSO(e, (MimeKit.MimePart)attachment, ref writeMsgReadFlag);
+                        ImapGestioneEmailNSO(e, (MimeKit.MimePart)attachment, ref attachReadFlag);
 
                     } else if (attachment.ContentType.Name != null && attachment.ContentType.Name.ToLower().Equals("postacert.eml")) {
 
                         for (int j = 0; j < ((MimeKit.MessagePart)attachment).Message.Attachments.Count(); j++) {
                             var att = ((MimeKit.MessagePart)attachment).Message.Attachments.ElementAt(j);
-                            MimeKit.MimePart fileName = (MimeKit.MimePart)att;
+                            MimeKit.MimePart fileName = att as MimeKit.MimePart;
 
                             DPSLogger.WriteLog(DPSLogger.LogLevel.INFO, "Lettura email " + e.mailMessage.eMailMsg.Subject);
-                            ImapGestioneEmailNSO(e, fileName, ref writeMsgReadFlag);
+                            ImapGestioneEmailNSO(e, fileName, ref attachReadFlag);
                         }
                     }
                 }
+                if (!attachReadFlag) writeMsgReadFlag = false;
             }
             if (imapServerNSO.MarkingOperation == TimingMarkingOperation.MARK_TIMING_OP_IMMEDIATE && writeMsgReadFlag) {
                 imapServerNSO.ifolder.AddFlags(e.Uid, MailKit.MessageFlags.Seen, true);
