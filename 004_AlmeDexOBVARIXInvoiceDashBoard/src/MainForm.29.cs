@@ -303,7 +303,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
             if (ok)
             {
-                TheUserCode = edSPPUser.EditValue.ToString();
+                TheUserCode = Convert.ToString(edSPPUser.EditValue);
                 // TheUserCode and ActionOnRedInvioce are set only when confirming. Cancel leaves
                 // TheUserCode empty.
                 ActionOnRedInvioce= Convert.ToInt32(rgAssignInvioceRed.EditValue);
