@@ -373,7 +373,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 var treeListGrid = treeListFattInvioPA;
 
                 treeListGrid.Nodes.Clear();
-                while (rdrTestataXml.Read())
+                while (rdrTestataXml != null && rdrTestataXml.Read())
                 {
                     // The row is sized from the grid's column count. The B2G layout then fills
                     // positions up to index + 9 = 13, so the grid needs at least 14 columns.
@@ -474,7 +474,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 else if (tabControlMain.SelectedTabPage == xtraTabAutoFatture)
                     treeListGrid = treeListAutoFatture;
                 treeListGrid.Nodes.Clear();
-                while (rdrTestataXml.Read())
+                while (rdrTestataXml != null && rdrTestataXml.Read())
                 {
                     object[] row = new object[treeListGrid.Columns.Count];
                     row[0] = null;
@@ -654,7 +654,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             else if (tabControlMain.SelectedTabPage == xtraTabFattRicevute)
             {
                 treeListFattRicevute.Nodes.Clear();
-                while (rdrTestataXml.Read())
+                while (rdrTestataXml != null && rdrTestataXml.Read())
                 {
                     // Cells are placed by AbsoluteIndex, so all 15 slots must cover the received
                     // grid's highest index.
