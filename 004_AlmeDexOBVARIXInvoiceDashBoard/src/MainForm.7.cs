@@ -324,6 +324,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         {
                             edRagSoc.EditValue = ((string)(SearchReturnValue["ENDPDESCR"])).Trim();
                         }
+                        else
+                        {
+                            edRagSoc.EditValue = "";
+                        }
                     }
                     else
                     {
@@ -333,9 +337,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         }
 
                         // In stand-alone mode the name falls back to surname and first name when
-                        // no company name was set. A value already in the box from an earlier
-                        // selection is kept.
-                        if ((edRagSoc.EditValue == null) || string.IsNullOrEmpty(edRagSoc.EditValue.ToString()))
+                        // the selected record has no company name.
+                        if ((SearchReturnValue["RAGIONESOC"] == null) || string.IsNullOrEmpty(((string)(SearchReturnValue["RAGIONESOC"])).Trim()))
                         {
                             edRagSoc.EditValue = (((string)(SearchReturnValue["COGNOME"])).Trim() + " " +
                                                   ((string)(SearchReturnValue["NOME"])).Trim());
@@ -486,9 +489,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 if (e.Node[2] == null)
                     return;
 
-                // Column 2 must hold numeric text here. A letter status such as "A" makes
-                // Convert.ToInt32 throw, unlike the decoding in the custom draw handler.
-                if (Convert.ToInt32(e.Node[2].ToString()) == 8)
+                // Column 2 is parsed as a number only when its first character is below 'A',
+                // as in the custom draw handler. A letter status never equals 8.
+                if ((Convert.ToInt32(e.Node[2].ToString()[0]) < 65) && (Convert.ToInt32(e.Node[2].ToString()) == 8))
                 {
                     e.Appearance.BackColor = AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.LineBgMailNotSent;
                 }
