@@ -84,13 +84,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             string xIsPA              = "";
             string xXmlSTR            = "";
             // Holds the invoice bytes of the current invoice. It is reused across loop iterations
-            // and only overwritten when a file is actually read.
+            // and set to null when the file of the current invoice cannot be read.
             byte[] xXml               = new byte[1];
             // Counts how many invoice files were loaded, not bytes. In zip mode the archive is
             // saved only when this is above zero.
             int    fileSize           = 0;
 
-            List<TreeListNode> selNodes = invoiceTable.GetAllCheckedNodes();
+            List<TreeListNode> selNodes = (invoiceTable != null) ? invoiceTable.GetAllCheckedNodes() : new List<TreeListNode>();
             if (selNodes.Count > 0)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Fatture da inviare = " + selNodes.Count.ToString());
@@ -250,8 +250,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             }
 
                             // Unsigned files are stored in TESTAXML.FILEXML, while p7m files are
-                            // read from RIGHEXML further down. A read error only logs, so the
-                            // previous xXml content is kept.
+                            // read from RIGHEXML further down. A read error is logged and leaves
+                            // xXml null, so the invoice is not sent.
                             if (!xTipoFirma.ToLower().Equals("p7m"))
                             {
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Lettura xml da TESTAXML");
@@ -263,17 +263,23 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 catch (Exception exc)
                                 {
                                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore lettura file XML : " + exc.Message);
+                                    xXml = null;
                                 }
-                                ++fileSize;
+                                if (xXml != null) ++fileSize;
                             }
                         }
                         else
                         {
                             DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Nessun record trovato per la fattura selezionata.");
+                            // The grid shows the date as dd/MM/yyyy and the report wants yyyyMMdd;
+                            // the B2G list has an extra column at 3, so its date and number sit one
+                            // place further right.
+                            int    xDateCol  = (invoiceTable == treeListFattInvioPA) ? 4 : 3;
+                            string xGridDate = xNode.GetValue(xDateCol).ToString();
                             xMailExtraData = new MailExtraData(new object[] { Convert.ToInt32(xNode.GetValue(invoiceTable.Columns.Count - 1).ToString()),
                                                                                                0,
-                                                                                               xData.GetCurrentItem().GetFieldValue("NUMFAT",  false).ToString().Trim(),
-                                                                                               xData.GetCurrentItem().GetFieldValue("DATAFAT", false).ToString().Trim(),
+                                                                                               xNode.GetValue(xDateCol + 1).ToString().Trim(),
+                                                                                               xGridDate.Substring(6, 4) + xGridDate.Substring(3, 2) + xGridDate.Substring(0, 2),
                                                                                                false,
                                                                                                "Nessun record trovato per la seleziona immessa",
                                                                                                 "",
@@ -307,6 +313,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         if (xTipoFirma.ToLower().Equals("p7m"))
                         {
                             IDataReader xdr = null;
+                            xXml = null;
                             DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Lettura xml da RIGHEXML");
                             DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Sql = SELECT MIN(IDRIGA) AS RIGA FROM RIGHEXML WHERE IDTESTATA = " + xNode.GetValue(invoiceTable.Columns.Count - 1).ToString());
                             System.Diagnostics.Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] btSendEmail - lettura xml da RIGHEXML");
@@ -314,7 +321,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                             if (dmodule.dbTableRigheXml.ExecuteQuery("SELECT MIN(IDRIGA) AS RIGA FROM RIGHEXML WHERE IDTESTATA = " + xNode.GetValue(invoiceTable.Columns.Count - 1).ToString(), ref xdr, true, xTr, false) == 0)
                             {
-                                // If the query succeeds but returns no row, xXml is left unchanged
+                                // If the query succeeds but returns no row, xXml stays null
                                 // and fileSize is not incremented.
                                 if (xdr.Read())
                                 {
@@ -358,6 +365,16 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 }
                                 xdr.Dispose();
                             }
+                        }
+
+                        if (xXml == null)
+                        {
+                            MailReport.SendMailError++;
+                            MailReport.mailList[MailReport.mailList.Count - 1].SetValue(5, "Errore lettura file XML");
+                            MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, false);
+                            UpdateSendMailStatus(idTestata, false, "Errore lettura file XML", "", xTr);
+                            xTr = null;
+                            continue;
                         }
 
                         if (dmodule.ConfigData.ZipMultipleInvoice)
@@ -428,8 +445,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                     {
                                         string xSuffix = xTipoFirma.ToLower().Equals("p7m") ? "xml.p7m" : "xml";
 
-                                        // A failed hub write is only logged, and the invoice is
-                                        // still marked delivered below.
+                                        // A failed hub write is logged and passed on to the outer
+                                        // handler, which marks the invoice as not delivered.
                                         try
                                         {
                                             if (dmodule.ConfigData.UseVARHUB)
@@ -444,6 +461,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                         catch (Exception ex)
                                         {
                                             DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore salvataggio file : " + ex.Message);
+                                            throw;
                                         }
 
                                         MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, true);
@@ -527,9 +545,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             {
                                 try
                                 {
-                                    // In zip mode the concurrency check and the status update use
-                                    // only the last invoice processed: idTestata and updCount
-                                    // still hold its values.
+                                    // In zip mode the concurrency check uses only the last
+                                    // invoice processed: idTestata and updCount still hold its
+                                    // values.
                                     CDataCursor xTmpData = dmodule.dbTableTestaXml.Select2("IDTESTATA = " + idTestata, null, false, xTr);
                                     newUpdCount = (!xTmpData.Eof) ? Convert.ToInt32(xTmpData.GetCurrentItem().GetFieldValue("UPDCOUNT", false)) : 0;
                                     if (updCount == (newUpdCount - 1))
@@ -544,9 +562,18 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                         {
                                             File.Move(MailAttachName, dmodule.ConfigData.GenericHUBFePath + "\\" + Path.GetFileName(MailAttachName));
                                         }
-                                        MailReport.mailList[MailReport.mailList.Count - 1].SetValue(4, true);
-                                        ++MailReport.SendedMail;
-                                        UpdateSendMailStatus(idTestata, true, null, "", xTr);
+                                        for (int j = 0; j < MailReport.mailList.Count; j++)
+                                        {
+                                            if (string.IsNullOrEmpty(MailReport.mailList[j].GetValueAsString(4)))
+                                            {
+                                                MailReport.mailList[j].SetValue(4, true);
+                                                ++MailReport.SendedMail;
+                                                UpdateSendMailStatus(MailReport.mailList[j].GetValueAsString(0), true, null, "", xTr);
+                                                // The call ends the transaction it is given; the next
+                                                // invoice gets one of its own.
+                                                xTr = null;
+                                            }
+                                        }
                                     }
                                     else
                                     {

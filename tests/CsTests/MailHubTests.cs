@@ -331,6 +331,31 @@ namespace CsTests
     }
 
     [Fact]
+    public void InZipModeTheVarHubTakesOneArchiveAndEveryInvoiceIsMarkedDelivered()
+    {
+      Company();
+      string fe = Path.Combine(work, "varhub-fe");
+      Directory.CreateDirectory(fe);
+      Setting(DataModule.CFGENABLEVARHUB, null, 1);
+      Setting(DataModule.CFGVARHUBFEFOLDER, fe, 0);
+      Setting(DataModule.CFGZIPMULTIPLEINVOCES, null, 1);
+      const string second = "IT01234567890_00002";
+      Store(second);
+
+      MainForm form = Dashboard();
+      Check(form, "FT-1");
+      Check(form, "FT-2");
+      Click(form, "btSendEmail");
+      Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report consegna fatture ad HUB") && s.Contains("Fatture consegnate : 2"));
+      Assert.Single(Directory.GetFiles(fe, "*.zip"));
+      foreach (string sent in new[] { Invoice, second })
+      {
+        Assert.Equal('4', InvoiceStatus.GetStatus(Status(sent), InvoiceStatus.StatoFatturaIndex.SENDER));
+        Assert.Equal("5A Consegnata a Var Hub, in attesa spedizione", History(sent).Last());
+      }
+    }
+
+    [Fact]
     public void AWrongMailboxPasswordGivesTheConnectionErrorAndLeavesTheInvoices()
     {
       Company();
