@@ -569,9 +569,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     @"<IFISID>" + edFiscalId.Text + "</IFISID>" +
                         @"<CFGSET>S</CFGSET>" +
                     @"</PARAM>";
-                    // retVal now holds the companion's result, which replaces the invoice's result
-                    // in the message shown below.
-                    retVal = MainDll.InsertNotificationToDB(xml_import);
+                    // The companion's result is shown on its own; retVal keeps the invoice's result
+                    // for the message shown below.
+                    int retNotif = MainDll.InsertNotificationToDB(xml_import);
+                    if (retNotif < 0)
+                        WinControls.WinControl.DPErrorMessage(Utility.GetErrorMsgByCode("InsertNotificationToDB", retNotif), "Fattura Elettronica Pro");
+                    else if (retNotif > 0)
+                        WinControls.WinControl.DPMessage(Utility.GetErrorMsgByCode("InsertNotificationToDB", retNotif), "Fattura Elettronica Pro");
                     if (_remove)
                     {
                         try
@@ -615,8 +619,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     @"<IFISID>" + edFiscalId.Text + "</IFISID>" +
                         @"<CFGSET>S</CFGSET>" +
                     @"</PARAM>";
-                    retVal = MainDll.InsertNSOmetadataToDB(xml_import);
-                    if (retVal == 0 && _remove)
+                    int retMeta = MainDll.InsertNSOmetadataToDB(xml_import);
+                    if (retMeta < 0)
+                        WinControls.WinControl.DPErrorMessage(Utility.GetErrorMsgByCode("InsertNSOmetadataToDB", retMeta), "Fattura Elettronica Pro");
+                    else if (retMeta > 0)
+                        WinControls.WinControl.DPMessage(Utility.GetErrorMsgByCode("InsertNSOmetadataToDB", retMeta), "Fattura Elettronica Pro");
+                    if (retMeta == 0 && _remove)
                     {
                         try
                         {
