@@ -158,13 +158,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (!string.IsNullOrEmpty(where))
                 sql += "WHERE " + where;
 
-            // Oracle has no TOP or LIMIT in this form, so the cap becomes a ROWNUM condition in
-            // the WHERE clause, added before ORDER BY. The keyword depends on whether a filter
-            // already opened WHERE.
-            if (dbms.Contains("oracle"))
-                sql += (string.IsNullOrEmpty(where) ? "WHERE" : " AND") + " ROWNUM <= " + maxRecords + " ";
-
             sql += "ORDER BY " + logTable + ".DATA DESC, " + logTable + ".ORA DESC ";
+
+            // Oracle has no TOP or LIMIT in this form, so the ordered query is wrapped and the cap
+            // becomes a ROWNUM condition on the outer query, applied after the ordering.
+            if (dbms.Contains("oracle"))
+                sql = "SELECT * FROM (" + sql + ") WHERE ROWNUM <= " + maxRecords + " ";
 
             // LIMIT and FETCH FIRST must come after ORDER BY, so these dialects are handled only
             // once the ordering clause is in place.
