@@ -87,7 +87,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     hWnd = ShowPdfClass.FindWindowByCaption(IntPtr.Zero, "Fattura Elettronica Pro - Visualizzatore file ");
                 else
                     hWnd = ShowPdfClass.FindWindowEx(parentHandle, IntPtr.Zero, null, "Fattura Elettronica Pro - Visualizzatore file ");
-                if (hWnd == IntPtr.Zero)
+                pdfForm = Form.FromHandle(hWnd) as PdfViewerFormMT;
+                if (pdfForm == null)
                 {
                     pdfForm = new PdfViewerFormMT(dmodule, pdfName, hasAttach, attachList, attachFile);
                     // The caption must match the text used in the lookup above exactly, trailing
@@ -100,9 +101,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 }
                 else
                 {
-                    // FromHandle returns a form only for a window created in this process. The
-                    // cast assumes the window found by caption is a PdfViewerFormMT.
-                    pdfForm = (PdfViewerFormMT)Form.FromHandle(hWnd);
                     pdfForm.OpenPdfTab(dmodule, pdfName, hasAttach, attachList, attachFile);
                 }
             }
@@ -136,12 +134,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 //check se già aperta
                 IntPtr hWnd = new IntPtr();
                 // Without a host, a window is searched for whose text contains the caption, and
-                // the first match is reused.
+                // the first match is reused when it is a viewer of this process.
                 if (parentHandle == new IntPtr())
                     hWnd = DPFindWindows.FindWindowsWithText("Fattura Elettronica Pro - Visualizzatore file ").FirstOrDefault();
                 else
                     hWnd = ShowPdfClass.FindWindowEx(parentHandle, IntPtr.Zero, null, "Fattura Elettronica Pro - Visualizzatore file ");
-                if (hWnd == IntPtr.Zero)
+                pdfForm = Form.FromHandle(hWnd) as PdfViewerFormMT;
+                if (pdfForm == null)
                 {
                     pdfForm = new PdfViewerFormMT(skinName, pdfName, 0);
                     pdfForm.Text = "Fattura Elettronica Pro - Visualizzatore file ";
@@ -162,7 +161,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             Screen m_primaryDisplay = Screen.AllScreens.ElementAtOrDefault(0);
                             var scr = Screen.FromHandle(parentHandle);
                             Screen screen2 = Screen.AllScreens.FirstOrDefault(s => s != m_primaryDisplay) ?? m_primaryDisplay;
-                            if (m_primaryDisplay == scr)
+                            if (m_primaryDisplay.Equals(scr))
                             {
                                 //finestra principale su screen 1, metto su screen2
                                 pdfForm.Left =  screen2.WorkingArea.Left + (screen2.Bounds.Size.Width  / 2) - (pdfForm.Size.Width  / 2);
@@ -194,7 +193,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 }
                 else
                 {
-                    pdfForm = (PdfViewerFormMT)Form.FromHandle(hWnd);
                     // An existing viewer gets a new tab titled "Report " plus Title instead of a
                     // second window.
                     pdfForm.OpenPdfTab(pdfName, 0, "Report " + Title);
