@@ -252,7 +252,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
 			this.btPwd.Properties.UseSystemPasswordChar = true;
 			this.btPwd.Size = new System.Drawing.Size(157, 22);
 			this.btPwd.TabIndex = 7;
-			this.btPwd.Click += new System.EventHandler(this.btPwd_Click);
+			this.btPwd.ButtonClick += new DevExpress.XtraEditors.Controls.ButtonPressedEventHandler(this.btPwd_Click);
 			// 
 			// labelControl3
 			// 
