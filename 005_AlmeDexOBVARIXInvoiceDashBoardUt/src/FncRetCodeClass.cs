@@ -281,7 +281,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
         {
             get
             {
-                return -1101;
+                return -1102;
             }
         }
 
