@@ -475,9 +475,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                 }
                 catch (Exception exc)
                 {
-                    // A decoding exception is only logged. Execution then goes on with whatever
-                    // the reader holds and binxml as it was.
+                    // A decoding exception is logged and the import stops with a file reading
+                    // error.
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "SetInvoiceToDB - Errore decodifica p7m : " + exc.Message);
+                    return FncRetCodeClass.FileReadingError;
                 }
             }
             else
