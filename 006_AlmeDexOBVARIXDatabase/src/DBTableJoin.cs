@@ -487,16 +487,17 @@ namespace AlmeDex.OBVARIX.Database
                     ActualIndex--;
                     if (ActualIndex > 0 || ActualIndex < this.TotRec)
                     {
-                        if (ActualIndex <= 0)
+                        if (ActualIndex < 0)
                         {
+                            ActualIndex = 0;
                             Bof = true;
                         }
                         else
                         {
                             ClearObjectField();
                             SetNewRecordValues();
+                            Bof = false;
                         }
-                        Bof = false;
                     }
                     else
                     {
