@@ -138,7 +138,8 @@ namespace AlmeDex.OBVARIX.Database
         /// <summary>
         /// Crypted String/Text values are encrypted unless IsInternal is true, which marks the
         /// value as already encrypted. For crypted fields the length check applies to the
-        /// ciphertext. Strings longer than StringSize keep StringSize-1 characters: size 10 with a
+        /// ciphertext, and the plaintext is shortened until its ciphertext fits. Other strings
+        /// longer than StringSize keep StringSize-1 characters: size 10 with a
         /// 12-character input keeps 9. Null becomes "" for strings and 0 for Double/Float, and
         /// other types are stored as given. IsSetNewValue is always set to true.
         /// </summary>
@@ -150,7 +151,13 @@ namespace AlmeDex.OBVARIX.Database
                 {
                     if (value != null)
                     {
-                        string strSet = IsInternal ? Convert.ToString(value) : RijndaelAlg.EncryptData(Convert.ToString(value));
+                        string plain = Convert.ToString(value);
+                        string strSet = IsInternal ? plain : RijndaelAlg.EncryptData(plain);
+                        while (!IsInternal && strSet.Length > this.StringSize && plain.Length > 0)
+                        {
+                            plain = plain.Substring(0, plain.Length - 1);
+                            strSet = RijndaelAlg.EncryptData(plain);
+                        }
                         if (strSet.Length > this.StringSize)
                         {
                             this.FieldValue = strSet.Substring(0, this.StringSize - 1);
