@@ -210,7 +210,7 @@ namespace AlmeDex.OBVARIX.Logger
               }
             }
 
-            if (logsData[TargetCfgName]["ACTIVATE"] != null)
+            if (logsData[TargetCfgName] != null && logsData[TargetCfgName]["ACTIVATE"] != null)
             {
               // Only the exact values "s" or "y", in either case, enable logging. Any other value,
               // including "YES", disables it.
@@ -231,7 +231,7 @@ namespace AlmeDex.OBVARIX.Logger
               destination = logsData["GLOBALS"]["TYPE"];
             }
 
-            if (logsData[TargetCfgName]["LEVEL"] != null)
+            if (logsData[TargetCfgName] != null && logsData[TargetCfgName]["LEVEL"] != null)
             {
               LogLevel = logsData[TargetCfgName]["LEVEL"].ToString();
             }
@@ -244,7 +244,7 @@ namespace AlmeDex.OBVARIX.Logger
             // LogLevel stays "i".
             if (!LogLevel.Equals(level)) level = LogLevel;
 
-            if (logsData[TargetCfgName]["TYPE"] != null)
+            if (logsData[TargetCfgName] != null && logsData[TargetCfgName]["TYPE"] != null)
             {
               LogDestination = logsData[TargetCfgName]["TYPE"].ToString();
             }
@@ -409,7 +409,8 @@ namespace AlmeDex.OBVARIX.Logger
                 catch (Exception ex)
                 {
                   LastError = "Creazione db di log fallita : " + ex.Message;
-                  // Creation failure leaves IsLogInit as set from the INI, while returning -2.
+                  // Creation failure resets IsLogInit, while returning -2.
+                  IsLogInit = false;
                   return -2;
                 }
               }
@@ -465,7 +466,7 @@ namespace AlmeDex.OBVARIX.Logger
               levelTo = NLog.LogLevel.Fatal;
               break;
             case "f":
-              levelFrom = levelTo = NLog.LogLevel.Error;
+              levelFrom = levelTo = NLog.LogLevel.Fatal;
               break;
             case "d":
               levelFrom = NLog.LogLevel.Debug;
