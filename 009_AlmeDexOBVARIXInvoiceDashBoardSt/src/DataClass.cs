@@ -69,8 +69,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
         }
 
         /// <summary>
-        /// Serialize sets this to true and does not reset it, so after saving, ConnStr returns
-        /// ciphertext until SetCrypt(false) is called.
+        /// Serialize sets this to true while writing and resets it to false afterwards, so ConnStr
+        /// returns ciphertext only while saving.
         /// </summary>
         public void SetCrypt(bool isCrypt)
         {
@@ -104,6 +104,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
 
             xs.Serialize(fs, this);
             fs.Close();
+
+            for (int i = 0; i < CompanyItems.Count; i++)
+                CompanyItems[i].SetCrypt(false);
         }
 
         /// <summary>
@@ -223,6 +226,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
 
             xs.Serialize(fs, this);
             fs.Close();
+
+            for (int i = 0; i < UserItems.Count; i++)
+                UserItems[i].SetCrypt(false);
         }
 
         public UserClass Deserialize(string path)

@@ -113,7 +113,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config.Utilities
             }
             finally
             {
-                // Serialize leaves the items passing their stored (encrypted) text through.
+                // Serialize leaves the items passing their stored (encrypted) text through when it throws.
                 foreach (CompanyItem item in ditte.CompanyItems)
                     item.SetCrypt(false);
             }
