@@ -124,7 +124,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
                 String aParam = "<PARAM>";
                 aParam += "<CONTYPE>odbc</CONTYPE>";
                 aParam += "<STRCOM></STRCOM>";
-                aParam += "<STRDIT>" + dittaform.results.company.ConnStr.Trim() + "</STRDIT>";
+                aParam += "<STRDIT>" + System.Security.SecurityElement.Escape(dittaform.results.company.ConnStr.Trim()) + "</STRDIT>";
                 aParam += "<CODDIT>" + dittaform.results.company.Codice.Trim() + "</CODDIT>";
                 aParam += "<ESER></ESER>";
                 aParam += (dittaform.results.user != null ? ("<USER>" + dittaform.results.user.Trim() + "</USER>") : ("<USER></USER>"));

@@ -307,7 +307,7 @@ namespace LorbeLor
                 }
 
                 //accedo al database
-                string paramTest = "<PARAM><CONTYPE>odbc</CONTYPE><STRCOM></STRCOM><STRDIT>" + ci.ConnStr + "</STRDIT ><SER></SER><CODDIT></CODDIT><ESER></ESER><USER>SPPSVC</USER><IDFIS></IDFIS><KEY1></KEY1><KEY2></KEY2><KEY3></KEY3><FLAGS></FLAGS></PARAM>";
+                string paramTest = "<PARAM><CONTYPE>odbc</CONTYPE><STRCOM></STRCOM><STRDIT>" + System.Security.SecurityElement.Escape(ci.ConnStr) + "</STRDIT ><SER></SER><CODDIT></CODDIT><ESER></ESER><USER>SPPSVC</USER><IDFIS></IDFIS><KEY1></KEY1><KEY2></KEY2><KEY3></KEY3><FLAGS></FLAGS></PARAM>";
 
                 verDB = serviceCfgDB.FindElement(ci.ID);
                 WriteLog("VerDB (CfgDB) = " + verDB.ToString(), Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
