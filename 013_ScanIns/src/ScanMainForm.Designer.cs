@@ -1312,7 +1312,7 @@ namespace ScanIns
             System.Diagnostics.Trace.WriteLine(DateTime.Now.ToString("[dd/MM/yyyy HH:mm:ss.fff] ") + "ScanIns.exe : tipo di compressione settata = " + axScanner1.TIFCompression.ToString());
 
             //Setto i DPI richiesti
-            if ((int)this.edDPI.EditValue > 0)
+            if (System.Convert.ToInt32(this.edDPI.EditValue) > 0)
                 axScanner1.DPI = System.Convert.ToInt16(this.edDPI.EditValue);
             else
                 axScanner1.DPI = 200;
@@ -1391,7 +1391,7 @@ namespace ScanIns
                 ConfigAppl.ScanCfg.NumColori = (string)this.rgNumColors.EditValue;
                 ConfigAppl.ScanCfg.TipoCompressione = (string)this.barEditItem2.EditValue;
 
-                ConfigAppl.ScanCfg.DPI = (int)this.edDPI.EditValue;
+                ConfigAppl.ScanCfg.DPI = System.Convert.ToInt32(this.edDPI.EditValue);
                 ConfigAppl.ScanCfg.NonMostrareInterfaccia = (bool)this.cbNotInterface.EditValue;
                 ConfigAppl.ScanCfg.SalvaInPdf = (bool)this.cbSaveAsPdf.EditValue;
                 ConfigAppl.ScanCfg.PagePdf = this.barPDFPage.EditValue.ToString();
@@ -1414,6 +1414,9 @@ namespace ScanIns
                     if (System.IO.File.Exists(sPath_TEMP_ + "\\ScanIns.cfg") == true)
                         System.IO.File.Delete(sPath_TEMP_ + "\\ScanIns.cfg");
                 }
+                string sPath_LOCAL_ = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) + "\\ZalsaLin\\ScanIns";
+                if (System.IO.File.Exists(sPath_LOCAL_ + "\\ScanIns.cfg") == true)
+                    System.IO.File.Delete(sPath_LOCAL_ + "\\ScanIns.cfg");
                 this.RadioGroupPagine.EditValue = 0;
                 this.rgNumColors.EditValue = Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnMaxColori);
                 this.barEditItem2.EditValue = Utilities.DPMsgRead((int)DPMsg_ScanIns.ccitt3Compression);
@@ -1509,6 +1512,11 @@ namespace ScanIns
                         System.Diagnostics.Trace.WriteLine(DateTime.Now.ToString("[dd/MM/yyyy HH:mm:ss.fff]") + " ScanIns.exe : salvataggio file " + FileToAcquire + " eseguito correttamente.");
                         Application.Exit();
                     }
+                }
+                else
+                {
+                    System.Diagnostics.Trace.WriteLine(DateTime.Now.ToString("[dd/MM/yyyy HH:mm:ss.fff]") + " ScanIns.exe : salvataggio file " + FileToAcquire + " fallito.");
+                    new DPSExceptDlgEx(DPSExceptDlgEx.DPSDlgType.dtError, Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnErrCreaDoc) + Environment.NewLine + FileToAcquire + Environment.NewLine + Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnDtap), Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnTitle), "", this.defaultLookAndFeel1.LookAndFeel.SkinName);
                 }
             }
             catch (Exception ex)
