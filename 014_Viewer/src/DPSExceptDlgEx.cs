@@ -38,6 +38,9 @@ namespace Viewer
         [DllImport("Gdi32.dll")]
         private static extern IntPtr CreateDC(string lpszDriver, string lpszDeviceName, string lpszOutput, IntPtr devMode);
 
+        [DllImport("Gdi32.dll")]
+        private static extern bool DeleteDC(IntPtr hDC);
+
         protected override void Dispose(bool disposing)
         {
             if ((disposing) && (components != null))
@@ -226,7 +229,9 @@ namespace Viewer
         {
             IntPtr hDC = CreateDC("DISPLAY", null, null, IntPtr.Zero);
             
-            return Convert.ToInt32(GetDeviceCaps(hDC, logPixelOrientation));
+            int caps = GetDeviceCaps(hDC, logPixelOrientation);
+            DeleteDC(hDC);
+            return Convert.ToInt32(caps);
         }
 
         /// <summary>
