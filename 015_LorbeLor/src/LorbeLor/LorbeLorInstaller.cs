@@ -89,10 +89,14 @@ namespace LorbeLor
                 try
                 {
                     sc.Start();
-                    // Blocks with no timeout until the service reports Running.
-                    sc.WaitForStatus(ServiceControllerStatus.Running);
+                    // Waits at most 30 seconds for Running, so a service that stops while starting
+                    // does not hold the installer.
+                    sc.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30));
                 }
                 catch (System.InvalidOperationException)
+                {
+                }
+                catch (System.ServiceProcess.TimeoutException)
                 {
                 }
             }
