@@ -34,15 +34,13 @@ namespace LorbeLor
     {
         public List<CompanyItemDB> CompanyItemsDB;
         /// <summary>
-        /// Static, so every instance shares one mutex, and each constructor call replaces it with a
-        /// new one.
+        /// Static, so every instance shares one mutex, created once for the type.
         /// </summary>
-        static Mutex mut;
+        static Mutex mut = new Mutex();
 
         public ServiceCfgDB()
         {
             CompanyItemsDB = new List<CompanyItemDB>();
-            mut = new Mutex();
         }
 
         /// <summary>
