@@ -17,7 +17,6 @@ namespace AlmeDex.OBVARIX.FEP
        public static Int32 FepRevisionPart=0;
 
        // property to hold min version required to talk to new style fep tables
-       [ThreadStatic]
        public static int MinVerNewCreateTablesRetVal=10016;
 
        // max version number can be at most 999.99.99.99
