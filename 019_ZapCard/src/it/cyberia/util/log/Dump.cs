@@ -358,7 +358,7 @@ namespace it.cyberia.util.log
 		public static void ThrowException(object s, Exception e){
            
 			string dump = String.Format("Exception: {0} {1}", s, ((e != null)?(e.Message):("")));
-			Error(dump);
+			Error((object)dump);
 			if(e != null){
 				throw e;
 			} else {
