@@ -111,7 +111,6 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         // below has already decided, so the generic save at the end of the block
                         // is skipped.
                         bool statusHandled = false;
-                        // vedi issue 659
                         if (dmodule.ConfigData.ConfermaDaContabilizzare &&
                             (dmodule.ConfigData.AbilitaGestioneDirittoCambiaStatoFR && dmodule.ConfigData.AbilitaContabilizPerUtente))
                         {
@@ -228,7 +227,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
             // Menu 5 forces tab code 5 whatever page is selected, so the query builder treats that
             // menu as tab 5.
-            filterValue.tabselected = MenuId == 5 ? 5 : tabControlMain.SelectedTabPageIndex; // v. Issue 557
+            filterValue.tabselected = MenuId == 5 ? 5 : tabControlMain.SelectedTabPageIndex;
             // The direct cast requires barSoloPA to hold a bool.
             filterValue.onlyFattPA = (bool)barSoloPA.EditValue;
             filterValue.selDocRicezType = rgSelectType.EditValue != null ? Convert.ToInt32(rgSelectType.EditValue) : 0;

@@ -18,7 +18,7 @@ namespace CsTests
   [Collection("Database")]
   public class BridgeActionTests : IDisposable
   {
-    readonly string work = Path.Combine(Path.GetTempPath(), "BridgeActionTests17-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "BridgeActionTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 
     /// <summary>Makes the company's databases from the ERP stand-in, creates its tables (Configure) and opens it (Initialize).</summary>

@@ -22,7 +22,7 @@ namespace CsTests
   public class ConfigTests : IDisposable
   {
     const string Host = "127.0.0.1", User = "fep@pec.test", Password = "fep-pass";
-    readonly string work = Path.Combine(Path.GetTempPath(), "ConfigTests21-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "ConfigTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     readonly string param;
     readonly Timer answer = new Timer { Interval = 200 };
@@ -123,7 +123,7 @@ namespace CsTests
       F<TextEdit>(form, "edSmtp1").Text = Host;
       F<SpinEdit>(form, "edSmtpPort1").Value = 10025;
       F<TextEdit>(form, "edMailAddrPrincipale").Text = User;
-      F<TextEdit>(form, "edIPServiceVARHUB").Text = "hub.i21.test";
+      F<TextEdit>(form, "edIPServiceVARHUB").Text = "hub.config.test";
       F<CheckEdit>(form, "cbSplitFESummary").Checked = true;
       F<SpinEdit>(form, "edNumMaxReordView").Value = 250;
       Click(form, "btOK");
@@ -133,12 +133,12 @@ namespace CsTests
       DataModule.CConfigData stored = Stored();
       Assert.Equal(new object[] { Host, 10143, User, Password, User, "TLS12", "INBOX" },
         new object[] { stored.ImapSrv1, stored.ImapPort1, stored.SrvUser1, stored.SrvPwd1, stored.MailFrom1, stored.ProtocolSrv1, stored.Imap1FolderName });
-      Assert.Equal("hub.i21.test", stored.VARHUBSrvDedicato);
+      Assert.Equal("hub.config.test", stored.VARHUBSrvDedicato);
       Assert.True(stored.SummarySplitFE1Chart);
       Assert.Equal(250, stored.NumMaxRecordShow);
 
       form = Open<ConfigForm>(60);
-      Assert.Equal(new object[] { Host, 10143m, User, Password, "TLS12", "INBOX", "hub.i21.test", true, 250m },
+      Assert.Equal(new object[] { Host, 10143m, User, Password, "TLS12", "INBOX", "hub.config.test", true, 250m },
         new object[] { F<TextEdit>(form, "edImap1").Text, F<SpinEdit>(form, "edImapPort1").Value, F<TextEdit>(form, "edMailUser1").Text,
                        F<TextEdit>(form, "edMailPwd1").Text, F<ComboBoxEdit>(form, "cbProtocol").EditValue, F<ComboBoxEdit>(form, "cbEMailPathDownl").EditValue,
                        F<TextEdit>(form, "edIPServiceVARHUB").Text, F<CheckEdit>(form, "cbSplitFESummary").Checked, F<SpinEdit>(form, "edNumMaxReordView").Value });

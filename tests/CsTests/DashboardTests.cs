@@ -21,7 +21,7 @@ namespace CsTests
   [Collection("Database")]
   public class DashboardTests : IDisposable
   {
-    readonly string work = Path.Combine(Path.GetTempPath(), "DashboardTests18-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "DashboardTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     /// <summary>The texts of the modal windows answered so far, in order.</summary>
     readonly List<string> shown = new List<string>();

@@ -54,7 +54,7 @@ namespace CsTests
 
     public MailHubTests()
     {
-      work = Path.Combine(Path.GetTempPath(), "i19-mailhub-" + run);
+      work = Path.Combine(Path.GetTempPath(), "mailhub-" + run);
       Directory.CreateDirectory(work);
       watch.Tick += (s, e) =>
       {
@@ -79,7 +79,7 @@ namespace CsTests
         hub.Kill();
       using (ImapClient imap = Imap())
       {
-        IList<UniqueId> mine = imap.Inbox.Search(SearchQuery.FromContains("i19-" + run));
+        IList<UniqueId> mine = imap.Inbox.Search(SearchQuery.FromContains("mailhub-" + run));
         if (mine.Count > 0)
         {
           imap.Inbox.AddFlags(mine, MessageFlags.Deleted, true);
@@ -129,7 +129,7 @@ namespace CsTests
       dm.dbTablePECCfg.ClearAllFieldsValue();
       foreach (var field in new Dictionary<string, object> {
         { "IMAPSRV1", Host }, { "IMAPPORT1", 10143 }, { "SMTPSRV1", Host }, { "SMTPPORT1", 10025 }, { "SRVUSER1", Mailbox }, { "SRVPWD1", password },
-        { "EMAILUSR1", "azienda-i19-" + run + "@pec.test" }, { "DELMSG1", "N" }, { "MAILFOLDER1", "INBOX" }, { "PROTOCOLSRV1", "TLS12" },
+        { "EMAILUSR1", "azienda-mailhub-" + run + "@pec.test" }, { "DELMSG1", "N" }, { "MAILFOLDER1", "INBOX" }, { "PROTOCOLSRV1", "TLS12" },
         { "SDI1SEND", sdi1Send }, { "SDISTDN", sdiStdn }, { "UTENTE", "MARIO" }, { "ULT_AGG", "20240315" } })
         dm.dbTablePECCfg.SetFieldValue(field.Key, field.Value);
       Assert.Equal(0, dm.dbTablePECCfg.Insert(null));
@@ -242,7 +242,7 @@ namespace CsTests
       Assert.Contains(shown, s => s.StartsWith("Fattura Elettronica Pro - Report invio email") && s.Contains("Email inviate : 1"));
       Assert.Equal('4', InvoiceStatus.GetStatus(Status(Invoice), InvoiceStatus.StatoFatturaIndex.SENDER));
       Assert.Equal("28 Invio tramite email eseguito correttamente", History(Invoice).Last());
-      MimeMessage mail = Delivered("azienda-i19-" + run, 1).Single();
+      MimeMessage mail = Delivered("azienda-mailhub-" + run, 1).Single();
       Assert.Equal("Invio fatture", mail.Subject);
       MimePart file = mail.Attachments.OfType<MimePart>().Single();
       Assert.Equal(Invoice + ".xml", file.FileName);
@@ -261,7 +261,7 @@ namespace CsTests
     public void ReceivingFromTheMailboxStoresTheInvoiceAndAppliesTheDeliveryReceipt()
     {
       Company();
-      string sdi = "sdi-i19-" + run + "@pec.test";
+      string sdi = "sdi-mailhub-" + run + "@pec.test";
       Pec("sdi01@pec.fatturapa.it", sdi);
       var mail = new MimeMessage { Subject = "Invio file " + run };
       mail.From.Add(MailboxAddress.Parse(sdi));

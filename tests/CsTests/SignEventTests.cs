@@ -25,7 +25,7 @@ namespace CsTests
   public class SignEventTests : IDisposable
   {
     const string CardKey = @"Software\Cyberia\ZapCard\Plugins\StandInCard";
-    readonly string work = Path.Combine(Path.GetTempPath(), "SignEventTests20-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "SignEventTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     readonly List<string> events = new List<string>();
 

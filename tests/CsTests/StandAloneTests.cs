@@ -23,7 +23,7 @@ namespace CsTests
   public class StandAloneTests : IDisposable
   {
     const string Key = "<PARAM><KEY2>0123456789abcdef</KEY2></PARAM>";
-    readonly string work = Path.Combine(Path.GetTempPath(), "StandAloneTests-i23-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "StandAloneTests-" + Guid.NewGuid().ToString("N"));
     readonly string saved;
     readonly DotNetBridge4 bridge = new DotNetBridge4();
 

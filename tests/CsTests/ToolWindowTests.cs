@@ -21,7 +21,7 @@ namespace CsTests
   {
     // the list of the documents sent to storage is written there by the program (ConsSostReport\ID.pdf)
     static readonly string ReportDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlmeDexOBVARIX", "DPDashBoard", "ConsSostReport");
-    readonly string work = Path.Combine(Path.GetTempPath(), "ToolWindowTests-i22-" + Guid.NewGuid().ToString("N"));
+    readonly string work = Path.Combine(Path.GetTempPath(), "ToolWindowTests-" + Guid.NewGuid().ToString("N"));
     readonly DotNetBridge4 bridge = new DotNetBridge4();
     readonly bool hadReport = File.Exists(Path.Combine(ReportDir, "1.pdf")), hadReportDir = Directory.Exists(ReportDir);
 
@@ -274,7 +274,7 @@ namespace CsTests
     List<string> CopyTables(string dsn)
     {
       string ini = Environment.GetEnvironmentVariable("ODBCINI");
-      File.WriteAllText(Path.Combine(work, "odbc.ini"), "[I22COPY]\nDriver=SQLite3\nDatabase=" + Path.Combine(work, "copy.db3") + "\n");
+      File.WriteAllText(Path.Combine(work, "odbc.ini"), "[COPIA]\nDriver=SQLite3\nDatabase=" + Path.Combine(work, "copy.db3") + "\n");
       Environment.SetEnvironmentVariable("ODBCINI", Path.Combine(work, "odbc.ini"));
       try
       {
@@ -301,7 +301,7 @@ namespace CsTests
     {
       Open(odbc: true);
       SaveReceived();
-      Assert.Contains("Operazione completata con successo.", CopyTables("I22COPY"));
+      Assert.Contains("Operazione completata con successo.", CopyTables("COPIA"));
       string copy = Path.Combine(work, "copy.db3");
       Assert.Equal(new[] { "IT09876543210_00011|V-11" }, Column(copy, "SELECT NOMEXML || '|' || NUMFAT FROM TESTAXML"));
       Assert.Equal(Company("SELECT CODICE FROM CFGFATEL ORDER BY CODICE"), Column(copy, "SELECT CODICE FROM CFGFATEL ORDER BY CODICE"));
@@ -311,7 +311,7 @@ namespace CsTests
     public void TableCopyToADatabaseThatCannotBeOpenedReportsTheFailure()
     {
       Open(odbc: true);
-      Assert.Contains(CopyTables("I22NESSUNO"), t => t.Contains("Si sono verificati errori nella copia delle tabelle."));
+      Assert.Contains(CopyTables("NESSUNO"), t => t.Contains("Si sono verificati errori nella copia delle tabelle."));
       Assert.False(File.Exists(Path.Combine(work, "copy.db3")));
     }
 
