@@ -11,7 +11,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
         /// <summary>
         /// Creates the dashboard's controls, lays them out on the ribbon and the eight tab pages and wires their events.
-        /// The fields are declared in MainForm.cs and Dispose is in MainForm.28.cs.
+        /// The fields are declared in MainForm.cs and Dispose is in MainForm.ShowMessage.cs.
         /// </summary>
         private void InitializeComponent()
         {

@@ -1,5 +1,5 @@
 // Stand-in for the Var Hub service (the maker's package server at VARHUBSrvDedicato:VARHUBSrvPort, not to be had),
-// written from what 002's TcpDPSClient sends and 004's MainForm.12 expects. It listens on 127.0.0.1 at the port
+// written from what 002's TcpDPSClient sends and 004's MainForm.ReceiveInvoices.cs expects. It listens on 127.0.0.1 at the port
 // given and answers each connection's one request with one <params> message:
 //   <params><ser/><ver/></params>                  the release: <resp>0</resp><ver>2</ver><verstr/>
 //   <params><ser/><dit/><usr/><rsi/></params>      the download: the files waiting in the hub folder go to the
@@ -11,7 +11,7 @@
 // own (no rsi index in VARHUBSelfNotifPath).
 //   mono VarHub.exe PORT HUBFOLDER DOWNLOADFOLDER
 // 002's TcpDPSServer is not used: it listens on every address and puts "Server received: " before each reply, which
-// MainForm.12 would not read as XML.
+// MainForm.ReceiveInvoices.cs would not read as XML.
 using System;
 using System.IO;
 using System.IO.Compression;

@@ -40,7 +40,7 @@ namespace CsTests
       ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, errors) => errors == SslPolicyErrors.None || cert.GetCertHashString() == hash;
     }
 
-    // configured as the dashboard does (mainform.4.cs), one 8-slot report row per message (MainForm.9.cs)
+    // configured as the dashboard does (MainForm.Load.cs), one 8-slot report row per message (MainForm.SendInvoices.cs)
     static SMTPServer NewSmtp(string historyPath, string password = Password)
     {
       return new SMTPServer { SmtpServer = Host, SmtpPort = 10025, SmtpUsr = User, SmtpUsrPasswd = password, SslProtocols = SslProtocols.Ssl3 | SslProtocols.Tls12,
@@ -71,7 +71,7 @@ namespace CsTests
       smtp.OnSendComplete += (s, e) =>
       {
         sent.Add(e.mailExtraData.GetValueAsString(4) + " " + e.mailExtraData.GetValueAsString(6));  // sent, IDMSG
-        if (e.SaveType == HistoryType.File) File.WriteAllBytes(Path.Combine(smtp.HistorySavePath, e.FileName), e.EmlFile);  // as MainForm.8.cs
+        if (e.SaveType == HistoryType.File) File.WriteAllBytes(Path.Combine(smtp.HistorySavePath, e.FileName), e.EmlFile);  // as MainForm.SmtpEvents.cs
       };
       Assert.Equal(0, smtp.Connect());
       Prepare(smtp, sdi, "Invio fatture " + run, Path.Combine(dir, "IT01234567890_00001.xml"), Path.Combine(dir, "IT01234567890_00001.pdf"));
@@ -105,7 +105,7 @@ namespace CsTests
         if (inbox.Search(SearchQuery.SubjectContains(run)).Count == 3) break;
       }
 
-      // the dashboard's inbox pass (MainForm.12.cs): the SdI sender, or any PEC receipt
+      // the dashboard's inbox pass (MainForm.ReceiveInvoices.cs): the SdI sender, or any PEC receipt
       imap.DownlFilter.Add(new CDownlFilter(FilterDownlBy.Sender, sdi, FilterOperator.And, "FilterItem1"));
       imap.DownlFilter.Add(new CDownlFilter(FilterDownlBy.HeaderExist, "X-Ricevuta", FilterOperator.Or, "FilterItem2"));
       imap.MarkingOperation = TimingMarkingOperation.AfterDownload;

@@ -207,7 +207,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         /// <summary>
         /// The end of a mailbox's download (the NSO one, or the invoice one for imapServer_OnDownloadComplete): stores
         /// what it left in the work folders, then shows the download report with that mailbox's message counters,
-        /// unless the pass runs with ShowImapDownlReport off (the first of two, MainForm.12), which turns it back on.
+        /// unless the pass runs with ShowImapDownlReport off (the first of two, MainForm.ReceiveInvoices.cs), which turns it back on.
         /// </summary>
         private void StoreMailDownload(SolraLix.IMAPServer mailbox, SolraLix.IMAPServer.OnDownloadCompleteEventArgs e, string caption) {
             string msgReport;
