@@ -115,12 +115,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                             // Each outcome writes its value into index 6 of the
                                             // status string through InvoiceStatus.SetStatus and
                                             // leaves the other positions as read.
-                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoOk, InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6);
+                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoOk, InvoiceStatus.StatoFatturaIndex.Validazione_Val);
                                             node.SetValue(1, 3);
                                             break;
                                         case (int)XmlValidator.ValidateResultType.XmlValidatedWarning:
                                             RetMsg = "Fattura validata con avvertimenti : " + Environment.NewLine + validate.GetWarningMsg();
-                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoWarning, InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6);
+                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoWarning, InvoiceStatus.StatoFatturaIndex.Validazione_Val);
                                             node.SetValue(1, 2);
                                             break;
                                         case (int)XmlValidator.ValidateResultType.XmlValidatedError:
@@ -135,7 +135,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                                 RetMsg = RetMsg + Environment.NewLine + "Avvertimenti riscontrati : " + Environment.NewLine + WarnMsg;
                                             }
 
-                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoError, InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6);
+                                            StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoError, InvoiceStatus.StatoFatturaIndex.Validazione_Val);
                                             node.SetValue(1, 1);
                                             break;
                                     }
@@ -148,7 +148,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                     // A row with empty FILEXML is still recorded. It gets the
                                     // no-XML status and a history entry, so the same invoice is
                                     // not picked up as unchecked again.
-                                    StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoNoXml, InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6);
+                                    StatoFat2_Lav = InvoiceStatus.SetStatus(StatoFat, InvoiceStatus.ValoreStato.StatoNoXml, InvoiceStatus.StatoFatturaIndex.Validazione_Val);
 
                                     RetMsg = "Fattura non disponibile (XML non trovato)";
                                     DPSLogger.WriteLog(DPSLogger.LogLevel.DEBUG, "RetMsg : " + RetMsg);

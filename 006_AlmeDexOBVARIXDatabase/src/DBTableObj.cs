@@ -1099,9 +1099,9 @@ namespace AlmeDex.OBVARIX.Database
 
             Dictionary<int, string> sqlindex = new Dictionary<int, string>();
             CreateIndexSql(ref sqlindex, expectedDBver, true);
-            foreach(int iii in sqlindex.Keys )
+            foreach(int updStep in sqlindex.Keys )
             {
-                dbConnection.UpdateRelease.UpdRelSql.Add(iii, sqlindex[iii]);
+                dbConnection.UpdateRelease.UpdRelSql.Add(updStep, sqlindex[updStep]);
             }
 
 
@@ -1374,8 +1374,8 @@ namespace AlmeDex.OBVARIX.Database
                     {
                         if ((ModifiedClassProperties[prop.Name]) || ((((FieldTypeEnum)AttribUtils.GetAttributeValue(prop, "FieldType")) == FieldTypeEnum.DateTime) && (AttribUtils.CheckAttributeIsSet(prop, typeof(IsForceDefaultDT)))))
                         {
-                            FieldTypeEnum tytminsxx = (FieldTypeEnum)AttribUtils.GetAttributeValue(prop, "FieldType");
-                            switch (tytminsxx.ToString().ToLower())
+                            FieldTypeEnum fieldType = (FieldTypeEnum)AttribUtils.GetAttributeValue(prop, "FieldType");
+                            switch (fieldType.ToString().ToLower())
                             {
                                 case "float":
                                 case "double":
@@ -1470,8 +1470,8 @@ namespace AlmeDex.OBVARIX.Database
                     {
                         if ((Fields[i].IsSetNewValue) || ((Fields[i].FieldType == FieldTypeEnum.DateTime) && (Fields[i].IsForceDefaultDT)))
                         {
-                            FieldTypeEnum tytmins = Fields[i].FieldType;
-                            switch (tytmins.ToString().ToLower())
+                            FieldTypeEnum fieldType = Fields[i].FieldType;
+                            switch (fieldType.ToString().ToLower())
                             {
                                 case "float":
                                 case "double":
@@ -1728,8 +1728,8 @@ namespace AlmeDex.OBVARIX.Database
                         if ((!AttribUtils.CheckAttributeIsSet(prop, typeof(IsAutoIncrementable))) && (ModifiedClassProperties[prop.Name]))
                         {
                             fieldname = AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper();
-                            FieldTypeEnum tytminsxx = (FieldTypeEnum)AttribUtils.GetAttributeValue(prop, "FieldType");
-                            switch (tytminsxx.ToString().ToLower())
+                            FieldTypeEnum fieldType = (FieldTypeEnum)AttribUtils.GetAttributeValue(prop, "FieldType");
+                            switch (fieldType.ToString().ToLower())
                             {
                                 case "float":
                                 case "double":
@@ -1828,8 +1828,8 @@ namespace AlmeDex.OBVARIX.Database
                         if ((!Fields[i].IsAutoIncrementable) && (Fields[i].IsSetNewValue))
                         {
                             fieldname = Fields[i].Name.ToUpper();
-                            FieldTypeEnum tytmins = Fields[i].FieldType;
-                            switch (tytmins.ToString().ToLower())
+                            FieldTypeEnum fieldType = Fields[i].FieldType;
+                            switch (fieldType.ToString().ToLower())
                             {
                                 case "blob":
                                     fieldval = "<blob content omitted>";
@@ -1848,8 +1848,8 @@ namespace AlmeDex.OBVARIX.Database
                                     fieldval = Fields[i].GetValue(false).ToString();
                                     break;
                             }
-                            tytmins = Fields[i].FieldType;
-                            switch (tytmins.ToString().ToLower())
+                            fieldType = Fields[i].FieldType;
+                            switch (fieldType.ToString().ToLower())
                             {
                                 case "float":
                                 case "double":
@@ -1882,22 +1882,22 @@ namespace AlmeDex.OBVARIX.Database
                                     break;
                                 case "blob":
                                     objres = Fields[i].GetValue(false);
-                                    bool okflg1 = true;
+                                    bool okflg = true;
                                     if (objres == null)
-                                        okflg1 = false;
+                                        okflg = false;
                                     else
                                     {
                                         try
                                         {
                                             if (String.IsNullOrEmpty(objres.ToString()))
-                                                okflg1 = false;
+                                                okflg = false;
                                         }
                                         catch (Exception)
                                         {
 
                                         }
                                     }
-                                    if (okflg1)
+                                    if (okflg)
                                     {
                                         if (!Fields[i].IsBlobFileName)
                                         {
@@ -2234,7 +2234,7 @@ namespace AlmeDex.OBVARIX.Database
                         else
                         {
                             DBTableObj dbtb = new DBTableObj();
-                            int fpo = 0;
+                            int readerIndex = 0;
                             for (int i = 0; i < Fields.Count; i++)
                             {
                                 if (!Fields[i].ExcludedFromSelect)
@@ -2253,19 +2253,19 @@ namespace AlmeDex.OBVARIX.Database
                                     fc.IsSearchable = Fields[(int)i].IsSearchable;
                                     if (fc.FieldType.ToString().ToLower().Equals("blob"))
                                     {
-                                        if (result[fpo] == DBNull.Value)
+                                        if (result[readerIndex] == DBNull.Value)
                                             fc.SetValue(new byte[0], false);
-                                        else fc.SetValue((byte[])result.GetValue(fpo), false);
+                                        else fc.SetValue((byte[])result.GetValue(readerIndex), false);
                                     }
                                     else
                                     {
-                                        if (result[fpo] == DBNull.Value)
+                                        if (result[readerIndex] == DBNull.Value)
                                             fc.SetValue(Fields[i].GetValueDefault(), false);
                                         else
-                                            fc.SetValue(result[fpo], fc.IsCrypted);
+                                            fc.SetValue(result[readerIndex], fc.IsCrypted);
                                     }
                                     dbtb.Fields.Add(fc);
-                                    fpo++;
+                                    readerIndex++;
                                 }
                             }
                             retList.retList.Add(dbtb);
@@ -2439,15 +2439,15 @@ namespace AlmeDex.OBVARIX.Database
                         if (TablePropertyInfo != null && TablePropertyInfo.Length > 0)
                         {
                             num++;
-                            for (int ik = 0; ik < result.FieldCount; ik++)
+                            for (int c = 0; c < result.FieldCount; c++)
                             {
                                 foreach (PropertyInfo prop in TablePropertyInfo)
                                 {
-                                    if (AttribUtils.GetAttributeValue(prop, "Name").ToString().Trim() == result.GetName(ik).Trim())
+                                    if (AttribUtils.GetAttributeValue(prop, "Name").ToString().Trim() == result.GetName(c).Trim())
                                     {
                                         if (num == 0)
-                                            prop.SetValue(TableRefObj, result.GetValue(ik));
-                                        retList.recordList.Add(new CDataCursor.CRecElement() { recNum = num, fieldName = AttribUtils.GetAttributeValue(prop, "Name").ToString().Trim(), value = result.GetValue(ik) });
+                                            prop.SetValue(TableRefObj, result.GetValue(c));
+                                        retList.recordList.Add(new CDataCursor.CRecElement() { recNum = num, fieldName = AttribUtils.GetAttributeValue(prop, "Name").ToString().Trim(), value = result.GetValue(c) });
                                     }
                                 }
                             }
@@ -2455,7 +2455,7 @@ namespace AlmeDex.OBVARIX.Database
                         else
                         {
                             DBTableObj dbtb = new DBTableObj();
-                            int fpo = 0;
+                            int readerIndex = 0;
                             for (int i = 0; i < Fields.Count; i++)
                             {
                                 if (!Fields[i].ExcludedFromSelect)
@@ -2474,17 +2474,17 @@ namespace AlmeDex.OBVARIX.Database
                                     fc.IsSearchable = Fields[(int)i].IsSearchable;
                                     if (fc.FieldType.ToString().ToLower().Equals("blob"))
                                     {
-                                        if (result[fpo] == DBNull.Value)
+                                        if (result[readerIndex] == DBNull.Value)
                                             fc.SetValue(new byte[0], false);
                                         else
-                                            fc.SetValue((byte[])result[fpo], false);
+                                            fc.SetValue((byte[])result[readerIndex], false);
                                     }
                                     else
                                     {
-                                        fc.SetValue(result[fpo], fc.IsCrypted);
+                                        fc.SetValue(result[readerIndex], fc.IsCrypted);
                                     }
                                     dbtb.Fields.Add(fc);
-                                    fpo++;
+                                    readerIndex++;
                                 }
                             }
                             retList.retList.Add(dbtb);

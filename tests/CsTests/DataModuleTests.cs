@@ -153,7 +153,7 @@ namespace CsTests
     {
       string st = "00000000";
       foreach (S.StatoFatturaIndex i in new[] { S.StatoFatturaIndex.Contabilizzata, S.StatoFatturaIndex.Contabilizzazione_Val, S.StatoFatturaIndex.Recapito,
-                                                S.StatoFatturaIndex.Trasmissione, S.StatoFatturaIndex.StatoFatturaIndex_6, S.StatoFatturaIndex.Firma_Val })
+                                                S.StatoFatturaIndex.Trasmissione, S.StatoFatturaIndex.Validazione_Val, S.StatoFatturaIndex.Firma_Val })
       {
         string set = S.SetStatus(st, S.ValoreStato.Positivo, i);
         Assert.Equal('3', S.GetStatus(set, i));

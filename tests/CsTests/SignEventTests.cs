@@ -140,8 +140,8 @@ namespace CsTests
       Assert.Single(Regex.Matches(report, "Fattura validata correttamente"));
       Assert.Single(Regex.Matches(report, "Fattura validata con errori"));
       Assert.Contains("Divisa", report);
-      Assert.Equal('3', InvoiceStatus.GetStatus(Invoice("IT01234567890_00001").GetFieldValue("STATOFAT").ToString(), InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6));
-      Assert.Equal('1', InvoiceStatus.GetStatus(Invoice("IT01234567890_00005").GetFieldValue("STATOFAT").ToString(), InvoiceStatus.StatoFatturaIndex.StatoFatturaIndex_6));
+      Assert.Equal('3', InvoiceStatus.GetStatus(Invoice("IT01234567890_00001").GetFieldValue("STATOFAT").ToString(), InvoiceStatus.StatoFatturaIndex.Validazione_Val));
+      Assert.Equal('1', InvoiceStatus.GetStatus(Invoice("IT01234567890_00005").GetFieldValue("STATOFAT").ToString(), InvoiceStatus.StatoFatturaIndex.Validazione_Val));
     }
 
     [Fact]

@@ -86,8 +86,8 @@ namespace TcpClasses
                             }
                             string sendResult = handler(GetDataString);
 
-                            byte[] intTob = encoder.GetBytes("Server received: " + sendResult);
-                            l_netStream.Write(intTob, 0, intTob.Length);
+                            byte[] replyBytes = encoder.GetBytes("Server received: " + sendResult);
+                            l_netStream.Write(replyBytes, 0, replyBytes.Length);
                             l_netStream.Flush();
                         }
                     }

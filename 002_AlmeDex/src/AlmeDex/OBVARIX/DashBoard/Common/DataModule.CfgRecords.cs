@@ -242,17 +242,17 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                 return false;
             }
 
-            object AppKey = null;
+            object recordKey = null;
             foreach (DBTableObj dbObject in e.Cursor)
             {
-                AppKey = dbObject.GetFieldValue(e.KeyField, false);
-                if (AppKey == null)
+                recordKey = dbObject.GetFieldValue(e.KeyField, false);
+                if (recordKey == null)
                 {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.WARN, "AppKey vuoto");
                     return false;
                 }
 
-                if (Convert.ToInt32(AppKey) == Convert.ToInt32(e.KeyVal))
+                if (Convert.ToInt32(recordKey) == Convert.ToInt32(e.KeyVal))
                 {
                     DPSLogger.WriteLog(DPSLogger.LogLevel.DEBUG, "Return true");
                     return true;

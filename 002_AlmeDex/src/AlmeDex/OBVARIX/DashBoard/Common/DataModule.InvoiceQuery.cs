@@ -97,29 +97,29 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
 				// STATOORD. Any index above 5 maps to "-1", which adds no condition.
 				if (filterValue.statusIndex >= 1)
 				{
-					string SQL_subStr0 = "-1";
+					string SQL_statusChar = "-1";
 					switch (filterValue.statusIndex)
 					{
 						case 1:
-							SQL_subStr0 = "3";
+							SQL_statusChar = "3";
 							break;
 						case 2:
-							SQL_subStr0 = "2";
+							SQL_statusChar = "2";
 							break;
 						case 3:
-							SQL_subStr0 = "1";
+							SQL_statusChar = "1";
 							break;
 						case 4:
-							SQL_subStr0 = "5";
+							SQL_statusChar = "5";
 							break;
 						case 5:
-							SQL_subStr0 = "6";
+							SQL_statusChar = "6";
 							break;
 						default:
-							SQL_subStr0 = "-1";
+							SQL_statusChar = "-1";
 							break;
 					}
-					if (SQL_subStr0 != "-1")
+					if (SQL_statusChar != "-1")
 					{
 						// The substring function name depends on the dialect: SQL Server uses
 						// SUBSTRING, while the others use SUBSTR with the same 1-based start
@@ -127,14 +127,14 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
 						if (dbTableTestaXml.dbConnection.DBMS.ToLower().Contains("sql server"))
 						{
 							SQL_where = SQL_where + (!(string.IsNullOrEmpty(SQL_where)) ?
-								"AND SUBSTRING(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_subStr0 + "' "
-								: "SUBSTRING(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_subStr0 + "' ");
+								"AND SUBSTRING(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_statusChar + "' "
+								: "SUBSTRING(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_statusChar + "' ");
 						}
 						else
 						{
 							SQL_where = SQL_where + (!(string.IsNullOrEmpty(SQL_where)) ?
-															"AND SUBSTR(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_subStr0 + "' "
-															: "SUBSTR(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_subStr0 + "' ");
+															"AND SUBSTR(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_statusChar + "' "
+															: "SUBSTR(" + dbTableTestaNso.TableName.ToUpper() + ".STATOORD, 8, 1) = '" + SQL_statusChar + "' ");
 						}
 					}
 				}

@@ -419,7 +419,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             var componentList = (from field in this.GetType().GetFields(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance) where typeof(Component).IsAssignableFrom(field.FieldType) select new { field, component = field.GetValue(this) as Component }).Where(c => c.component != null).Select(c => c.component);
             int retval = 0;
             List<string> outSql = new List<string>();
-            int numberOfSql = 0;
+            int stmtType = 0;
             List<string> allTableNames = new List<string>();
             foreach (Component comp in componentList)
             {
@@ -439,7 +439,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                             {
                                 // retsql 0 means nothing to change; it is logged as info and then
                                 // also as a failure with error 0.
-                                if ((retsql = ((DBTableObj)comp).GetStmtCreateUpdateNoStep(ref outSql, ref numberOfSql)) > 0)
+                                if ((retsql = ((DBTableObj)comp).GetStmtCreateUpdateNoStep(ref outSql, ref stmtType)) > 0)
                                 {
                                     AllSql.AddRange(outSql);
                                     AllSql.Add("");

@@ -32,7 +32,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             Contabilizzazione_Val = 3, CONTAB = 3, INT_IS_ACCOUNTED = 3,
             Recapito = 4,
             Trasmissione = 5, StatoConsegna = 5, Inviata_Val = 5, SENDER = 5, InCounter = 5,
-            StatoFatturaIndex_6 = 6,
+            Validazione_Val = 6,
             Firma_Val = 7, Firma = 7, Query_FiFile_flFirmato = 7
         }
 
