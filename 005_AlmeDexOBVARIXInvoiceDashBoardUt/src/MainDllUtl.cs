@@ -167,9 +167,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             // default. Only a missing tag forces ODBC.
             if (inode != null)
             {
-                if (inode.InnerText.ToString().Trim().ToUpper().Equals("ODBC"))
+                if (inode.InnerText.Trim().ToUpper().Equals("ODBC"))
                     cfg.ConnType = DBConnType.ODBC;
-                else if (inode.InnerText.ToString().Trim().ToUpper().Equals("SQLITE"))
+                else if (inode.InnerText.Trim().ToUpper().Equals("SQLITE"))
                     cfg.ConnType = DBConnType.SQLITE;
             }
             else  // ODBC impostato di default se pezzo non presente nell'xml principale
@@ -351,9 +351,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                 xmlDoc.LoadXml(parameter);
 
                 XmlNode inode = xmlDoc.SelectSingleNode("/PARAM/FILE");
-                lFile = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lFile = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/FNAME");
-                lFileName = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lFileName = inode != null ? inode.InnerText.Trim() : "";
                 // A signed name carries two extensions. For example, "IT01_ABC.xml.p7m" loses both
                 // and becomes "IT01_ABC".
                 if (lFileName.ToLower().EndsWith(".p7m"))
@@ -363,44 +363,44 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                 if (lFileName.ToLower().EndsWith(".xml"))
                     lFileName = Path.GetFileNameWithoutExtension(lFileName);
                 inode = xmlDoc.SelectSingleNode("/PARAM/TNUM");
-                lTNUM = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lTNUM = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/NUM");
-                lNUM = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lNUM = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/REG");
-                lREG = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lREG = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/TIPO");
                 // An absent TIPO means sales ("V"). Any value other than "V" is handled by the
                 // received-invoice branch below.
-                lTIPO = inode != null ? inode.InnerText.ToString().Trim() : "V";
+                lTIPO = inode != null ? inode.InnerText.Trim() : "V";
                 inode = xmlDoc.SelectSingleNode("/PARAM/STATUS");
                 // A shorter status is padded on the left, so "12" becomes "00000012". A longer one
                 // is not cut.
-                lStatus = (inode != null ? inode.InnerText.ToString().Trim() : "").PadLeft(8, '0');
+                lStatus = (inode != null ? inode.InnerText.Trim() : "").PadLeft(8, '0');
                 inode = xmlDoc.SelectSingleNode("/PARAM/EXTKEY");
-                lExtKey = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lExtKey = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/DTRIC");
-                lDTRIC = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lDTRIC = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/INUM");
-                lINUM = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lINUM = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/IDATE");
-                lIDATE = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lIDATE = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/ITYPE");
-                lITYPE = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lITYPE = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/IDHUB");
-                lIdHub = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lIdHub = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/POSXML");
                 // A non-numeric POSXML throws inside this try and gives
                 // ErrorReadingParameterString. It must also lie between 1 and the number of bodies
                 // in the file.
-                lPosXml = inode != null ? Convert.ToInt32(inode.InnerText.ToString().Trim()) : 1;
+                lPosXml = inode != null ? Convert.ToInt32(inode.InnerText.Trim()) : 1;
                 inode = xmlDoc.SelectSingleNode("/PARAM/LOTFILE");
-                lLotFileName = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lLotFileName = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/CFGSET");
                 // Only the exact text "S" marks an import started from the configuration program.
                 // It changes the logged operation code and note below.
-                cfgImport = inode != null ? inode.InnerText.ToString().Trim().Equals("S") : false;
+                cfgImport = inode != null ? inode.InnerText.Trim().Equals("S") : false;
                 inode = xmlDoc.SelectSingleNode("/PARAM/EXT");
-                lFirma = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lFirma = inode != null ? inode.InnerText.Trim() : "";
             }
             catch (Exception exc)
             {
@@ -985,8 +985,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                         {
                             dataModule.dbTableRigheXml.SetFieldValue("NOMEXML", "");
                             // A one-byte array stands in for "no file" in the row's blob column.
-                            byte[] bytearr = new byte[1];
-                            dataModule.dbTableRigheXml.SetFieldValue("FILEXML", bytearr);
+                            dataModule.dbTableRigheXml.SetFieldValue("FILEXML", new byte[1]);
                         }
                     }
                     dataModule.dbTableRigheXml.SetFieldValue("NOMEZIP", " ");
@@ -1232,24 +1231,24 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                 xmlDoc.LoadXml(parameter);
 
                 XmlNode inode = xmlDoc.SelectSingleNode("/PARAM/FILE");
-                lFile = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lFile = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/STATUS");
                 // A shorter status is left-padded to 8 characters, as for invoices.
-                lStatus = (inode != null ? inode.InnerText.ToString().Trim() : "").PadLeft(8, '0');
+                lStatus = (inode != null ? inode.InnerText.Trim() : "").PadLeft(8, '0');
                 inode = xmlDoc.SelectSingleNode("/PARAM/INUM");
-                lNUM = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lNUM = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/IDATE");
-                lIDATE = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lIDATE = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/DTRIC");
-                lDTRIC = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lDTRIC = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/ITYPE");
-                lITYPE = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lITYPE = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/IDHUB");
-                lIdHub = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lIdHub = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/PROTHUB");
-                lProtHub = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lProtHub = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/CFGSET");
-                cfgImport = inode != null ? inode.InnerText.ToString().Trim().Equals("S") : false;
+                cfgImport = inode != null ? inode.InnerText.Trim().Equals("S") : false;
             }
             catch (Exception exc)
             {
@@ -1622,8 +1621,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                     else
                     {
                         dataModule.dbTableRigheXml.SetFieldValue("NOMEXML", "");
-                        byte[] bytearr = new byte[1];
-                        dataModule.dbTableRigheXml.SetFieldValue("FILEXML", bytearr);
+                        dataModule.dbTableRigheXml.SetFieldValue("FILEXML", new byte[1]);
                     }
                     dataModule.dbTableRigheXml.SetFieldValue("NOMEZIP", " ");
                     dataModule.dbTableRigheXml.SetFieldValue("ANNOTAZIONI", !cfgImport ? "Ordine NSO inserito correttamente" : "Ordine NSO inserito correttamente (da config)");
@@ -1711,13 +1709,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             {
                 xmlDoc.LoadXml(param);
                 XmlNode inode = xmlDoc.SelectSingleNode("/PARAM/IDCOMPANY");
-                lIdCompany = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lIdCompany = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/NOMEXML");
-                lNomeXML = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lNomeXML = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/RETCODE");
-                lRetCode = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lRetCode = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/EMSG");
-                lErrorMsg = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lErrorMsg = inode != null ? inode.InnerText.Trim() : "";
             }
             catch (Exception exc)
             {
@@ -1785,9 +1783,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             {
                 xmlDoc.LoadXml(param);
                 XmlNode inode = xmlDoc.SelectSingleNode("/PARAM/NMOVCO");
-                lNMOVCO = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lNMOVCO = inode != null ? inode.InnerText.Trim() : "";
                 inode = xmlDoc.SelectSingleNode("/PARAM/NOMEXML");
-                lFILEXML = inode != null ? inode.InnerText.ToString().Trim() : "";
+                lFILEXML = inode != null ? inode.InnerText.Trim() : "";
             }
             catch (Exception exc)
             {

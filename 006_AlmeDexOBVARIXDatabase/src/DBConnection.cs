@@ -518,7 +518,7 @@ namespace AlmeDex.OBVARIX.Database
                 return "";
             if (((OdbcConnection)ConnectionObj).State != ConnectionState.Open)
                 return "";
-            System.Reflection.MethodInfo[] methodsFound = ((OdbcConnection)ConnectionObj).GetType().GetMethods(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            System.Reflection.MethodInfo[] methodsFound = ConnectionObj.GetType().GetMethods(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
             System.Reflection.ParameterInfo[] parametersFound = null;
             for (int i = 0; i < methodsFound.Length; i++)
             {
@@ -532,7 +532,7 @@ namespace AlmeDex.OBVARIX.Database
                             foreach (object val in parametersFound[j].ParameterType.GetEnumValues())
                             {
                                 if (val.ToString() == info.ToString())
-                                    return Convert.ToString(methodsFound[i].Invoke((OdbcConnection)ConnectionObj, new object[] { val }));
+                                    return Convert.ToString(methodsFound[i].Invoke(ConnectionObj, new object[] { val }));
                             }
                         }
                     }

@@ -327,11 +327,11 @@ namespace AlmeDex.OBVARIX.Database
                 return null;
             for (int i = 0; i < Fields.Count; i++)
             {
-                if (Fields[(int)i].Name.ToUpper().Equals(fieldName.ToUpper()))
+                if (Fields[i].Name.ToUpper().Equals(fieldName.ToUpper()))
                 {
-                    retval = Fields[(int)i].GetValue(IsInternalReq);
+                    retval = Fields[i].GetValue(IsInternalReq);
                     if (retval==DBNull.Value)
-                        return Fields[(int)i].GetValueDefault();
+                        return Fields[i].GetValueDefault();
                     else
                         return retval;
                 }
@@ -430,10 +430,10 @@ namespace AlmeDex.OBVARIX.Database
                 return -1;
             for (int i = 0; i < Fields.Count; i++)
             {
-                if (Fields[(int)i].FieldType.ToString().ToLower().Equals("blob"))
-                    Fields[(int)i].SetValue(new byte[1] { 0x00 }, false);
-                else Fields[(int)i].SetValue(null, false);
-                Fields[(int)i].IsSetNewValue = false;
+                if (Fields[i].FieldType.ToString().ToLower().Equals("blob"))
+                    Fields[i].SetValue(new byte[1] { 0x00 }, false);
+                else Fields[i].SetValue(null, false);
+                Fields[i].IsSetNewValue = false;
             }
             return 0;
         }
@@ -1393,16 +1393,16 @@ namespace AlmeDex.OBVARIX.Database
                                 case "string":
                                     objres = GetValue(prop, true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "text":
                                     objres = GetValue(prop, true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "blob":
                                     objres = GetValue(prop, true);
@@ -1449,13 +1449,13 @@ namespace AlmeDex.OBVARIX.Database
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
                                     {
                                         OdbcParameter odbcpa = new OdbcParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.DateTime);
-                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : objres;
                                         odbcpa.Precision = 23;
                                         odbcpa.Scale = 3;
                                         ((OdbcCommand)mycmd).Parameters.Add(odbcpa);
                                     }
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                             }
                         }
@@ -1489,16 +1489,16 @@ namespace AlmeDex.OBVARIX.Database
                                 case "string":
                                     objres = Fields[i].GetValue(true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "text":
                                     objres = Fields[i].GetValue(true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "blob":
                                     objres = Fields[i].GetValue(false);
@@ -1547,13 +1547,13 @@ namespace AlmeDex.OBVARIX.Database
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
                                     {
                                         OdbcParameter odbcpa = new OdbcParameter("@" + Fields[i].Name.ToUpper(), OdbcType.DateTime);
-                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : objres;
                                         odbcpa.Precision = 23;
                                         odbcpa.Scale = 3;
                                         ((OdbcCommand)mycmd).Parameters.Add(odbcpa);
                                     }
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                             }
                         }
@@ -1563,7 +1563,7 @@ namespace AlmeDex.OBVARIX.Database
             string mystrLog = "@";
             try
             {
-                mystrLog = mycmd.CommandText.ToString();
+                mystrLog = mycmd.CommandText;
                 Regex regExp = new Regex(Regex.Escape("?"));
                 NumberFormatInfo nfi = new NumberFormatInfo();
                 nfi.NumberDecimalSeparator = ".";
@@ -1751,17 +1751,17 @@ namespace AlmeDex.OBVARIX.Database
                                     objres = GetValue(prop, true);
                                     fieldval = objres != null ? objres.ToString().Trim() : "";
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "text":
                                     objres = GetValue(prop, true);
                                     fieldval = objres != null ? objres.ToString().Trim() : "";
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "blob":
                                     fieldval = "<blob content omitted>";
@@ -1809,13 +1809,13 @@ namespace AlmeDex.OBVARIX.Database
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
                                     {
                                         OdbcParameter odbcpa = new OdbcParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), OdbcType.DateTime);
-                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : objres;
                                         odbcpa.Precision = 23;
                                         odbcpa.Scale = 3;
                                         ((OdbcCommand)mycmd).Parameters.Add(odbcpa);
                                     }
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + AttribUtils.GetAttributeValue(prop, "Name").ToString().ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                             }
                         }
@@ -1868,16 +1868,16 @@ namespace AlmeDex.OBVARIX.Database
                                 case "string":
                                     objres = Fields[i].GetValue(true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Char).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                                 case "text":
                                     objres = Fields[i].GetValue(true);
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
-                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Text).Value = (objres == null) ? (Object)DBNull.Value : objres;
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
 
                                     break;
                                 case "blob":
@@ -1920,13 +1920,13 @@ namespace AlmeDex.OBVARIX.Database
                                     if (dbConnection.ConnectionType == DBConnType.ODBC)
                                     {
                                         OdbcParameter odbcpa = new OdbcParameter("@" + Fields[i].Name.ToUpper(), OdbcType.DateTime);
-                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : (Object)objres;
+                                        odbcpa.Value = (objres == null) ? (Object)DBNull.Value : objres;
                                         odbcpa.Precision = 23;
                                         odbcpa.Scale = 3;
                                         ((OdbcCommand)mycmd).Parameters.Add(odbcpa);
                                     }
                                     else if (dbConnection.ConnectionType == DBConnType.SQLite)
-                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : (Object)objres));
+                                        ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), (objres == null) ? (Object)DBNull.Value : objres));
                                     break;
                             }
                         }
@@ -1946,7 +1946,7 @@ namespace AlmeDex.OBVARIX.Database
             string mystrLog = "@";
             try
             {
-                mystrLog = mycmd.CommandText.ToString();
+                mystrLog = mycmd.CommandText;
                 Regex regExp = new Regex(Regex.Escape("?"));
                 NumberFormatInfo nfi = new NumberFormatInfo();
                 nfi.NumberDecimalSeparator = ".";
@@ -2083,7 +2083,7 @@ namespace AlmeDex.OBVARIX.Database
                 return -1;
             }
 
-            SOLROTIALogger.WriteLog(SOLROTIALogger.LogLevel.LEV_DEBUG, "Delete sql : " + mycmd.CommandText.ToString());
+            SOLROTIALogger.WriteLog(SOLROTIALogger.LogLevel.LEV_DEBUG, "Delete sql : " + mycmd.CommandText);
             int retcode = 0;
             if (trans != null)
             {
@@ -2240,17 +2240,17 @@ namespace AlmeDex.OBVARIX.Database
                                 if (!Fields[i].ExcludedFromSelect)
                                 {
                                     FieldClass fc = new FieldClass();
-                                    fc.Name = Fields[(int)i].Name.ToUpper();
-                                    fc.FieldType = Fields[(int)i].FieldType;
-                                    fc.IsAutoIncrementable = Fields[(int)i].IsAutoIncrementable;
-                                    fc.IsCrypted = Fields[(int)i].IsCrypted;
-                                    fc.IsPrimaryKey = Fields[(int)i].IsPrimaryKey;
-                                    fc.IsVarChar = Fields[(int)i].IsVarChar;
-                                    fc.StringSize = Fields[(int)i].StringSize;
-                                    fc.IsBlobFileName = Fields[(int)i].IsBlobFileName;
-                                    fc.DisplayName = Fields[(int)i].DisplayName;
-                                    fc.IsRequiredField = Fields[(int)i].IsRequiredField;
-                                    fc.IsSearchable = Fields[(int)i].IsSearchable;
+                                    fc.Name = Fields[i].Name.ToUpper();
+                                    fc.FieldType = Fields[i].FieldType;
+                                    fc.IsAutoIncrementable = Fields[i].IsAutoIncrementable;
+                                    fc.IsCrypted = Fields[i].IsCrypted;
+                                    fc.IsPrimaryKey = Fields[i].IsPrimaryKey;
+                                    fc.IsVarChar = Fields[i].IsVarChar;
+                                    fc.StringSize = Fields[i].StringSize;
+                                    fc.IsBlobFileName = Fields[i].IsBlobFileName;
+                                    fc.DisplayName = Fields[i].DisplayName;
+                                    fc.IsRequiredField = Fields[i].IsRequiredField;
+                                    fc.IsSearchable = Fields[i].IsSearchable;
                                     if (fc.FieldType.ToString().ToLower().Equals("blob"))
                                     {
                                         if (result[readerIndex] == DBNull.Value)
@@ -2357,17 +2357,17 @@ namespace AlmeDex.OBVARIX.Database
                             if (!Fields[i].ExcludedFromSelect)
                             {
                                 FieldClass fc = new FieldClass();
-                                fc.Name = Fields[(int)i].Name.ToUpper();
-                                fc.FieldType = Fields[(int)i].FieldType;
-                                fc.IsAutoIncrementable = Fields[(int)i].IsAutoIncrementable;
-                                fc.IsCrypted = Fields[(int)i].IsCrypted;
-                                fc.IsPrimaryKey = Fields[(int)i].IsPrimaryKey;
-                                fc.IsVarChar = Fields[(int)i].IsVarChar;
-                                fc.StringSize = Fields[(int)i].StringSize;
-                                fc.IsBlobFileName = Fields[(int)i].IsBlobFileName;
-                                fc.DisplayName = Fields[(int)i].DisplayName;
-                                fc.IsRequiredField = Fields[(int)i].IsRequiredField;
-                                fc.IsSearchable = Fields[(int)i].IsSearchable;
+                                fc.Name = Fields[i].Name.ToUpper();
+                                fc.FieldType = Fields[i].FieldType;
+                                fc.IsAutoIncrementable = Fields[i].IsAutoIncrementable;
+                                fc.IsCrypted = Fields[i].IsCrypted;
+                                fc.IsPrimaryKey = Fields[i].IsPrimaryKey;
+                                fc.IsVarChar = Fields[i].IsVarChar;
+                                fc.StringSize = Fields[i].StringSize;
+                                fc.IsBlobFileName = Fields[i].IsBlobFileName;
+                                fc.DisplayName = Fields[i].DisplayName;
+                                fc.IsRequiredField = Fields[i].IsRequiredField;
+                                fc.IsSearchable = Fields[i].IsSearchable;
                                 if (result.GetValue(result.GetOrdinal(Fields[i].Name.ToUpper())) == DBNull.Value)
                                     fc.GetValueDefault();
                                 else
@@ -2461,17 +2461,17 @@ namespace AlmeDex.OBVARIX.Database
                                 if (!Fields[i].ExcludedFromSelect)
                                 {
                                     FieldClass fc = new FieldClass();
-                                    fc.Name = Fields[(int)i].Name.ToUpper();
-                                    fc.FieldType = Fields[(int)i].FieldType;
-                                    fc.IsAutoIncrementable = Fields[(int)i].IsAutoIncrementable;
-                                    fc.IsCrypted = Fields[(int)i].IsCrypted;
-                                    fc.IsPrimaryKey = Fields[(int)i].IsPrimaryKey;
-                                    fc.IsVarChar = Fields[(int)i].IsVarChar;
-                                    fc.StringSize = Fields[(int)i].StringSize;
-                                    fc.IsBlobFileName = Fields[(int)i].IsBlobFileName;
-                                    fc.DisplayName = Fields[(int)i].DisplayName;
-                                    fc.IsRequiredField = Fields[(int)i].IsRequiredField;
-                                    fc.IsSearchable = Fields[(int)i].IsSearchable;
+                                    fc.Name = Fields[i].Name.ToUpper();
+                                    fc.FieldType = Fields[i].FieldType;
+                                    fc.IsAutoIncrementable = Fields[i].IsAutoIncrementable;
+                                    fc.IsCrypted = Fields[i].IsCrypted;
+                                    fc.IsPrimaryKey = Fields[i].IsPrimaryKey;
+                                    fc.IsVarChar = Fields[i].IsVarChar;
+                                    fc.StringSize = Fields[i].StringSize;
+                                    fc.IsBlobFileName = Fields[i].IsBlobFileName;
+                                    fc.DisplayName = Fields[i].DisplayName;
+                                    fc.IsRequiredField = Fields[i].IsRequiredField;
+                                    fc.IsSearchable = Fields[i].IsSearchable;
                                     if (fc.FieldType.ToString().ToLower().Equals("blob"))
                                     {
                                         if (result[readerIndex] == DBNull.Value)

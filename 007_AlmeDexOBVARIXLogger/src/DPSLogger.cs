@@ -214,7 +214,7 @@ namespace AlmeDex.OBVARIX.Logger
             {
               // Only the exact values "s" or "y", in either case, enable logging. Any other value,
               // including "YES", disables it.
-              if (logsData[TargetCfgName]["ACTIVATE"].ToString().ToLower().Equals("s") || logsData[TargetCfgName]["ACTIVATE"].ToString().ToLower().Equals("y"))
+              if (logsData[TargetCfgName]["ACTIVATE"].ToLower().Equals("s") || logsData[TargetCfgName]["ACTIVATE"].ToLower().Equals("y"))
                 LogEnabled = true;
               else
                 LogEnabled = false;
@@ -223,8 +223,8 @@ namespace AlmeDex.OBVARIX.Logger
               // decides the -3 return further down.
               if (LogEnabled != IsLogInit) IsLogInit = LogEnabled; // force global init
             }
-            else if (logsData["GLOBALS"]["ACTIVATE"].ToString().ToLower().Equals("s") ||
-                     logsData["GLOBALS"]["ACTIVATE"].ToString().ToLower().Equals("y"))
+            else if (logsData["GLOBALS"]["ACTIVATE"].ToLower().Equals("s") ||
+                     logsData["GLOBALS"]["ACTIVATE"].ToLower().Equals("y"))
             {
               IsLogInit = true;
               level = logsData["GLOBALS"]["LEVEL"];
@@ -233,11 +233,11 @@ namespace AlmeDex.OBVARIX.Logger
 
             if (logsData[TargetCfgName] != null && logsData[TargetCfgName]["LEVEL"] != null)
             {
-              LogLevel = logsData[TargetCfgName]["LEVEL"].ToString();
+              LogLevel = logsData[TargetCfgName]["LEVEL"];
             }
             else if (logsData["GLOBALS"]["LEVEL"] != null)
             {
-              LogLevel = logsData["GLOBALS"]["LEVEL"].ToString();
+              LogLevel = logsData["GLOBALS"]["LEVEL"];
             }
 
             // A LEVEL from the section or GLOBALS replaces the "e+" default. With neither present,
@@ -246,11 +246,11 @@ namespace AlmeDex.OBVARIX.Logger
 
             if (logsData[TargetCfgName] != null && logsData[TargetCfgName]["TYPE"] != null)
             {
-              LogDestination = logsData[TargetCfgName]["TYPE"].ToString();
+              LogDestination = logsData[TargetCfgName]["TYPE"];
             }
             else if (logsData["GLOBALS"]["TYPE"] != null)
             {
-              LogDestination = logsData["GLOBALS"]["TYPE"].ToString();
+              LogDestination = logsData["GLOBALS"]["TYPE"];
             }
 
             // The same precedence applies to TYPE: section first, then GLOBALS, then the "Text"

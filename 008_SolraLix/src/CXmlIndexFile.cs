@@ -60,8 +60,7 @@ public class CXmlIndexFile : CXmlIndexFileBase //--- classe uid dei file xml+p7m
         System.Xml.Serialization.XmlSerializer xmlSerializer = new System.Xml.Serialization.XmlSerializer(typeof(CXmlIndexFile));
         // On success a new instance is returned and this object is left untouched; callers must
         // use the return value.
-        CXmlIndexFile xmlFile = (CXmlIndexFile)xmlSerializer.Deserialize(xmlReader);
-        return xmlFile;
+        return (CXmlIndexFile)xmlSerializer.Deserialize(xmlReader);
       }
     }
     catch (Exception exc)

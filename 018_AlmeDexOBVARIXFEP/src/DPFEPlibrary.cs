@@ -25,12 +25,11 @@ namespace AlmeDex.OBVARIX.FEP
        public static string GetVersion()
        {
           // Unlike the number form, this text includes the revision part.
-          string retVal =
+          return
              DPFEPlibrary.FepMajorPart.ToString() + "." +
              DPFEPlibrary.FepMinorPart.ToString() + "." +
              DPFEPlibrary.FepBuildPart.ToString() + "." +
              DPFEPlibrary.FepRevisionPart.ToString();
-          return retVal;
        }
 
        // return number version

@@ -361,15 +361,15 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                 // For these three codes SDATA must be non-null. Calling ToString
                                 // on a null value throws here, whereas Convert.ToString elsewhere
                                 // gives an empty string.
-                                VARHUBConseSostOUTPath = ((object)(dtRow.GetFieldValue("SDATA", false))).ToString().Trim();
+                                VARHUBConseSostOUTPath = dtRow.GetFieldValue("SDATA", false).ToString().Trim();
                             }
                             else if (Convert.ToInt32(dtRow.GetFieldValue("CODICE", false)) == CFGVARHUBCONSESOSTVDIRPATH)
                             {
-                                VARHUBConseSostVDIRPath = ((object)(dtRow.GetFieldValue("SDATA", false))).ToString().Trim();
+                                VARHUBConseSostVDIRPath = dtRow.GetFieldValue("SDATA", false).ToString().Trim();
                             }
                             else if (Convert.ToInt32(dtRow.GetFieldValue("CODICE", false)) == CFGVARHUBCONSESOSTHDIRPATH)
                             {
-                                VARHUBConseSostHDIRPath = ((object)(dtRow.GetFieldValue("SDATA", false))).ToString().Trim();
+                                VARHUBConseSostHDIRPath = dtRow.GetFieldValue("SDATA", false).ToString().Trim();
                             }
                             // Generic Hub settings (for all Client)
                             else if (Convert.ToInt32(dtRow.GetFieldValue("CODICE", false)) == CFGUSEGENERICHUB)

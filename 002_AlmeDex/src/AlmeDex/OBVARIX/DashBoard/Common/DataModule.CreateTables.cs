@@ -169,8 +169,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
             // newly added columns.
             dbTableUsers.dbConnection.RefreshSchema();
 
-            int FncRet = CheckCfgTable();
-            if (FncRet != 0)
+            if (CheckCfgTable() != 0)
             {
                 return FncRetValDataModule.CheckCfgFatElError;
             }
@@ -457,9 +456,6 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                     {
                         if (dbDataCursorTX.GetCurrentItem().GetFieldValue("FILEXML") != null)
                         {
-                            // TmpXml is decoded but never used. The XML is parsed from the raw
-                            // bytes through the MemoryStream below.
-                            string TmpXml = Encoding.UTF8.GetString((Byte[])dbDataCursorTX.GetCurrentItem().GetFieldValue("FILEXML"));
                             XmlReaderClass XR = new XmlReaderClass();
                             MS = new System.IO.MemoryStream((Byte[])dbDataCursorTX.GetCurrentItem().GetFieldValue("FILEXML"));
 

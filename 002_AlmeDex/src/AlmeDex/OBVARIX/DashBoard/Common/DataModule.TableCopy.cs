@@ -502,8 +502,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
 
             try
             {
-                IDbTransaction trans = null;
-                dbTableTestaXml.ExecuteQuery(sql, ref invoice, true, trans, false);
+                dbTableTestaXml.ExecuteQuery(sql, ref invoice, true, null, false);
 
                 // Lifts the FILEXML exclusion set by the callers; on -1 and -2 the exclusion is
                 // left in place.

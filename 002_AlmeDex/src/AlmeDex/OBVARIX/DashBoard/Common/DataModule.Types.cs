@@ -102,8 +102,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common {
                 /// roaming ApplicationData, so each Windows user keeps separate settings.
                 /// </summary>
                 public bool Save() {
-                    Environment.SpecialFolder spFold = Environment.SpecialFolder.ApplicationData;
-                    string cfgFile = Environment.GetFolderPath(spFold) + @"\siglapp\DPSDashBoard.cfg";
+                    string cfgFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + @"\siglapp\DPSDashBoard.cfg";
                     return Serializza(cfgFile);
                 }
 

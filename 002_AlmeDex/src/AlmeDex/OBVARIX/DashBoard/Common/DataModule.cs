@@ -109,7 +109,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
           dbConnection1.UpdateRelease.CfgTlbKeyFieldName = "CODICE";
           dbConnection1.UpdateRelease.CfgTlbValueFieldName = "NDATA";
           dbConnection1.UpdateRelease.CfgTlbReleaseFieldKeyValue = DBRELEASE;
-          dbConnection1.UpdateRelease.CfgTlbStepFieldKeyValue = (object)DBRELBEFORESTEP;
+          dbConnection1.UpdateRelease.CfgTlbStepFieldKeyValue = DBRELBEFORESTEP;
           dbConnection1.UpdateRelease.CfgTlbRelValType = UpdtReleaseDB.DbRelValType.TBL_TYPE_INT;
 
           dbConnection1.UpdateRelease.PathToLog = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + @"\AlmeDexOBVARIX\DPSLogger";

@@ -127,7 +127,6 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
         /// </summary>
         public PackIndex Deserialize(string path)
         {
-            PackIndex _handle = new PackIndex();
             XmlSerializer serializer = new XmlSerializer(typeof(PackIndex));
             StreamReader sr = null;
 
