@@ -252,7 +252,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
                             bool goProssegui = false;
                             // The CFG row with CODICE 99999 holds the database release in NDATA. A
                             // missing row counts as an outdated database.
-                            CDataCursor cursor = dataModule.dbTableCfg.Select2("CODICE = 99999", null, true);
+                            CDataCursor cursor = dataModule.dbTableCfg.Select2("CODICE = " + DataModule.DBRELEASE, null, true);
                             if (!cursor.Eof)
                                 goProssegui = Convert.ToInt32(cursor.GetCurrentItem().GetFieldValue("NDATA", false).ToString()) >= DataModule.ExpectedDBRel;
                             // The configuration program may continue on an outdated release, so it
@@ -1221,7 +1221,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             if (string.IsNullOrEmpty(parameter))
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
             #region Lettura Parametri
@@ -1254,7 +1254,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dei parametri: " + exc.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Param: " + parameter + " (RetVal = -1100).");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             if (lFile.Length == 0)
@@ -1701,7 +1701,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             if (string.IsNullOrEmpty(param))
             {
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] FEImportSvcLog - Stringa xml dei parametri nulla (RetVal = -1101).");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
             XmlDocument xmlDoc = new XmlDocument();
@@ -1721,7 +1721,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             {
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] FEImportSvcLog - Eccezione in lettura dei parametri: " + exc.Message);
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] FEImportSvcLog - Param: " + param + " (RetVal = -1100).");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             dataModule.dbTableFEImpotLog.ClearAllFieldsValue();
@@ -1775,7 +1775,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             if (string.IsNullOrEmpty(param))
             {
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] LockSPPFE - Stringa xml dei parametri nulla (RetVal = -1101).");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
             XmlDocument xmlDoc = new XmlDocument();
@@ -1791,7 +1791,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.Utilities
             {
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] LockSPPFE - Eccezione in lettura dei parametri: " + exc.Message);
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] LockSPPFE - Param: " + param + " (RetVal = -1100).");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             // With no movement number nothing is changed, so no update can run without a WHERE

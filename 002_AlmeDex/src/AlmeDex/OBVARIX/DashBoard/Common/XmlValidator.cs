@@ -71,28 +71,28 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                 if (err_num == 0 && war_num > 0)
                 {
                     // 警告が有ったら
-                    return 1;
+                    return (int)ValidateResultType.XmlValidatedWarning;
                 }
                 else if (err_num > 0)
                 {
                     // エラー発生
-                    return 2;
+                    return (int)ValidateResultType.XmlValidatedError;
                 }
                 else
                 {
                     // 正常終了
-                    return 0;
+                    return (int)ValidateResultType.XmlValidatedSuccesfully;
                 }
             }
             catch (System.Xml.Schema.XmlSchemaValidationException xve)
             {
                 err_msg.Add(xve.Message);
-                return 2;
+                return (int)ValidateResultType.XmlValidatedError;
             }
             catch (Exception e)
             {
                 err_msg.Add(e.Message);
-                return 2;
+                return (int)ValidateResultType.XmlValidatedError;
             }
         }
         /// <summary>
