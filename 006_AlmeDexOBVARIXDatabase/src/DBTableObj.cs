@@ -2615,7 +2615,7 @@ namespace AlmeDex.OBVARIX.Database
         public int ExecuteNoQuery(string sql, bool setError = false, IDbTransaction trans = null)
         {
             lastExeption = "";
-            IDbTransaction mytrans = trans != null ? trans : null;
+            IDbTransaction mytrans = trans;
             IDbCommand mycmd = null;
             if (String.IsNullOrEmpty(sql))
             {
