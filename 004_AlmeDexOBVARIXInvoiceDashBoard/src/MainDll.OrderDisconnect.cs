@@ -62,9 +62,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 xNode = readXmlParams.SelectSingleNode("/PARAM/NUM");
                 numteDoc = (xNode != null ? xNode.InnerText.ToString().Trim(): "");
             }
-            catch (Exception connx)
+            catch (Exception ex)
             {
-                DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dei parametri: " + connx.Message);
+                DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dei parametri: " + ex.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Param: " + parameter);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Esecuzione interrotta  (RetVal = -1100)");
                 return -1100;
@@ -107,9 +107,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 {
                     statoOrdineOriginaleNSO = System.Convert.ToString(fieldVal).Trim();
                 }
-                catch (System.Exception connx)
+                catch (System.Exception ex)
                 {
-                    DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dello stato della fattura: " + connx.Message);
+                    DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dello stato della fattura: " + ex.Message);
                     // An unreadable status does not stop the run. It falls back to "00000000", and
                     // that value is what gets written back and logged.
                     statoOrdineOriginaleNSO = "00000000";
@@ -122,9 +122,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 {
                     idTestataNSO = System.Convert.ToString(fieldVal).Trim();
                 }
-                catch (System.Exception connx)
+                catch (System.Exception ex)
                 {
-                    DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dell'idtestata dell'ordine NSO : " + connx.Message);
+                    DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dell'idtestata dell'ordine NSO : " + ex.Message);
                     DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Esecuzione interrotta  (RetVal = -3).");
                     idTestataNSO = "";
                     return -3;

@@ -187,7 +187,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 // exists, so it skips the dialog.
                 if (numMovco.Length > 0 && selListXml.Count > 1 && MainDllUtl.dataModule.ConfigData.InternalOBVARIXVer >= 3 && !wkActn.ToUpper().Equals("QX"))
                 {
-                    InvoiceListForm foo = new InvoiceListForm();
+                    InvoiceListForm invoiceListForm = new InvoiceListForm();
                     object tVal = null;
                     int j = 0;
                     foreach (DBTableObj row in selListXml)
@@ -203,14 +203,14 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         element.acq_ven = (tVal = row.GetFieldValue("TIPOREG")) != null ? Convert.ToString(tVal) : "";
                         // The dictionary key j is the row's index in selListXml, so ItemKeyRetVal
                         // can index selListXml directly below.
-                        foo.InvoiceListElements.Add(j, element);
+                        invoiceListForm.InvoiceListElements.Add(j, element);
                         j++;
                     }
-                    if (foo.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+                    if (invoiceListForm.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                     {
-                        if (foo.ItemKeyRetVal != -1)
+                        if (invoiceListForm.ItemKeyRetVal != -1)
                         {
-                            DBTableObj selected = selListXml[foo.ItemKeyRetVal];
+                            DBTableObj selected = selListXml[invoiceListForm.ItemKeyRetVal];
                             // The list is reduced to the chosen row so that the Count == 1 test
                             // below treats it as a database hit.
                             selListXml.Clear();
@@ -548,14 +548,14 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 }
                                 else if (MainDllUtl.dataModule.ConfigData.AskTypeXsl == (int)AssoResources.XSL_TYPE.XSL_ASK)
                                 {
-                                    SelectStyleSheetForm baa = new SelectStyleSheetForm(System.Globalization.CultureInfo.CurrentCulture);
-                                    baa.ShowDialog();
+                                    SelectStyleSheetForm styleSheetForm = new SelectStyleSheetForm(System.Globalization.CultureInfo.CurrentCulture);
+                                    styleSheetForm.ShowDialog();
                                     // A negative Retval from the dialog means no choice was made.
                                     // reader stays null and the document is rendered with an empty
                                     // stylesheet.
-                                    if (baa.Retval >= 0)
+                                    if (styleSheetForm.Retval >= 0)
                                     {
-                                        switch (baa.Retval)
+                                        switch (styleSheetForm.Retval)
                                         {
                                             // Foglio di stile generale
                                             case (int)AssoResources.XSL_TYPE.XSL_ASSOSOFT:
@@ -578,8 +578,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                                 break;
                                         }
                                     }
-                                    baa.Dispose();
-                                    baa = null;
+                                    styleSheetForm.Dispose();
+                                    styleSheetForm = null;
                                 }
                             }
                             else if (inXsl == (int)AssoResources.XSL_TYPE.XSL_ASSOSOFT)

@@ -448,22 +448,22 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 // Each click opens a new list form that shares the same data module and
                 // configuration, with inv_tipo choosing the invoice family: 1 for issued, 2 for
                 // PA, 4 for received.
-                MainForm pattorno = new MainForm(this.dmodule.ConfigData, this.dmodule, inv_tipo, this.ParentHandle);
+                MainForm listForm = new MainForm(this.dmodule.ConfigData, this.dmodule, inv_tipo, this.ParentHandle);
                 // The status is passed through SetStatusFilter after construction, so the new form
                 // sees IsStatusSetBySummary as true and uses the status chosen from the summary.
-                pattorno.SetStatusFilter(value_status);
+                listForm.SetStatusFilter(value_status);
 
                 
                 // When the dashboard is hosted inside another window, whose handle is
                 // ParentHandle, the new form is reparented into that same host through the Win32
                 // SetParent call.
                 if (this.ParentHandle > 0)
-                    SetParent(pattorno.Handle, new IntPtr(this.ParentHandle));
+                    SetParent(listForm.Handle, new IntPtr(this.ParentHandle));
                 
                 // The handle is registered in MainDll.openForm before Show, so the host can track
                 // every list form opened from the charts.
-                MainDll.openForm.Add(pattorno.Handle);
-                pattorno.Show();
+                MainDll.openForm.Add(listForm.Handle);
+                listForm.Show();
             }
 
         }

@@ -206,9 +206,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 													// The new IDRIGA is drawn inside the same
 													// transaction, so a rollback also covers the row
 													// that uses it.
-													double dummy = dmodule.GetNumber(1, trans);
+													double idRiga = dmodule.GetNumber(1, trans);
 													dmodule.dbTableRigheXml.SetFieldValue("IDTESTATA", cur1.GetCurrentItem().GetFieldValue("IDTESTATA").ToString());
-													dmodule.dbTableRigheXml.SetFieldValue("IDRIGA", dummy);
+													dmodule.dbTableRigheXml.SetFieldValue("IDRIGA", idRiga);
 													dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", cur1.GetCurrentItem().GetFieldValue("STATOFAT").ToString());
 													dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", statofat);
 													// The operation code is 92 written as two hex

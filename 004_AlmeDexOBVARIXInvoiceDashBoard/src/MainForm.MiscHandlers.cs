@@ -379,11 +379,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             MemoryStream file = new MemoryStream(arrFile); 
                             if (xmlReader.OpenFile(file) == 0) {
 
-                                XmlNodeList fatoorEBodryArr = (tabControlMain.SelectedTabPage == xtraTabOrdNSO) ?
+                                XmlNodeList bodyNodes = (tabControlMain.SelectedTabPage == xtraTabOrdNSO) ?
                                     xmlReader.GetNodesValue("/*[local-name() = 'StandardBusinessDocument']/*[local-name() = 'Order']") :
                                     xmlReader.GetNodesValue("FatturaElettronicaBody");
 
-                                if (fatoorEBodryArr.Count < numFatt) {
+                                if (bodyNodes.Count < numFatt) {
                                     WinControl.DPErrorMessage((tabControlMain.SelectedTabPage == xtraTabOrdNSO) ?
                                         "Posizione ordine, nel file Xml, non valida.": "Posizione fattura, nel file Xml, non valida.", WinCaption);
                                     file.Close();
@@ -394,8 +394,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                                 //Estraggo tutti i nodi allegati contenuti nella fattura
                                 fatturaAttach = (tabControlMain.SelectedTabPage == xtraTabOrdNSO) ?
-                                    fatoorEBodryArr[numFatt - 1].SelectNodes(@"*[local-name() = 'AdditionalDocumentReference']") : 
-                                    fatoorEBodryArr[numFatt - 1].SelectNodes("Allegati");
+                                    bodyNodes[numFatt - 1].SelectNodes(@"*[local-name() = 'AdditionalDocumentReference']") : 
+                                    bodyNodes[numFatt - 1].SelectNodes("Allegati");
 
                                 if (fatturaAttach != null) {                                  
                                     string tmpFileName = Path.GetTempFileName();

@@ -268,10 +268,10 @@ Public Class Motore
                     End If
 
                     ' pulitura array quando scrivo su file
-                    Dim prova As String
+                    Dim errLine As String
 
-                    For Each prova In arrLogErrConfig
-                        If prova <> "" Then
+                    For Each errLine In arrLogErrConfig
+                        If errLine <> "" Then
                             createLogFileConfig()
                             Exit For
                         End If
@@ -776,7 +776,7 @@ Public Class Motore
     End Function
 
     Public Function getPathsUl(ByVal varListDirDocUl, ByVal varListTipoDoc, ByVal varListNomeUtenteUl, ByVal varListPwdUl)
-        Dim investDirPath As String
+        Dim sharedDirUl As String
         Dim i As Integer
         Dim c As Integer = 1
         Dim q As Integer = 1
@@ -788,14 +788,14 @@ Public Class Motore
 
         For i = 1 To numTextBoxUl
             Try
-                investDirPath = GetSettingItem(fileConfigPath, "$dirdocul" & i)
+                sharedDirUl = GetSettingItem(fileConfigPath, "$dirdocul" & i)
 
-                Dim dirConnection As Object = checkSharedFolder(investDirPath, getNomeUtenteCondivisa("Ul", i))
+                Dim dirConnection As Object = checkSharedFolder(sharedDirUl, getNomeUtenteCondivisa("Ul", i))
 
                 If dirConnection Then
-                    dirConnect = connectToSharedFolder(investDirPath, i, "Ul")
+                    dirConnect = connectToSharedFolder(sharedDirUl, i, "Ul")
                 Else
-                    arrLogErrConfig.Add("Errore cartella di rete download offline o inesistente: " & investDirPath)
+                    arrLogErrConfig.Add("Errore cartella di rete download offline o inesistente: " & sharedDirUl)
                     closeConnection = True
                 End If
 
@@ -835,7 +835,7 @@ Public Class Motore
     End Function
 
     Public Function getPathsDl(ByVal varListDirDocDl, ByVal varListDirDocftpDl, ByVal varListNomeUtentedl, ByVal varListPwddl)
-        Dim investDirPathDl As String
+        Dim sharedDirDl As String
         Dim i As Integer
         Dim x As Integer = 1
         Dim c As Integer = 1
@@ -849,17 +849,17 @@ Public Class Motore
             dirConnection = False
 
             Try
-                investDirPathDl = GetSettingItem(fileConfigPath, "$dirdocdl" & i)
+                sharedDirDl = GetSettingItem(fileConfigPath, "$dirdocdl" & i)
 
-                Dim dirConnect As Object = checkSharedFolder(investDirPathDl, getNomeUtenteCondivisa("Dl", i))
+                Dim dirConnect As Object = checkSharedFolder(sharedDirDl, getNomeUtenteCondivisa("Dl", i))
 
                 If dirConnect Then
 
 
-                    dirConnection = connectToSharedFolder(investDirPathDl, i, "Dl")
+                    dirConnection = connectToSharedFolder(sharedDirDl, i, "Dl")
 
                 Else
-                    arrLogErrConfig.Add("Errore cartella di rete download offline o inesistente: " & investDirPathDl)
+                    arrLogErrConfig.Add("Errore cartella di rete download offline o inesistente: " & sharedDirDl)
                     closeConnection = True
                 End If
 
