@@ -454,7 +454,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 nListAttachment = xmlReader.GetNodesValue("*[local-name() = 'AdditionalDocumentReference']/*[local-name() = 'Attachment']/*[local-name() = 'EmbeddedDocumentBinaryObject']");
             }
             if(nListAttachment == null || nListAttachment.Count == 0) { return null; }
-            return nListAttachment[index].InnerText.ToString().Trim();
+            return nListAttachment[index].InnerText.Trim();
         }
     }
 }

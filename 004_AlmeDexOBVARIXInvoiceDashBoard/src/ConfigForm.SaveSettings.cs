@@ -302,7 +302,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     // missing, update it when it exists. For path codes the path goes in the text
                     // argument with 0.0 as the number. For flags and numbers, a fixed description
                     // goes in the text argument and the value in the numeric one.
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBDOWNLPATH, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBDOWNLPATH, edVARHUBDownlPath.Text, 0.0, dbTrans) != 0)
@@ -311,7 +311,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBDOWNLPATH, "SDATA", edVARHUBDownlPath.Text, ref Error, dbTrans);
                                         
-                    if(!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if(!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBFEFOLDER, myCursor.retList)))
                     {
                         // Hub paths are saved whatever channel is selected, so switching channel
@@ -322,7 +322,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBFEFOLDER, "SDATA", btPathFEVarHub.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBNOTIFFOLDER, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBNOTIFFOLDER, btPathNotifVARHUB.Text, 0.0, dbTrans) != 0)
@@ -331,7 +331,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBNOTIFFOLDER, "SDATA", btPathNotifVARHUB.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBFRFOLDER, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBFRFOLDER, btPathFRnotifVARHUB.Text, 0.0, dbTrans) != 0)
@@ -340,7 +340,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBFRFOLDER, "SDATA", btPathFRnotifVARHUB.Text, ref Error, dbTrans);
 
-                    if(!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if(!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBSIGN, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBSIGN, "Abilita firma Var Hub", ((cbVarHubSign.Checked) ? 1 : 0), dbTrans) != 0)
@@ -349,7 +349,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBSIGN, "NDATA", ((cbVarHubSign.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBSRVIP, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBSRVIP, edIPServiceVARHUB.Text, 0.0, dbTrans) != 0)
@@ -358,7 +358,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBSRVIP, "SDATA", edIPServiceVARHUB.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBSRVPORT, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBSRVPORT, "Porta servizio dedicato integrazione Var Hub", (Convert.ToInt32(edPortaServizioVARHUB.Value)), dbTrans) != 0)
@@ -370,7 +370,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     //aggiornamento parametri di configurazione per Hub generico
                     UpdateRecord(DataModule.CFGUSEGENERICHUB, "NDATA", (rgChannelType.SelectedIndex == 2)?1:0, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGPATHFEGENERICHUB, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGPATHFEGENERICHUB, btFEpathHUB.Text, 0.0, dbTrans) != 0)
@@ -379,7 +379,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGPATHFEGENERICHUB, "SDATA", btFEpathHUB.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGPATHFRGENERICHUB, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGPATHFRGENERICHUB, btFRNotifHUB.Text, 0.0, dbTrans) != 0)
@@ -388,7 +388,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGPATHFRGENERICHUB, "SDATA", btFRNotifHUB.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGGENERICHUBSIGN, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGGENERICHUBSIGN, "Abilita firma HUB generico", ((cbGenericHUBSign.Checked) ? 1 : 0), dbTrans) != 0)
@@ -397,7 +397,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGGENERICHUBSIGN, "NDATA", ((cbGenericHUBSign.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGGENHUBMAXSIZEXML, myCursor.retList)))
                     {
                         // The size is stored as a double but read back as an int in ConfigData.
@@ -410,7 +410,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     //fine aggiornamento parametri di configurazione per Hub generico
 
                     //controlli per Report allegati fatture e Number max records selezionabili nei cruscotti
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGREPORTALREADYEXPORTED, myCursor.retList)))
                     {
                         // This code keeps its flag as "S"/"N" text, not as a number like the other
@@ -421,7 +421,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGREPORTALREADYEXPORTED, "SDATA", ((cbReportAlreadyExported.Checked) ? "S" : "N"), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGMAXRECORDSHOW, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGMAXRECORDSHOW, "Numero max record nei cruscotti", (double)(edNumMaxReordView.Value), dbTrans) != 0)
@@ -431,7 +431,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         UpdateRecord(DataModule.CFGMAXRECORDSHOW, "NDATA", (double)(edNumMaxReordView.Value), ref Error, dbTrans);
                     //fine controlli per Report allegati fatture
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBSENDIMMEDIATELY, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBSENDIMMEDIATELY, "Attiva invio automatico fatture emesse VAR HUB", ((cbSendToVHub.Checked) ? 1 : 0), dbTrans) != 0)
@@ -440,7 +440,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBSENDIMMEDIATELY, "NDATA", ((cbSendToVHub.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGGENERICHUBSENDIMMEDIATELY, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGGENERICHUBSENDIMMEDIATELY, "Attiva invio automatico fatture emesse HUB Generico", ((cbSendToHub.Checked) ? 1 : 0), dbTrans) != 0)
@@ -449,7 +449,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGGENERICHUBSENDIMMEDIATELY, "NDATA", ((cbSendToHub.Checked) ? 1 : 0), ref Error, dbTrans);
                                         
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGENABLEPROCESSESNOTIF, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGENABLEPROCESSESNOTIF, "Attiva elaborazione automatica delle notifiche", ((cbAbilitaElabNotif.Checked) ? 1 : 0), dbTrans) != 0)
@@ -458,7 +458,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGENABLEPROCESSESNOTIF, "NDATA", ((cbAbilitaElabNotif.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGENABLECONFIRMCONTAB, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGENABLECONFIRMCONTAB, "Attiva conferma da contabilizzare per ft. pas.", ((cbConfermaCont.Checked) ? 1 : 0), dbTrans) != 0)
@@ -467,7 +467,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGENABLECONFIRMCONTAB, "NDATA", ((cbConfermaCont.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGENABLECHANGESTATUSINVOICE, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGENABLECHANGESTATUSINVOICE, "Abilita gestione bottone 'cambia stato da contab.' per utente", 
@@ -477,7 +477,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGENABLECHANGESTATUSINVOICE, "NDATA", ((cbAbilitaCambiaStatoPerUtente.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGENABLEFILTERINVOICEFORUSER, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGENABLEFILTERINVOICEFORUSER, "Abilita gestione filtro per utente fatture da contab.", 
@@ -487,7 +487,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGENABLEFILTERINVOICEFORUSER, "NDATA", ((cbContabPerUtente.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGSPLITSUMMARYFE, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGSPLITSUMMARYFE, "Suddividere il sommario, grafico FE, in B2B/B2C e B2G", ((cbSplitFESummary.Checked) ? 1 : 0), dbTrans) != 0)
@@ -496,7 +496,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGSPLITSUMMARYFE, "NDATA", ((cbSplitFESummary.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGEXPORTDOCTYPE, myCursor.retList)))
                     {
                         // With the record missing and no option selected, the new record gets 2 as
@@ -513,7 +513,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGEXPORTDOCTYPE, "NDATA", rgTipoDocExport.SelectedIndex, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBCONSESOSTBACKUP, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBCONSESOSTBACKUP, "Abilita backup pacchetti inviati in cons. sost.",
@@ -523,7 +523,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBCONSESOSTBACKUP, "NDATA", ((cbConsSostBackup.Checked) ? 1 : 0), ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBCONSESOSTOUTPATH, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBCONSESOSTOUTPATH, edConsSostOUTdir.Text, 0.0, dbTrans) != 0)
@@ -532,7 +532,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBCONSESOSTOUTPATH, "SDATA", edConsSostOUTdir.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBCONSESOSTHDIRPATH, myCursor.retList)))
                     {
                         // The HDIR code receives the outcome folder (edConsSostESITOdir) and the
@@ -544,7 +544,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBCONSESOSTHDIRPATH, "SDATA", edConsSostESITOdir.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGVARHUBCONSESOSTVDIRPATH, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGVARHUBCONSESOSTVDIRPATH, edConsSostRiceVHdir.Text, 0.0, dbTrans) != 0)
@@ -553,7 +553,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     else
                         UpdateRecord(DataModule.CFGVARHUBCONSESOSTVDIRPATH, "SDATA", edConsSostRiceVHdir.Text, ref Error, dbTrans);
 
-                    if (!dmodule.dbTableCfg_CheckRecInTable((object)dmodule.dbTableCfg,
+                    if (!dmodule.dbTableCfg_CheckRecInTable(dmodule.dbTableCfg,
                         new DBTableObj.CheckRecInTableEventArgs("CODICE", DataModule.CFGFORCESELECTCS, myCursor.retList)))
                     {
                         if (dmodule.InsertCfgRec(DataModule.CFGFORCESELECTCS, "Forza case sensiteve search in select",

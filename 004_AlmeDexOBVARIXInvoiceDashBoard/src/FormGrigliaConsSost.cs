@@ -978,7 +978,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
             dmodule.dbTableConserVH.ClearAllFieldsValue();
             // Column 6 is the batch id column (cIDRiep).
-            CDataCursor db = dmodule.dbTableConserVH.Select2("IDCONSOST = '" + SqlQuote(node.GetDisplayText(6).ToString().Trim()) + "'");
+            CDataCursor db = dmodule.dbTableConserVH.Select2("IDCONSOST = '" + SqlQuote(node.GetDisplayText(6).Trim()) + "'");
             if (!db.Eof)
             {
                 // Only state 2 rows have an error report. The PdV outcome blob FILEESITOVH1 is

@@ -162,37 +162,37 @@ public class InvoiceStatusDetailForm : XtraForm
                     {
                         // ROW_OPERAZIONE is stored as hex text, so "3C" parses to 60. If parsing
                         // fails, the cell gets 0 instead of a description.
-                        objArray[this.treeList1.Columns["Operazione"].AbsoluteIndex] = (object) AlmeDex.OBVARIX.DashBoard.Common.Utility.GetDescrOperation(Convert.ToInt32(Convert.ToString(row["ROW_OPERAZIONE"]).Trim(), 16));
+                        objArray[this.treeList1.Columns["Operazione"].AbsoluteIndex] = AlmeDex.OBVARIX.DashBoard.Common.Utility.GetDescrOperation(Convert.ToInt32(Convert.ToString(row["ROW_OPERAZIONE"]).Trim(), 16));
                     }
                     catch (Exception ex)
                     {
-                        objArray[this.treeList1.Columns["Operazione"].AbsoluteIndex] = (object) 0;
+                        objArray[this.treeList1.Columns["Operazione"].AbsoluteIndex] = 0;
                     }
                     string str3 = Convert.ToString(row["ROW_DATA"]);
                     // Same yyyyMMdd to dd/MM/yyyy conversion as the header, followed by the raw
                     // ROW_ORA text.
-                    objArray[this.treeList1.Columns["DataOra"].AbsoluteIndex] = (object) (str3.Substring(6, 2) + "/" + str3.Substring(4, 2) + "/" + str3.Substring(0, 4) + " " + Convert.ToString(row["ROW_ORA"]));
+                    objArray[this.treeList1.Columns["DataOra"].AbsoluteIndex] = str3.Substring(6, 2) + "/" + str3.Substring(4, 2) + "/" + str3.Substring(0, 4) + " " + Convert.ToString(row["ROW_ORA"]);
                     try
                     {
                         if (row["ROW_STATOFAT"] != null && !string.IsNullOrEmpty(row["ROW_STATOFAT"].ToString().Trim()))
-                            objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = (object) AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(row["ROW_STATOFAT"]), this.dModule.ConfigData);
+                            objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(row["ROW_STATOFAT"]), this.dModule.ConfigData);
                         else
-                            objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = (object) "";
+                            objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = "";
                     }
                     catch (Exception ex)
                     {
-                        objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = (object) "";
+                        objArray[this.treeList1.Columns["StatoPrec"].AbsoluteIndex] = "";
                     }
                     try
                     {
                         if (row["ROW_STATOFAT2"] != null && !string.IsNullOrEmpty(row["ROW_STATOFAT2"].ToString().Trim()))
-                            objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = (object) AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(row["ROW_STATOFAT2"]), this.dModule.ConfigData);
+                            objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = AlmeDex.OBVARIX.DashBoard.Common.InvoiceStatus.GetStatusDescription(Convert.ToString(row["ROW_STATOFAT2"]), this.dModule.ConfigData);
                         else
-                            objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = (object) "";
+                            objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = "";
                     }
                     catch (Exception ex)
                     {
-                        objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = (object) "";
+                        objArray[this.treeList1.Columns["Stato"].AbsoluteIndex] = "";
                     }
                     objArray[this.treeList1.Columns["Dettaglio"].AbsoluteIndex] = row["ROW_ANNOTAZIONI"];
                     objArray[this.treeList1.Columns["IDTESTATA"].AbsoluteIndex] = row["HEADER_IDTESTATA"];
@@ -377,7 +377,7 @@ public class InvoiceStatusDetailForm : XtraForm
         this.pictureStatus.Properties.ShowCameraMenuItem = CameraMenuItemVisibility.Auto;
         this.pictureStatus.Size = new Size(44, 44);
         this.pictureStatus.TabIndex = 9;
-        this.btNotes.EditValue = (object) Properties.Resources.note_24;
+        this.btNotes.EditValue = Properties.Resources.note_24;
         this.btNotes.Location = new Point(683, 5);
         this.btNotes.Name = "btNotes";
         this.btNotes.Properties.Appearance.BackColor = Color.Transparent;

@@ -45,24 +45,24 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 xmlDoc.LoadXml(parameter);
                 XmlNode nodo = xmlDoc.SelectSingleNode("/PARAM/FILE");
-                fileName = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                fileName = (nodo != null ? nodo.InnerText.Trim() : "");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/NUM");
-                numMovCo = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                numMovCo = (nodo != null ? nodo.InnerText.Trim() : "");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/PNUM");
-                numProt = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                numProt = (nodo != null ? nodo.InnerText.Trim() : "");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/PDAT");
-                dataProt = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                dataProt = (nodo != null ? nodo.InnerText.Trim() : "");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/REG");
-                regIva = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                regIva = (nodo != null ? nodo.InnerText.Trim() : "");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/POS");
                 // A missing POS defaults to position 1. A non-numeric value throws inside the try
                 // block, so it ends with -1100.
-                posizXml = (nodo != null ? Convert.ToInt32(nodo.InnerText.ToString().Trim()) : 1);
+                posizXml = (nodo != null ? Convert.ToInt32(nodo.InnerText.Trim()) : 1);
                 nodo = xmlDoc.SelectSingleNode("/PARAM/TPRG");
                 // A missing TPRG defaults to A, the purchase register.
-                tprg = (nodo != null ? nodo.InnerText.ToString().Trim() : "A");
+                tprg = (nodo != null ? nodo.InnerText.Trim() : "A");
                 nodo = xmlDoc.SelectSingleNode("/PARAM/TNUM");
-                tnum = (nodo != null ? nodo.InnerText.ToString().Trim() : "");
+                tnum = (nodo != null ? nodo.InnerText.Trim() : "");
             }
             catch(Exception ex)
             {
@@ -183,7 +183,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             // Looks for any other active invoice (STATO = 'S') that already holds the incoming
             // movco number. The current record is excluded by its id, so posting the same number
             // again on the same invoice is allowed.
-            string condition = "NUMMOVCO = '" + numMovCo.Replace("'", "''") + "' AND IDTESTATA <> " + idTestata.ToString() + " AND STATO = 'S'";
+            string condition = "NUMMOVCO = '" + numMovCo.Replace("'", "''") + "' AND IDTESTATA <> " + idTestata + " AND STATO = 'S'";
             res2 = MainDllUtl.dataModule.dbTableTestaXml.Select(condition, false, null);
             if(res2 != null && res2.Count > 0)
             {

@@ -80,15 +80,15 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 				node = xmlDoc.SelectSingleNode("/PARAM/FILE");
 				// Only the file name without folder or extension is matched against NOMEXML, so a
 				// path ending in x.xml looks up "x".
-				nomeFile = (node != null ? node.InnerText.ToString().Trim() : "");
+				nomeFile = (node != null ? node.InnerText.Trim() : "");
 
 				node = xmlDoc.SelectSingleNode("/PARAM/NUM");
-				numMovCo = (node != null ? node.InnerText.ToString().Trim() : "");
+				numMovCo = (node != null ? node.InnerText.Trim() : "");
 
 				node = xmlDoc.SelectSingleNode("/PARAM/TPRG");
 				// A missing TPRG falls back to "A", but an empty TPRG gives "" and is searched as
 				// such; a missing NUM also gives "" and the lookup still runs.
-				tipoReg = (node != null ? node.InnerText.ToString().Trim() : "A");
+				tipoReg = (node != null ? node.InnerText.Trim() : "A");
 			}
 			catch ( Exception err )
 			{

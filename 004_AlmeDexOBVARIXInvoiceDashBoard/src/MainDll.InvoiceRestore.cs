@@ -60,18 +60,18 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                 XmlNode xNode = xDoc.SelectSingleNode("/PARAM/FILE");
                 // A missing FILE tag leaves the path empty, and the call then returns -1.
-                fileXmlPath = xNode != null ? xNode.InnerText.ToString().Trim() : "";
+                fileXmlPath = xNode != null ? xNode.InnerText.Trim() : "";
 
                 xNode = xDoc.SelectSingleNode("/PARAM/POS");
                 // A POS value that is not an integer throws here and is reported as -1100, the
                 // same code as malformed XML.
-                posizXml = xNode != null ? Convert.ToInt32(xNode.InnerText.ToString().Trim()) : 1;
+                posizXml = xNode != null ? Convert.ToInt32(xNode.InnerText.Trim()) : 1;
 
                 xNode = xDoc.SelectSingleNode("/PARAM/TNUM");
-                numTeDoc = xNode != null ? xNode.InnerText.ToString().Trim() : "";
+                numTeDoc = xNode != null ? xNode.InnerText.Trim() : "";
 
                 xNode = xDoc.SelectSingleNode("/PARAM/EXTKEY");
-                extKey = xNode != null ? xNode.InnerText.ToString().Trim() : "";
+                extKey = xNode != null ? xNode.InnerText.Trim() : "";
             }
             catch (Exception ex)
             {

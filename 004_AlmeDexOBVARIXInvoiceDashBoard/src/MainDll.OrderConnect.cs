@@ -31,25 +31,25 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 xmlDocument.LoadXml(parameter);
                 var xmlNode = xmlDocument.SelectSingleNode("/PARAM/NUM");
-                tdocnum = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                tdocnum = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/PNUM");
-                numprotoc = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                numprotoc = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/PDAT");
-                dataprotoc = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                dataprotoc = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/TPROT");
-                tipoprotoc = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                tipoprotoc = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/EPSC");
-                endpointSchema = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                endpointSchema = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/EPIPA");
-                endpointIPA = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                endpointIPA = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/NUMNSO");
-                numNSO = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                numNSO = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/DTNSO");
-                dataNSO = xmlNode == null ? "" : xmlNode.InnerText.ToString().Trim();
+                dataNSO = xmlNode == null ? "" : xmlNode.InnerText.Trim();
                 xmlNode = xmlDocument.SelectSingleNode("/PARAM/SHOW");
                 // Only an exact "S" opens the manual matching dialog. Any other value, or no node,
                 // means no dialog.
-                Show = xmlNode == null ? false : xmlNode.InnerText.ToString().Trim().Equals("S");
+                Show = xmlNode == null ? false : xmlNode.InnerText.Trim().Equals("S");
             }
             catch (Exception ex)
             {

@@ -47,20 +47,20 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 readXmlParams.LoadXml(parameter);
 
                 XmlNode xNode = readXmlParams.SelectSingleNode("/PARAM/NORD");
-                numeroOrdine = (xNode != null ? xNode.InnerText.ToString().Trim(): "");
+                numeroOrdine = (xNode != null ? xNode.InnerText.Trim(): "");
 
                 xNode = readXmlParams.SelectSingleNode("/PARAM/DTORD");
-                dateOrdine = (xNode != null ? xNode.InnerText.ToString().Trim(): "");
+                dateOrdine = (xNode != null ? xNode.InnerText.Trim(): "");
 
                 xNode = readXmlParams.SelectSingleNode("/PARAM/ENDPSCH");
-                endType = (xNode != null ? xNode.InnerText.ToString().Trim() : "");
+                endType = (xNode != null ? xNode.InnerText.Trim() : "");
 
                 xNode = readXmlParams.SelectSingleNode("/PARAM/ENDPIPA");
-                endpPiva = (xNode != null ? xNode.InnerText.ToString().Trim() : "");
+                endpPiva = (xNode != null ? xNode.InnerText.Trim() : "");
 
                 //SENEZIONE - NUMERO DOCUMENTO ALTERNATIVO
                 xNode = readXmlParams.SelectSingleNode("/PARAM/NUM");
-                numteDoc = (xNode != null ? xNode.InnerText.ToString().Trim(): "");
+                numteDoc = (xNode != null ? xNode.InnerText.Trim(): "");
             }
             catch (Exception ex)
             {

@@ -48,29 +48,29 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 xmldoc.LoadXml(parameter);
                 XmlNode node = xmldoc.SelectSingleNode("/PARAM/FILE");
-                fileXml = node != null ? node.InnerText.ToString().Trim() : "";
+                fileXml = node != null ? node.InnerText.Trim() : "";
 
                 node = xmldoc.SelectSingleNode("/PARAM/TYPE");
-                wkActn = node != null ? node.InnerText.ToString().Trim() : "";
+                wkActn = node != null ? node.InnerText.Trim() : "";
 
                 node = xmldoc.SelectSingleNode("/PARAM/POS");
                 // An unreadable POS or XSL throws from Convert.ToInt32 and is reported as -1100,
                 // the same code as malformed XML.
-                retVal = node != null ? Convert.ToInt32(node.InnerText.ToString().Trim()) : 1;
+                retVal = node != null ? Convert.ToInt32(node.InnerText.Trim()) : 1;
 
                 node = xmldoc.SelectSingleNode("/PARAM/XSL");
-                inXsl = node != null ? Convert.ToInt32(node.InnerText.ToString().Trim()) : (int)AssoResources.XSL_TYPE.XSL_NOTFOUND;
+                inXsl = node != null ? Convert.ToInt32(node.InnerText.Trim()) : (int)AssoResources.XSL_TYPE.XSL_NOTFOUND;
 
                 node = xmldoc.SelectSingleNode("/PARAM/TNUM");
-                numTesdocum = node != null ? node.InnerText.ToString().Trim() : "";
+                numTesdocum = node != null ? node.InnerText.Trim() : "";
 
                 node = xmldoc.SelectSingleNode("/PARAM/NUM");
-                numMovco = node != null ? node.InnerText.ToString().Trim() : "";
+                numMovco = node != null ? node.InnerText.Trim() : "";
 
                 node = xmldoc.SelectSingleNode("/PARAM/ISNSO");
                 // Only an uppercase "S" marks an NSO order. Any other value, or no ISNSO node,
                 // means an invoice.
-                isNSO = node != null ? node.InnerText.ToString().Trim().Equals("S") : false;
+                isNSO = node != null ? node.InnerText.Trim().Equals("S") : false;
             }
             catch (Exception exc)
             {
@@ -435,7 +435,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             continue;
                         for (int j = 0; j < (nodeAllegato.Attributes.Count); j++)
                         {
-                            if (nodeAllegato.Attributes[j].Name.ToString().ToLower().Equals("filename"))
+                            if (nodeAllegato.Attributes[j].Name.ToLower().Equals("filename"))
                             {
                                 item.fileName = nodeAllegato.Attributes[j].Value.Trim();
                             }

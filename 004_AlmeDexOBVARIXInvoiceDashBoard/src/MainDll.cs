@@ -164,7 +164,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             int retval = -1;
 
             Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + "UpdateDBRelease - " + "Start" + ", parentHandle: " + parentHandle.ToString());
-            DPSLogger.WriteLog(DPSLogger.LogLevel.Info, MethodBase.GetCurrentMethod().Name.ToString() + " - Start" + ", parentHandle: " + parentHandle.ToString());
+            DPSLogger.WriteLog(DPSLogger.LogLevel.Info, MethodBase.GetCurrentMethod().Name + " - Start" + ", parentHandle: " + parentHandle.ToString());
 
             try
             {
@@ -177,7 +177,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 LastError = e.Message;
 
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + "UpdateDBRelease - " + "Errore in aggiornamento del database: " + LastError + " (RetVal = " + retval.ToString() + ").");
-                DPSLogger.WriteLog(DPSLogger.LogLevel.Error, MethodBase.GetCurrentMethod().Name.ToString() + " - Errore in aggiornamento del database: " + LastError + " (RetVal = " + retval.ToString() + ").");
+                DPSLogger.WriteLog(DPSLogger.LogLevel.Error, MethodBase.GetCurrentMethod().Name + " - Errore in aggiornamento del database: " + LastError + " (RetVal = " + retval.ToString() + ").");
                 
                 // An error dialog is shown only when a host window handle is given. Callers
                 // without a UI get just the return code and LastError.
@@ -188,7 +188,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
 
             Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + "UpdateDBRelease - " + "End" + ", parentHandle: " + parentHandle.ToString() + " RetVal: " + retval.ToString());
-            DPSLogger.WriteLog(DPSLogger.LogLevel.Info, MethodBase.GetCurrentMethod().Name.ToString() + " - End" + ", parentHandle: " + parentHandle.ToString() + " RetVal: " + retval.ToString());
+            DPSLogger.WriteLog(DPSLogger.LogLevel.Info, MethodBase.GetCurrentMethod().Name + " - End" + ", parentHandle: " + parentHandle.ToString() + " RetVal: " + retval.ToString());
 
             return retval;
         }
@@ -327,12 +327,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             string vFile = "", vTipo = "", vWarn = "", path, path1;
 
             DPSLogger.WriteLog(DPSLogger.LogLevel.Info, "Inizio esecuzione");
-            Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + MethodBase.GetCurrentMethod().Name.ToString() + " - Inizio esecuzione");
+            Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + MethodBase.GetCurrentMethod().Name + " - Inizio esecuzione");
 
             if (string.IsNullOrEmpty(parameter))
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Stringa xml dei parametri nulla (RetVal = {0})", FncRetCodeClass.EmptyParameterString));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Stringa xml dei parametri nulla (RetVal = {0}).", FncRetCodeClass.EmptyParameterString));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Stringa xml dei parametri nulla (RetVal = {0}).", FncRetCodeClass.EmptyParameterString));
 
                 return FncRetCodeClass.EmptyParameterString;
             }
@@ -348,21 +348,21 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 docParam.LoadXml(parameter);
 
                 XmlNode nodeFileName = docParam.SelectSingleNode("/PARAM/FILE");
-                vFile = nodeFileName != null ? nodeFileName.InnerText.ToString().Trim() : "";
+                vFile = nodeFileName != null ? nodeFileName.InnerText.Trim() : "";
 
                 nodeFileName = docParam.SelectSingleNode("/PARAM/ESITO");
-                vTipo = nodeFileName != null ? nodeFileName.InnerText.ToString().Trim() : "";
+                vTipo = nodeFileName != null ? nodeFileName.InnerText.Trim() : "";
 
                 nodeFileName = docParam.SelectSingleNode("/PARAM/WARN");
-                vWarn = nodeFileName != null ? nodeFileName.InnerText.ToString().Trim() : "";
+                vWarn = nodeFileName != null ? nodeFileName.InnerText.Trim() : "";
             }
             catch (Exception e)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, "Eccezione in lettura dei parametri: " + e.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Param: {0} (RetVal = {1})", parameter, FncRetCodeClass.ErrorReadingParameterString));
 
-                Trace.WriteLine(MethodBase.GetCurrentMethod().Name.ToString() + " - Eccezione in lettura dei parametri: " + e.Message);
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Param: {0} (RetVal = {1}).", parameter, FncRetCodeClass.ErrorReadingParameterString));
+                Trace.WriteLine(MethodBase.GetCurrentMethod().Name + " - Eccezione in lettura dei parametri: " + e.Message);
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Param: {0} (RetVal = {1}).", parameter, FncRetCodeClass.ErrorReadingParameterString));
 
                 return FncRetCodeClass.ErrorReadingParameterString;
             }
@@ -372,20 +372,20 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (vFile.Length == 0)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Nome file xml nullo (RetVal = {0})", FncRetCodeClass.FileNameEmpty));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Nome file xml nullo (RetVal = {0}).", FncRetCodeClass.FileNameEmpty));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Nome file xml nullo (RetVal = {0}).", FncRetCodeClass.FileNameEmpty));
 
                 return FncRetCodeClass.FileNameEmpty;
             }
             if (!File.Exists(vFile))
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Il file xml da validare non esiste (RetVal = {0})", FncRetCodeClass.XmlFileNotExist));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Il file xml da validare non esiste (RetVal = {0}).", FncRetCodeClass.XmlFileNotExist));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Il file xml da validare non esiste (RetVal = {0}).", FncRetCodeClass.XmlFileNotExist));
 
                 return FncRetCodeClass.XmlFileNotExist;
             }
 
             DPSLogger.WriteLog(DPSLogger.LogLevel.Info, "Validazione file: " + vFile + " tipo: " + vTipo + " warn: " + vWarn);
-            Trace.WriteLine(MethodBase.GetCurrentMethod().Name.ToString() + " - Validazione file: " + vFile + " tipo: " + vTipo + " warn: " + vWarn);
+            Trace.WriteLine(MethodBase.GetCurrentMethod().Name + " - Validazione file: " + vFile + " tipo: " + vTipo + " warn: " + vWarn);
 
             //Lettura del file da validare
             string xmlDoc;
@@ -396,7 +396,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             catch (Exception e)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Eccezione in lettura del file xml: {0} (RetVal = {1})", e.Message, FncRetCodeClass.FileReadException));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Eccezione in lettura del file xml: {0} (RetVal = {1}).", e.Message, FncRetCodeClass.FileReadException));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Eccezione in lettura del file xml: {0} (RetVal = {1}).", e.Message, FncRetCodeClass.FileReadException));
 
                 return FncRetCodeClass.FileReadException;
             }
@@ -405,7 +405,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (xmlDoc.Length == 0)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("File xml vuoto (RetVal = {0})", FncRetCodeClass.ZeroByteFileLength));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - File xml vuoto (RetVal = {0}).", FncRetCodeClass.ZeroByteFileLength));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - File xml vuoto (RetVal = {0}).", FncRetCodeClass.ZeroByteFileLength));
 
                 return FncRetCodeClass.ZeroByteFileLength;
             }
@@ -422,7 +422,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             catch (Exception e)
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Error, string.Format("Eccezione in preparazione percorso schemi xsd: {0} (retval={1}", e.Message, FncRetCodeClass.ExceptionCreatingXsdPaths));
-                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name.ToString() + " - Eccezione in preparazione percorso schemi xsd: {0} (retval={1}", e.Message, FncRetCodeClass.ExceptionCreatingXsdPaths));
+                Trace.WriteLine(string.Format(MethodBase.GetCurrentMethod().Name + " - Eccezione in preparazione percorso schemi xsd: {0} (retval={1}", e.Message, FncRetCodeClass.ExceptionCreatingXsdPaths));
 
                 return FncRetCodeClass.ExceptionCreatingXsdPaths;
             }
@@ -453,7 +453,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
 
             DPSLogger.WriteLog(DPSLogger.LogLevel.Info, "Validazione completata esito: " + retVal.ToString());
-            Trace.WriteLine(MethodBase.GetCurrentMethod().Name.ToString() + " - Validazione completata esito: " + retVal.ToString());
+            Trace.WriteLine(MethodBase.GetCurrentMethod().Name + " - Validazione completata esito: " + retVal.ToString());
 
 
             //Visualizzazione messaggio
@@ -533,7 +533,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 }
 
                 DPSLogger.WriteLog(DPSLogger.LogLevel.Info, "Visualizzazione form del risultato");
-                Trace.WriteLine(MethodBase.GetCurrentMethod().Name.ToString() + " - Visualizzazione form del risultato");
+                Trace.WriteLine(MethodBase.GetCurrentMethod().Name + " - Visualizzazione form del risultato");
 
                 // The report text is HTML, built from the file name, the invoice fields and the
                 // validator messages as they are, and is passed to the result form.
@@ -559,7 +559,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             }
 
             DPSLogger.WriteLog(DPSLogger.LogLevel.Info, "Validazione completata (RetVal = " + retVal.ToString() + ")");
-            Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + MethodBase.GetCurrentMethod().Name.ToString() + " - Validazione completata (RetVal = " + retVal.ToString() + ").");
+            Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] " + MethodBase.GetCurrentMethod().Name + " - Validazione completata (RetVal = " + retVal.ToString() + ").");
 
             // The same code is returned whether or not the report was shown.
             return retVal;

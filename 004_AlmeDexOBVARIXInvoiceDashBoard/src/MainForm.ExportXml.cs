@@ -201,7 +201,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                                 if (!dCursorDettP7M.Eof)
                                                 {
                                                     DPSLogger.WriteLog(DPSLogger.LogLevel.DEBUG, "Record trovato, lettura xml");
-                                                    p7mData = (byte[])(object)dCursorDettP7M.GetCurrentItem().GetFieldValue("FILEXML", false);
+                                                    p7mData = (byte[])dCursorDettP7M.GetCurrentItem().GetFieldValue("FILEXML", false);
                                                     lFoundP7M = true;
                                                 }
                                                 else
@@ -229,7 +229,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 // Header fields are read in every case, even when a p7m was found.
                                 // The plain xml is still needed when the export type is 2 or the
                                 // signed copy is missing.
-                                xmlData = (byte[])(object)dCursor.GetCurrentItem().GetFieldValue("FILEXML", false);
+                                xmlData = (byte[])dCursor.GetCurrentItem().GetFieldValue("FILEXML", false);
                                 currExpotedXml.XmlName = dCursor.GetCurrentItem().GetFieldValue("NOMEXML", false).ToString().Trim();
                                 // Orders keep their number, date and status in NUMORD, DATAORD and
                                 // STATOORD. Every other tab uses the invoice columns.
@@ -250,7 +250,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 AlmeDex.OBVARIX.Database.CDataCursor dCursorFileXML = dmodule.dbTableRigheXml.Select2("IDRIGA = " + (dCursor.GetCurrentItem().GetFieldValue("NOTEXMLIDRIGA", false)).ToString().Trim(), null, false);
                                 if (!dCursorFileXML.Eof)
                                 {
-                                    xmlData = (byte[])(object)dCursorFileXML.GetCurrentItem().GetFieldValue("FILEXML", false);
+                                    xmlData = (byte[])dCursorFileXML.GetCurrentItem().GetFieldValue("FILEXML", false);
                                 }
                                 else
                                 {

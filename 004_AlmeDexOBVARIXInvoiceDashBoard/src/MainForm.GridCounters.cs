@@ -231,7 +231,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 DPSLogger.WriteLog(DPSLogger.LogLevel.DBG, "Prima di chiamare la btApplyFilter_ItemClick");
                 // The first grid load goes through the same handler as the Apply button, with the
                 // tab control as sender and the button's first link.
-                btApplyFilter_ItemClick((object)tabControlMain, new DevExpress.XtraBars.ItemClickEventArgs(btApplyFilter, btApplyFilter.Links[0]));
+                btApplyFilter_ItemClick(tabControlMain, new DevExpress.XtraBars.ItemClickEventArgs(btApplyFilter, btApplyFilter.Links[0]));
                 DPSLogger.WriteLog(DPSLogger.LogLevel.DBG, "Dopo aver chiamato la btApplyFilter_ItemClick");
             }
 

@@ -140,7 +140,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 										{
 											if (Convert.ToUInt32(statoFTP) != 0)
 											{
-												errDescFTP = node.SelectSingleNode("MoreInfo/Result/ReturnErr").InnerText.ToString().Trim();
+												errDescFTP = node.SelectSingleNode("MoreInfo/Result/ReturnErr").InnerText.Trim();
 											}
 											else
 											{

@@ -426,7 +426,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                             }
 
                                             for (int j = 0; j < docBynary.Attributes.Count; j++) {
-                                                if (docBynary.Attributes[j].Name.ToString().ToLower().Equals("filename")) {
+                                                if (docBynary.Attributes[j].Name.ToLower().Equals("filename")) {
                                                     attachObj.fileName = docBynary.Attributes[j].Value.Trim();
                                                 }
                                             }
@@ -508,7 +508,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 case Struct.FileType.TYPE_OTHER:
 
                     string fileTmpXmlNotif = System.IO.Path.GetTempFileName().Replace(".tmp", System.IO.Path.GetExtension(e.AttachName));
-                    File.WriteAllBytes(fileTmpXmlNotif, Convert.FromBase64String(AttachedFiles[(int)e.ItemPos]));
+                    File.WriteAllBytes(fileTmpXmlNotif, Convert.FromBase64String(AttachedFiles[e.ItemPos]));
                     System.Diagnostics.ProcessStartInfo p1Info = new System.Diagnostics.ProcessStartInfo();
                     p1Info.FileName = fileTmpXmlNotif;
                     System.Diagnostics.Process p1 = new System.Diagnostics.Process();
@@ -522,7 +522,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     break;
                 case Struct.FileType.TYPE_PDF:
                     //Visualizzo PDF in memoria
-                    MemoryStream pfile = new MemoryStream(Convert.FromBase64String(AttachedFiles[(int)e.ItemPos]));
+                    MemoryStream pfile = new MemoryStream(Convert.FromBase64String(AttachedFiles[e.ItemPos]));
                     ShowPdfClass.ViewPdfFromStream((dmodule.ConfigData.LocalConfigData.UseWindowsPDFViewer) ? ShowPdfClass.ViewerTypeEnum.WINVIEWER
                         : ShowPdfClass.ViewerTypeEnum.DEVEXVIEWER, pfile, "", (System.IntPtr)this.ParentHandle, false, defaultLookAndFeel1.LookAndFeel.SkinName);
                     pfile.Close();
@@ -566,8 +566,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         }
 
         private void alertControl_BeforeFormShow(object sender, DevExpress.XtraBars.Alerter.AlertFormEventArgs e) {
-            int x = this.Top + this.Height - e.AlertForm.Height;
-            e.Location = new Point(this.Left + this.Width - e.AlertForm.Width, x);
+            e.Location = new Point(this.Left + this.Width - e.AlertForm.Width, this.Top + this.Height - e.AlertForm.Height);
         }
 
         public void RefreshGrid() {

@@ -187,8 +187,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 DPSLogger.WriteLog(DPSLogger.LogLevel.INFORM, "Tipo firma = " + xTipoFirma + " / " +
                                                                               "NomeXml = "    + xXmlName   + " / " + 
                                                                               "Statofat = "   + xStatoFat  + " / " + 
-                                                                              "isPA = "       + xIsPA.ToString());
-                                System.Diagnostics.Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] btSendEmail - tipo firma = " + xTipoFirma + " / NomeXml = " + xXmlName + " / Statofat = " + xStatoFat + " / isPA = " + xIsPA.ToString());
+                                                                              "isPA = "       + xIsPA);
+                                System.Diagnostics.Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] btSendEmail - tipo firma = " + xTipoFirma + " / NomeXml = " + xXmlName + " / Statofat = " + xStatoFat + " / isPA = " + xIsPA);
 
                                 // FATPA_SN = "S" marks a public-administration invoice. Those
                                 // always need a signature unless a hub is allowed to sign them.
@@ -621,7 +621,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             {
                                 // The date is expected as yyyyMMdd and is shown as dd/MM/yyyy. A
                                 // shorter value makes Substring throw.
-                                sendMail += "<tr style=\"color: #000000\"><td>" + xMEDTmp.GetValueAsString(2) + "</td><td>" + xMEDTmp.GetValueAsString(3).Substring(6, 2) + "/" + xMEDTmp.GetValueAsString(3).ToString().Substring(4, 2) + "/" + xMEDTmp.GetValueAsString(3).Substring(0, 4) + "</td><td>Inviata</td></tr>";
+                                sendMail += "<tr style=\"color: #000000\"><td>" + xMEDTmp.GetValueAsString(2) + "</td><td>" + xMEDTmp.GetValueAsString(3).Substring(6, 2) + "/" + xMEDTmp.GetValueAsString(3).Substring(4, 2) + "/" + xMEDTmp.GetValueAsString(3).Substring(0, 4) + "</td><td>Inviata</td></tr>";
                             }
                             else
                             {

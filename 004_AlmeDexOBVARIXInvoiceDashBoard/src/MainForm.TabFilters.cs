@@ -509,8 +509,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
         private void flyoutSettings_ButtonClick(object sender, FlyoutPanelButtonClickEventArgs e)
         {
-            string btn = Convert.ToString(e.Button.Tag);
-            switch (btn)
+            switch (Convert.ToString(e.Button.Tag))
             {
                 case "SAVE":
                     dmodule.ConfigData.LocalConfigData.UserXls = cbStyleSheetKind.SelectedIndex;

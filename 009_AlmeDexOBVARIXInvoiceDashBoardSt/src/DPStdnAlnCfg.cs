@@ -39,7 +39,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
                 // With no resolver, external DTDs and entities in the host's XML are never
                 // fetched.
                 xmldoc.XmlResolver = null;
-                xmldoc.LoadXml(param1.ToString());
+                xmldoc.LoadXml(param1);
                 XmlNode node2 = xmldoc.SelectSingleNode("/PARAM/KEY1");
                 if (node2 != null)
                     key1 = node2.InnerText.Trim();
@@ -94,7 +94,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.StandAlone.Config
             {
                 XmlDocument xmldoc = new XmlDocument();
                 xmldoc.XmlResolver = null;
-                xmldoc.LoadXml(param1.ToString());
+                xmldoc.LoadXml(param1);
                 XmlNode node2 = xmldoc.SelectSingleNode("/PARAM/KEY1");
                 // Missing nodes become empty strings, so the rebuilt PARAM below always carries
                 // all four key elements.

@@ -25,8 +25,7 @@ Module fe_pdv
             Console.Clear()
 
             '--------- Carico Directory ---------
-            Dim Directory As String = mainDirFolder
-            Dim DirectorySource As New IO.DirectoryInfo(Directory)
+            Dim DirectorySource As New IO.DirectoryInfo(mainDirFolder)
 
             Dim elaborazioneTerminata As Boolean = False
 

@@ -21,8 +21,7 @@ namespace ScanIns
                 // The file path is worked out once from the assembly folder and then reused.
                 if (MsgFileName.Equals(""))
                 { // assembly location
-                    Assembly L_Myassembly = System.Reflection.Assembly.GetExecutingAssembly();
-                    string L_WsPath = L_Myassembly.CodeBase;
+                    string L_WsPath = System.Reflection.Assembly.GetExecutingAssembly().CodeBase;
 
                     if (L_WsPath.IndexOf(@"file:///") >= 0)
                         L_WsPath = L_WsPath.Substring(Path.DirectorySeparatorChar == '/' ? 7 : 8);

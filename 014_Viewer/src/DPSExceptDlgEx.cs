@@ -231,7 +231,7 @@ namespace Viewer
             
             int caps = GetDeviceCaps(hDC, logPixelOrientation);
             DeleteDC(hDC);
-            return Convert.ToInt32(caps);
+            return caps;
         }
 
         /// <summary>

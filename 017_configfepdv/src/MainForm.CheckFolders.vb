@@ -81,7 +81,7 @@ Partial Public Class MainForm
                 ' A row is checked only when both its path and document type are filled in and
                 ' visible.
                 If Me.Controls.Item(listNameDirUl(i - 1)).text <> "" And Me.Controls.Item(listtTipoDoc(i - 1)).text <> "" And Me.Controls.Item(listNameDirUl(i - 1)).Visible = True And Me.Controls.Item(listtTipoDoc(i - 1)).Visible = True Then
-                    dirText = CStr(Me.Controls.Item(listNameDirUl(i - 1)).text)
+                    dirText = Me.Controls.Item(listNameDirUl(i - 1)).text
                     'Qua sotto, porzione di codice per creare la cartella
                     If dirText = "" Then
                         info_listBox.Items.Add("- Errore, TextBox Upload vuota")
@@ -233,7 +233,7 @@ Partial Public Class MainForm
                             Exit For
                         End If
 
-                        cartella = CStr(Me.Controls.Item(listDirFtpDl(i - 1)).text)
+                        cartella = Me.Controls.Item(listDirFtpDl(i - 1)).text
 
                         'preparazzione eccezzioni su directory Dl
                         Try
@@ -324,7 +324,7 @@ Partial Public Class MainForm
                         If Me.Controls.Item(listDirFtpDl(i - 1)).text.Substring(Me.Controls.Item(listDirFtpDl(i - 1)).text.Length - 1) <> "/" Then
                             Me.Controls.Item(listDirFtpDl(i - 1)).text = Me.Controls.Item(listDirFtpDl(i - 1)).text & "/"
                         End If
-                        dirDLcheck = CStr(Me.Controls.Item(listDirFtpDl(i - 1)).text)
+                        dirDLcheck = Me.Controls.Item(listDirFtpDl(i - 1)).text
 
                         request = DirectCast(WebRequest.Create(ftpAddress & dirDLcheck), FtpWebRequest)
                         With request

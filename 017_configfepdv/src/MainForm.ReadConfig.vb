@@ -22,8 +22,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub ComboBoxAziendeSelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         'handle indexchanged event
-        Dim itemSelectedComboBox As Object = comboBoxAziende.SelectedItem
-        ReadConfig(itemSelectedComboBox)
+        ReadConfig(comboBoxAziende.SelectedItem)
     End Sub
 
     Public Sub New()
