@@ -779,8 +779,6 @@ Public Class Motore
         Dim sharedDirUl As String
         Dim i As Integer
         Dim c As Integer = 1
-        Dim q As Integer = 1
-        Dim psi As New ProcessStartInfo()
         Dim currentDate As String = Now.ToString("yyyyMMddHHmmssfffffff")
 
         Dim dirConnect As Boolean = False
@@ -1329,7 +1327,6 @@ Public Class Motore
                 condition = False
             End Try
 
-            Dim lisaFile As List(Of String) = fileList
             fileList = Nothing
 
             If flagLog = "S" Then

@@ -38,7 +38,6 @@ Partial Public Class MainForm
             ' One Process object is reused for every net use call, in both upload and download
             ' rows.
             Dim myProcess As Process = New Process
-            Dim ris As String
 
             'Lancio controllo esistenza Dir FTP con i controlli
             If Strings.Right(ftpAddress, 1) <> "/" Then

@@ -28,8 +28,6 @@ Partial Public Class MainForm
 	
     	Dim outputFileUl As String = fileConfigPath
     	
-    	Dim nums As Integer
-    	
     	Dim dirTextBoxNameDl As New List(Of Object)
     	Dim dirTextBoxTextDl As New List(Of Object)
     	Dim dirTextBoxNameUl As New List(Of Object)
@@ -46,8 +44,6 @@ Partial Public Class MainForm
     	
     	Dim i As Integer
     	Dim j As Integer
-    	
-    	nums = numTextBoxUl
     	
     	ftpUser = utente.Text
         ftpPassword = password.Text
