@@ -335,12 +335,12 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         {
             switch (e.ImageType)
             {
-                case 0:
-                case 1:
-                case 3:
-                case 4:
-                case 5:
-                case 6: {
+                case Struct.FileType.TYPE_OTHER:
+                case Struct.FileType.TYPE_RTF:
+                case Struct.FileType.TYPE_DOC:
+                case Struct.FileType.TYPE_XLS:
+                case Struct.FileType.TYPE_ODF:
+                case Struct.FileType.TYPE_ODS: {
                         if (String.IsNullOrEmpty(e.AlgoritmoCompressione))
                         {
                             tempF = Path.GetTempFileName().Replace(".tmp", Path.GetExtension(e.AttachName));
@@ -380,7 +380,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         }
                         break;
                     }
-                case 2:
+                case Struct.FileType.TYPE_PDF:
                     {
                         byte[] pdfBytes = Convert.FromBase64String(GetFileText(e.ItemPos));
                         bool useMonitor2 = false;

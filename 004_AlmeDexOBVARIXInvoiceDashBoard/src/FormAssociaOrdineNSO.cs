@@ -236,7 +236,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         dataModule.dbTableRigheXml.SetFieldValue("STATOFAT","" );
                         dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", "00000006");
                         // 140 formatted as two uppercase hex digits gives "8C".
-                        dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 140.ToString("X2"));
+                        dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.AssociazioneNSO).ToString("X2"));
                         dataModule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                         dataModule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                         dataModule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

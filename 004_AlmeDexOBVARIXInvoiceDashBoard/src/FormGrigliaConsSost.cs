@@ -776,11 +776,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 {
                                     // The operation code is the two-digit hex form: 111 gives "6F"
                                     // for PdV and 112 gives "70" for RdV.
-                                    dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 111.ToString("X2"));
+                                    dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.ConservazioneInviata).ToString("X2"));
                                 }
                                 else if (fileType.Equals("RdV"))
                                 {
-                                    dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 112.ToString("X2"));
+                                    dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.ConservazioneEsito).ToString("X2"));
                                 }
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA", System.DateTime.Now.ToString("yyyyMMdd"));
                                 dmodule.dbTableRigheXml.SetFieldValue("ORA", System.DateTime.Now.ToString("HH:mm:ss.fff"));

@@ -38,7 +38,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
                 Trace.WriteLine("InvoiceConnect - Stringa xml dei parametri nulla (RetVal = -1101).");
-                return (-1101);
+                return FncRetCodeClass.EmptyParameterString;
             }
             XmlDocument xmlDoc = new XmlDocument();
             try
@@ -70,7 +70,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Param: " + parameter + " (RetVal = -1100)");
                 Trace.WriteLine("InvoiceConnect - Eccezione in lettura dei parametri: " + ex.Message);
                 Trace.WriteLine("InvoiceConnect - Param: " + parameter + " (RetVal = -1100).");
-                return (-1100);
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
             if(fileName.Length == 0)
             {
@@ -225,7 +225,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT", oldStato);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", newStato);
                 // Operation code 50 written as two hexadecimal digits, which gives "32".
-                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 50.ToString("X2"));
+                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.Contabilizzazione).ToString("X2"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");
@@ -274,7 +274,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         form = (MainForm)Control.FromHandle(p);
                         // Only main forms opened with MenuId 4 are refreshed; other MainForm
                         // instances are left as they are.
-                        if (form.MenuId == 4)
+                        if (form.MenuId == (int)MainForm.Menu.FATTURE_RIC)
                         {
                             form.RefreshGrid();
                             Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.DEBUG, "Refresh griglia fatture eseguito con successo");

@@ -62,7 +62,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
                 Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] InvoiceDisconnect - Stringa xml dei parametri nulla (RetVal = -1101).");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
 			XmlDocument xmlDoc = new XmlDocument();
@@ -102,7 +102,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
 				Trace.Unindent();
 				Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] InvoiceDisconnect - Esecuzione interrotta  (RetVal = -1100).");
-				return -1100;
+				return FncRetCodeClass.ErrorReadingParameterString;
 			}
 
 			if (nomeFile.Length == 0)

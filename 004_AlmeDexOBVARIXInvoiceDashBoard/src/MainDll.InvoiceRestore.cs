@@ -49,7 +49,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                 Trace.Unindent();
                 Trace.WriteLine(string.Format("[{0}] {1} - Esecuzione interrotta (RetVal = {2}).", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "InvoiceRestoreFromDB", -1101));
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
             XmlDocument xDoc = new XmlDocument();
@@ -83,7 +83,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 
                 Trace.Unindent();
                 Trace.WriteLine(string.Format("[{0}] {1} - Esecuzione interrotta (RetVal = {2}).", DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff"), "InvoiceRestoreFromDB", -1100));
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             if (fileXmlPath.Length == 0)
@@ -287,7 +287,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT", statoFatt);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", statoFatt);
                 // The operation code is 30 written as two uppercase hex digits, which gives "1E".
-                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 30.ToString("X2"));
+                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.Ripristino).ToString("X2"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

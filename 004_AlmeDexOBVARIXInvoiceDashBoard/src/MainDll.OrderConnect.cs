@@ -21,7 +21,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 // An empty parameter string is rejected before any XML parsing or database access.
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
             // prova a leggere i parametri
             tdocnum = numprotoc = dataprotoc = tipoprotoc = numNSO = dataNSO = endpointSchema = endpointIPA = "";
@@ -56,7 +56,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 // Malformed XML gives -1100, and the raw parameter string is logged.
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dei parametri: " + ex.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Param: " + parameter + " (RetVal = -1100)");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
             // verificate le condizioni per aver almeno tutti i dati per fare un update della riaga nso 
             Boolean updateData = !String.IsNullOrEmpty(numprotoc) && !String.IsNullOrEmpty(dataprotoc) &&
@@ -238,7 +238,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT", stato);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", stato);
                 // The operation code is 140 written as two hex digits, giving "8C".
-                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 140.ToString("X2"));
+                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.AssociazioneNSO).ToString("X2"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

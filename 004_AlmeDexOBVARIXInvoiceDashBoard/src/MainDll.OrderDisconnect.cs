@@ -36,7 +36,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (string.IsNullOrEmpty(parameter))
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
 
@@ -67,7 +67,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Eccezione in lettura dei parametri: " + ex.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Param: " + parameter);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Esecuzione interrotta  (RetVal = -1100)");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             // The four order keys (number, date, endpoint type, endpoint) are only required when
@@ -201,7 +201,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT", statoOrdineOriginaleNSO);
                 MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("STATOFAT2", statoOrdineOriginaleNSO);
                 // 150 formatted as two hex digits gives the operation code "96".
-                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 150.ToString("X2"));
+                MainDllUtl.dataModule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.DisassociazioneNSO).ToString("X2"));
 
                 
                 // The date is stored as eight digits, year then month then day. The time on the

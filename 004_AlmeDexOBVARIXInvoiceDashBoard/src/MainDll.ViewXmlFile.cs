@@ -40,7 +40,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (string.IsNullOrEmpty(parameter))
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.OBVARIX_ERROR, "Stringa xml dei parametri nulla (RetVal = -1101)");
-                return -1101;
+                return FncRetCodeClass.EmptyParameterString;
             }
 
             XmlDocument xmldoc = new XmlDocument();
@@ -76,7 +76,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             {
                 DPSLogger.WriteLog(DPSLogger.LogLevel.OBVARIX_ERROR, "Eccezione in lettura dei parametri: " + exc.Message);
                 DPSLogger.WriteLog(DPSLogger.LogLevel.OBVARIX_ERROR, "Param: " + parameter + " (RetVal = -1100)");
-                return -1100;
+                return FncRetCodeClass.ErrorReadingParameterString;
             }
 
             try

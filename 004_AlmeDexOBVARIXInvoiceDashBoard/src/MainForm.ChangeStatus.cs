@@ -82,7 +82,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             // Operation codes are stored as two-digit hex strings, so 70 is
                             // written as "46". The history can only be matched on that text, not
                             // on the decimal value.
-                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 70.ToString("X2"));
+                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.CambioStatoInvio).ToString("X2"));
                             dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                             dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                             dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");
@@ -395,7 +395,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 // The operation code distinguishes the two paths in the history:
                                 // 80 is written as "50" for invoices and 160 as "A0" for NSO
                                 // orders.
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 80.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.CambioStatoContab).ToString("X2"));
                             }
                             else
                             {

@@ -195,7 +195,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", StatoFat2_Lav);
                                 // The operation code is written as two uppercase hex digits, so 10
                                 // is stored as "0A".
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 10.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.Validazione).ToString("X2"));
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA",      DateTime.Now.ToString("yyyyMMdd"));
                                 // DATA and ORA each read the clock separately. Around midnight
                                 // they can fall on different days.

@@ -47,8 +47,8 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             IntPtr hdc = screen.GetHdc();
             // VERTRES and DESKTOPVERTRES are read as local values and are discarded when the
             // method returns.
-            int VERTRES = GetDeviceCaps(hdc, 10);
-            int DESKTOPVERTRES = GetDeviceCaps(hdc, 117);
+            int VERTRES = GetDeviceCaps(hdc, (int)DeviceCap.VERTRES);
+            int DESKTOPVERTRES = GetDeviceCaps(hdc, (int)DeviceCap.DESKTOPVERTRES);
             // A device context still held when the Graphics is finalized makes its release fail.
             screen.ReleaseHdc(hdc);
             screen.Dispose();

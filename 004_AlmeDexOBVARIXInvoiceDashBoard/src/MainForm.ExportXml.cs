@@ -365,7 +365,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                         dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", xmlStat);
                                         dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", xmlStat);
                                         // Operation code 101 is stored as two hex digits, "65".
-                                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 101.ToString("X2"));
+                                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.EsportazioneXml).ToString("X2"));
                                         dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                         dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                         dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");
@@ -448,7 +448,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 dmodule.dbTableRigheXml.SetFieldValue("IDRIGA", dmodule.GetNumber(1, null));
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", "");
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", "");
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 101.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.EsportazioneXml).ToString("X2"));
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                 dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                 dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

@@ -213,7 +213,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 													dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", statofat);
 													// The operation code is 92 written as two hex
 													// digits, which gives "5C".
-													dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 92.ToString("X2"));
+													dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)AlmeDex.OBVARIX.DashBoard.Common.Utility.enumOperazioniInvoices.EsitoVarHub).ToString("X2"));
 													dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
 													dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
 													dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

@@ -90,7 +90,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                 dmodule.dbTableRigheXml.SetFieldValue("IDRIGA", dmodule.GetNumber(1, idbTrans));
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", tmpStatoFat);
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", tmpStatoFat);
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 120.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.AssegnazioneUtente).ToString("X2"));
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                 dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                 dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

@@ -369,7 +369,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", statofat);
                                 // The operation code is written as two hex digits: 61 becomes
                                 // "3D".
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 61.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.NotificaNonGestita).ToString("X2"));
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                 dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                 dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");
@@ -448,7 +448,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard {
                                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", statofat2);
                                 // 60 becomes "3C" in two-digit hex, the code for a handled
                                 // notification.
-                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 60.ToString("X2"));
+                                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.NotificaElaborata).ToString("X2"));
                                 dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                 dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                 dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

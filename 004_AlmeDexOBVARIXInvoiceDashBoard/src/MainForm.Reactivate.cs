@@ -335,7 +335,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                                         // The operation code is the event number in two-digit hex,
                                         // so 30 becomes "1E", matching the OBVARIX event fired
                                         // above.
-                                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", (30).ToString("X2"));
+                                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.Ripristino).ToString("X2"));
                                         dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                                         dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                                         dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

@@ -439,17 +439,17 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         // The operation code is stored as two hex digits: 90 gives "5A", 91 gives
                         // "5B" and 40 gives "28". VARHUB takes precedence over GenericHUB when
                         // both are set.
-                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 90.ToString("X2"));
+                        dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.InvioVarHub).ToString("X2"));
                     }
                     else
                     {
                         if (dmodule.ConfigData.UseGenericHUB == true)
                         {
-                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 91.ToString("X2"));
+                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.InvioGenericHub).ToString("X2"));
                         }
                         else
                         {
-                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 40.ToString("X2"));
+                            dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.InvioPEC).ToString("X2"));
                         }
                     }
                     dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));

@@ -222,7 +222,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                            dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", oldstatus);
                            dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", newstatus);
                            // The operation code is stored as two hex digits, here 20 becomes "14".
-                           dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 20.ToString("X2"));
+                           dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.Firma).ToString("X2"));
                            dmodule.dbTableRigheXml.SetFieldValue("DATA", DateTime.Now.ToString("yyyyMMdd"));
                            dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                            dmodule.dbTableRigheXml.SetFieldValue("IDNEMAIL", "");

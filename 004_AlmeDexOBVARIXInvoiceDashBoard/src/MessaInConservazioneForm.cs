@@ -220,7 +220,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 dmodule.dbTableRigheXml.SetFieldValue("FILEXML", new byte[1]);
                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT", "");
                 dmodule.dbTableRigheXml.SetFieldValue("STATOFAT2", "");
-                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", 111.ToString("X2"));
+                dmodule.dbTableRigheXml.SetFieldValue("OPERAZIONE", ((int)Utility.enumOperazioniInvoices.ConservazioneInviata).ToString("X2"));
                 dmodule.dbTableRigheXml.SetFieldValue("DATA", now);
                 dmodule.dbTableRigheXml.SetFieldValue("ORA", DateTime.Now.ToString("HH:mm:ss.fff"));
                 dmodule.dbTableRigheXml.SetFieldValue("ANNOTAZIONI", (resend ? "Nuovo invio" : "Invio") + " in conservazione pacchetto " + packName +

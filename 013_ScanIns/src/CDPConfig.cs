@@ -22,8 +22,8 @@ namespace ScanIns
             /// Defaults come from the message file, so they are in the interface language and are
             /// empty if the file can't be read.
             /// </summary>
-            public string NumColori = Utilities.DPMsgRead(714);
-            public string TipoCompressione = Utilities.DPMsgRead(719);
+            public string NumColori = Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnMaxColori);
+            public string TipoCompressione = Utilities.DPMsgRead((int)DPMsg_ScanIns.rgbtnNessunaComp);
             public int RisOrizzontale = 200;
             public int RisVerticale = 200;
             public int DPI = 200;
