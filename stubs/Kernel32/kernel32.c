@@ -1,5 +1,5 @@
 /* Stand-in for the Windows kernel32 calls that 008 SolraLix's SMTPServer makes, for Mono on Linux.
- * Built by 008_SolraLix/SolraLix.csproj with gcc into libkernel32stub.so, which SolraLix.dll.config maps
+ * Built by SolraLix/SolraLix.csproj with gcc into libkernel32stub.so, which SolraLix.dll.config maps
  * "kernel32" and "kernel32.dll" to.
  * GetPrivateProfileString (Unicode form: UTF-16 strings) reads the INI file for real: the value of Key in
  * [Section], names compared without case, the value trimmed; else Default. At most Size - 1 characters are
