@@ -21,7 +21,8 @@ public partial class MainForm : RibbonForm
     /// <summary>
     /// Opens the status-flag legend for the selected tab, either as a modal dialog or as the flyout
     /// popup. The popup branch reuses one fixed set of labels and pictures, three groups of up to
-    /// eight flags each, and every tab branch resets their text, position and visibility.
+    /// eight flags each, and every tab branch resets their text, position and visibility (ShowLegendFlags, then
+    /// hiding what the tab does not use).
     /// </summary>
     private void btLegenda_ItemClick(object sender, ItemClickEventArgs e)
     {
@@ -78,6 +79,7 @@ public partial class MainForm : RibbonForm
         // 210 px at k = 1.
         if (tabControlMain.SelectedTabPage == this.xTabFirmaFatt)
         {
+            ShowLegendFlags();
             // The height must reach past the lowest row in use. Here that is the label at y = 179,
             // so 210 leaves a margin.
             flyoutLegend.Height = (int)Math.Round(210 * k, 0);
@@ -101,8 +103,6 @@ public partial class MainForm : RibbonForm
             labelGray.Location = new Point((int)Math.Round(39 * k, 0), (int)Math.Round(53 * k, 0));
             pictureYellow.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(80 * k, 0));
             labelYellow.Location = new Point((int)Math.Round(39 * k, 0), (int)Math.Round(85 * k, 0));
-            pictureYellow.Visible = true;
-            labelYellow.Visible = true;
 
             // second column
             pictureRed.Location = new Point((int)Math.Round(((int)(halfWidth) + incrLegend) * k, 0), (int)Math.Round(49 * k, 0));
@@ -123,15 +123,6 @@ public partial class MainForm : RibbonForm
 
             // second group
             labelFlag2.Text = "Firmata";
-            labelFlag2.Visible = true;
-            pictureGray2.Visible = true;
-            labelGray2.Visible = true;
-            pictureYellow2.Visible = true;
-            labelYellow2.Visible = true;
-            pictureRed2.Visible = true;
-            labelRed2.Visible = true;
-            pictureGreen2.Visible = true;
-            labelGreen2.Visible = true;
             labelGray2.Text = "Nessuna operazione";
             labelYellow2.Text = "Firma fallita (avvertim.)";
             labelRed2.Text = "Firma fallita (errori)";
@@ -185,13 +176,12 @@ public partial class MainForm : RibbonForm
         else if (tabControlMain.SelectedTabPage == this.xTabInviaFatt ||
             tabControlMain.SelectedTabPage == this.xtraTabAutoFatture)
         {
+            ShowLegendFlags();
             // Sending and self-invoice tabs share this layout. The first group shows signing, and
             // the second shows sending, with up to three rows per column, so the height grows to
             // 270.
             flyoutLegend.Height = (int)Math.Round(270 * k, 0);
             flyoutLegend.Refresh();
-            pictureYellow.Visible = true;
-            labelYellow.Visible = true;
             labelFlag1.Text = "Firmata";
             labelGray.Text = "Nessuna operazione";
             labelYellow.Text = "Firma fallita (avvertim.)";
@@ -228,18 +218,6 @@ public partial class MainForm : RibbonForm
             labelYellow2.Text = "Non consegnata a dest.";
             labelRed2.Text = "Scartata da SdI";
             labelGreen2.Text = "Consegnata a dest.";
-            picturePurple2.Visible = true;
-            labelPurple2.Visible = true;
-            pictureRed2.Visible = true;
-            labelRed2.Visible = true;
-            pictureYellow2.Visible = true;
-            labelYellow2.Visible = true;
-            labelFlag2.Visible = true;
-            pictureGray2.Visible = true;
-            labelGray2.Visible = true;
-            pictureGreen2.Visible = true;
-            labelGreen2.Visible = true;
-            edSendError2.Visible = true;
             // The purple flag means something different depending on whether VARHUB delivery is
             // configured. The purple-green flag exists only in VARHUB mode, and its label and
             // picture are shown or hidden together.
@@ -297,12 +275,11 @@ public partial class MainForm : RibbonForm
         }
         else if (tabControlMain.SelectedTabPage == this.xtraTabFattInviareB2G)
         {
+            ShowLegendFlags();
             // B2G tab: adds the third group for the public-administration outcome. The height is
             // 350, to clear its lowest row at y = 314 to 319.
             flyoutLegend.Height = (int)Math.Round(350 * k, 0);
             flyoutLegend.Refresh();
-            pictureYellow.Visible = true;
-            labelYellow.Visible = true;
             labelFlag1.Text = "Firmata";
             labelGray.Text = "Nessuna operazione";
             labelYellow.Text = "Firma fallita (avvertim.)";
@@ -345,20 +322,6 @@ public partial class MainForm : RibbonForm
             labelPurpleGreen2.Visible = dmodule.ConfigData.UseVARHUB ? true : false;
             labelYellow2.Text = "Temp. mancata consegna";
             labelBlack2.Text = "Trasmessa, imp.recapito";
-            pictureBlack2.Visible = true;
-            labelBlack2.Visible = true;
-            labelFlag2.Visible = true;
-            pictureGray2.Visible = true;
-            labelGray2.Visible = true;
-            pictureYellow2.Visible = true;
-            labelYellow2.Visible = true;
-            pictureRed2.Visible = true;
-            labelRed2.Visible = true;
-            pictureGreen2.Visible = true;
-            labelGreen2.Visible = true;
-            picturePurple2.Visible = true;
-            labelPurple2.Visible = true;
-            edSendError2.Visible = true;
             // Blue has no sending meaning on this tab.
             labelBlue2.Visible = false;
             pictureBlue2.Visible = false;
@@ -395,15 +358,6 @@ public partial class MainForm : RibbonForm
             // Third group header at y = 265, below the deepest second-group row (236 to 241). Its
             // grid is gray and blue at 284, then green and red at 314.
             labelFlag3.Text = "Esito PA";
-            labelFlag3.Visible = true;
-            pictureGray3.Visible = true;
-            labelGray3.Visible = true;
-            pictureRed3.Visible = true;
-            labelRed3.Visible = true;
-            pictureGreen3.Visible = true;
-            labelGreen3.Visible = true;
-            pictureBlue3.Visible = true;
-            labelBlue3.Visible = true;
             labelGray3.Text = "Non inv./Att. notifica";
             labelRed3.Text = "Scartata da PA";
             labelGreen3.Text = "Accettata da PA";
@@ -431,6 +385,7 @@ public partial class MainForm : RibbonForm
         }
         else if (tabControlMain.SelectedTabPage == this.xtraTabFattRicevute)
         {
+            ShowLegendFlags();
             // Received invoices: the first group shows the accounting decision (three flags), and
             // the second shows whether the invoice has been booked (two flags). The height is 185.
             flyoutLegend.Height = (int)Math.Round(185 * k, 0);
@@ -472,11 +427,6 @@ public partial class MainForm : RibbonForm
             labelFlag2.Text = "Contabilizzata";
             labelGray2.Text = "Nessuna operazione";
             labelGreen2.Text = "Contabilizzata";
-            labelFlag2.Visible = true;
-            pictureGray2.Visible = true;
-            labelGray2.Visible = true;
-            pictureGreen2.Visible = true;
-            labelGreen2.Visible = true;
 
             // first column
             labelFlag2.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(120 * k, 0));
@@ -520,6 +470,7 @@ public partial class MainForm : RibbonForm
         }
         else if (tabControlMain.SelectedTabPage == this.xtraTabNotifiche)
         {
+            ShowLegendFlags();
             // Notifications tab: a single group with three flags and no second or third group, so
             // the height drops to 120. The bottom row at y = 80 to 85 fits with margin.
             flyoutLegend.Height = (int)Math.Round(120 * k, 0);
@@ -592,6 +543,7 @@ public partial class MainForm : RibbonForm
         }
         else if (tabControlMain.SelectedTabPage == this.xtraTabOrdNSO)
         {
+            ShowLegendFlags();
             // Orders tab: one group with six flags in three rows of the two-column grid, and a
             // height of 170.
             flyoutLegend.Height = (int)Math.Round(170 * k, 0);
@@ -606,14 +558,6 @@ public partial class MainForm : RibbonForm
             labelBlack.Text = "Annullato";
             labelBlue.Text = "Registrato in OBVARIX";
             labelBlueX.Text = "Ordine di annullamento";
-            pictureYellow.Visible = true;
-            labelYellow.Visible = true;
-            pictureBlue.Visible = true;
-            labelBlue.Visible = true;
-            pictureBlack.Visible = true;
-            labelBlack.Visible = true;
-            pictureBlueX.Visible = true;
-            labelBlueX.Visible = true;
 
             // first column
             labelFlag1.Location = new Point((int)Math.Round(11 * k, 0), (int)Math.Round(29 * k, 0));
@@ -686,6 +630,24 @@ public partial class MainForm : RibbonForm
         // with the layout for the current tab. A tab that matches no branch shows the popup with
         // whatever layout the previous call left.
         flyoutLegend.ShowPopup();
+    }
+
+    /// <summary>
+    /// Shows every flag of the legend popup again. Each tab branch of btLegenda_ItemClick starts with it and then
+    /// hides the flags it has no use for, so a flag hidden for the previous tab does not stay hidden.
+    /// </summary>
+    private void ShowLegendFlags()
+    {
+        foreach (Control legendItem in new Control[] {
+            pictureYellow, labelYellow, pictureBlue, labelBlue, pictureBlueX, labelBlueX, picturePurple, labelPurple,
+            pictureBlack, labelBlack, edSendError, labelFlag2, pictureGray2, labelGray2, pictureYellow2,
+            labelYellow2, pictureRed2, labelRed2, pictureGreen2, labelGreen2, pictureBlue2, labelBlue2,
+            picturePurple2, labelPurple2, picturePurpleGreen2, labelPurpleGreen2, pictureBlack2, labelBlack2,
+            edSendError2, labelFlag3, labelGray3, pictureGray3, labelYellow3, pictureYellow3, labelRed3, pictureRed3,
+            labelGreen3, pictureGreen3, pictureBlue3, labelBlue3, picturePurple3, labelPurple3, pictureBlack3,
+            labelBlack3, edSendError3
+        })
+            legendItem.Visible = true;
     }
 }
 }
