@@ -151,9 +151,9 @@ Module fe_pdv
         '--------- Elimino ultima esecuzione ---------
         If (classMotore.GetSettingItem(mainDirFolder & file_config_azienda, "$ultimaesecuzione") <> "") Then
 
-            ' Assumes the $ultimaesecuzione entry is the last line; whatever the last line holds
-            ' is dropped.
-            elementi.RemoveAt(elementi.Count() - 1)
+            ' Drops the line that holds the $ultimaesecuzione entry, wherever it is.
+            Dim indiceUltima As Integer = elementi.FindIndex(Function(riga) riga.TrimStart().StartsWith("$ultimaesecuzione"))
+            If (indiceUltima >= 0) Then elementi.RemoveAt(indiceUltima)
 
         End If
 
