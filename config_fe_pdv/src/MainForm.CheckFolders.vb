@@ -105,6 +105,9 @@ Partial Public Class MainForm
                                     len = driveName.Length
                                     If Strings.Right(CStr(driveName), 1) <> "\" Then
                                         driveNamePath = driveName & "\"
+                                    Else
+                                        driveNamePath = CStr(driveName)
+                                        len = len - 1
                                     End If
                                     ' This takes the host from a UNC path. For example,
                                     ' "\\srv\share" has len 11 and becomes "\\srv\share\". Taking
@@ -135,10 +138,9 @@ Partial Public Class MainForm
                                             myProcess.Start()
                                             flagCreateFolder = True
 
-                                            ' The net use process is not waited on. The 500 ms
-                                            ' pause gives the share time to connect before
-                                            ' Directory.Exists looks at the path.
-                                            Threading.Thread.Sleep(500)
+                                            ' The net use process is waited on so the share is
+                                            ' connected before Directory.Exists looks at the path.
+                                            myProcess.WaitForExit()
 
                                         End If
 
@@ -163,10 +165,11 @@ Partial Public Class MainForm
                                     Catch ex As Exception
                                         ' A 3-character path such as "C:\" is a drive root, so a
                                         ' failure to create it is not listed. A failed creation
-                                        ' never sets successSave to False.
+                                        ' sets successSave to False.
                                         If dirText.Length <> 3 Then
                                             info_listBox.Items.Add("- ATTENZIONE, creazione cartella non riuscita: " & dirText & " ,  " & ex.Message)
                                         End If
+                                        successSave = False
 
                                     End Try
 
@@ -248,6 +251,9 @@ Partial Public Class MainForm
                                     len = driveName.Length
                                     If Strings.Right(CStr(driveName), 1) <> "\" Then
                                         driveNamePath = driveName & "\"
+                                    Else
+                                        driveNamePath = CStr(driveName)
+                                        len = len - 1
                                     End If
                                     param = Strings.Right(driveNamePath, len - 1)
                                     indL = param.IndexOf("\")
@@ -268,7 +274,7 @@ Partial Public Class MainForm
                                             myProcess.Start()
                                             flagCreateFolderDl = True
 
-                                            Threading.Thread.Sleep(500)
+                                            myProcess.WaitForExit()
                                         End If
 
                                     Else
@@ -290,6 +296,7 @@ Partial Public Class MainForm
                                         If dirText.Length <> 3 Then
                                             info_listBox.Items.Add("- ATTENZIONE, creazione cartella non riuscita: " & dirText & " ,  " & ex.Message)
                                         End If
+                                        successSave = False
                                     End Try
 
                                 ElseIf Not (dirText.Contains(":\") Or dirText.Contains("\\")) Then
