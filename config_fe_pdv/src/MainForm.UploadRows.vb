@@ -122,7 +122,7 @@ Partial Public Class MainForm
                     Exit For
 
 
-                ElseIf ((removeUl = False) And (Me.Controls.Item(listControlNameCartella(i)).Visible = False) And (Me.Controls.Item(listControlNameCartella(i)).Visible = False)) Then
+                ElseIf ((removeUl = False) AndAlso (i < numTextBoxUl) AndAlso (Me.Controls.Item(listControlNameCartella(i)).Visible = False) AndAlso (Me.Controls.Item(listControlNameCartella(i)).Visible = False)) Then
                     'se viene aggiunta una nuova message box e allo stesso tempo esistono delle messageBox nascoste faccio comparire le prime
                     'che trovo dall'indice di aggiunta
                     Me.Controls.Item(listControlNameCartella(i)).Visible = True
