@@ -48,8 +48,8 @@ Partial Public Class MainForm
                 End If
 
                 ' Index i names row i + 1, so the first hidden row from row 2 on is shown.
-                If removeDl = False And
-                    Me.Controls.Item(nameDirDl(i)).Visible = False And
+                If removeDl = False AndAlso i < numTextBoxDl AndAlso
+                    Me.Controls.Item(nameDirDl(i)).Visible = False AndAlso
                     Me.Controls.Item(nameDirDl(i)).Visible = False Then
 
                     Me.Controls.Item(nameDirDl(i)).Visible = True
