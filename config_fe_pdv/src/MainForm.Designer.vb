@@ -1114,6 +1114,7 @@ Partial Public Class MainForm
 		Me.pwdDl2.Name = "pwdDl2"
 		Me.pwdDl2.Size = New System.Drawing.Size(101, 22)
 		Me.pwdDl2.TabIndex = 254
+		Me.pwdDl2.Visible = False
 		'
 		'pwdDl1
 		'
@@ -1157,6 +1158,7 @@ Partial Public Class MainForm
 		Me.nomeUtenteDl2.Name = "nomeUtenteDl2"
 		Me.nomeUtenteDl2.Size = New System.Drawing.Size(101, 22)
 		Me.nomeUtenteDl2.TabIndex = 252
+		Me.nomeUtenteDl2.Visible = False
 		'
 		'nomeUtenteDl1
 		'
