@@ -1493,7 +1493,7 @@ Public Class Motore
 
                 proc.StartInfo = psi
                 proc.Start()
-                Thread.Sleep(500)
+                proc.WaitForExit()
                 Return True
             End If
         Catch ex As Exception
