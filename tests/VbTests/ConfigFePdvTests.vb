@@ -5,14 +5,15 @@ Imports fe_pdv
 Public Class ConfigFePdvTests
     Inherits WorkFolder
 
-    Private Function FilledForm(sleepTime As String) As MainForm
+    Private Function FilledForm(sleepTime As String, ParamArray moreFields() As String) As MainForm
         File.WriteAllLines(mainDir & "info_applicazione.txt", {"Versione: 1.0.0", "Avvio automatico: false"})
         Dim form As New MainForm
         form.Show()
         For Each field In {"url=127.0.0.1:2121", "utente=fepdv", "password=fepdv", "pdvNome=Produttore", "pdvCofis=PRDPDV80A01H501U",
                            "pdvPiva=01234567890", "azNome=L'Azienda", "azCofis=DMOZND80A01H501U", "azPiva=09876543210", "azEnv=prova",
-                           "swNome=fe_pdv", "swVer=1.0", "swProd=Produttore", "dirDocUl1=C:\fatt_elett\invio", "tipoDoc1=FATTURA", "sleepTime=" & sleepTime}
-            form.Controls(field.Split("="c)(0)).Text = field.Substring(field.IndexOf("="c) + 1)
+                           "swNome=fe_pdv", "swVer=1.0", "swProd=Produttore", "dirDocUl1=C:\fatt_elett\invio", "tipoDoc1=FATTURA", "sleepTime=" & sleepTime}.Concat(moreFields)
+            Dim control = form.Controls(field.Split("="c)(0)), value = field.Substring(field.IndexOf("="c) + 1)
+            If TypeOf control Is CheckBox Then CType(control, CheckBox).Checked = CBool(value) Else control.Text = value
         Next
         form.Button2Click(Nothing, EventArgs.Empty)
         Return form
@@ -33,6 +34,20 @@ Public Class ConfigFePdvTests
         Assert.StartsWith("$ultimaesecuzione", lines.Last())
         Assert.True(IsDate(reader.GetSettingItem(config, "$ultimaesecuzione")))
         Assert.True(Directory.Exists(mainDir & "invio"))
+    End Sub
+
+    <Theory>
+    <InlineData("dirDocUl1=C:\fatt_elett\blocco\invio")>
+    <InlineData("flagDownload=True", "dirDocDl1=C:\fatt_elett\blocco\ricevute", "dirDocDl2=C:\fatt_elett\esiti")>
+    Public Sub AFolderThatCannotBeCreatedStopsTheSave(ParamArray fields() As String)
+        File.WriteAllText(mainDir & "blocco", "a file where the folder's parent should be")
+        Dim form = FilledForm("45", fields)
+
+        Dim messages = CType(form.Controls("info_listBox"), ListBox).Items.Cast(Of String)
+        Assert.Contains(messages, Function(line) line.StartsWith("- ATTENZIONE, creazione cartella non riuscita: C:\fatt_elett\blocco\"))
+        Assert.Contains("ERRORE SALVATAGGIO", messages)
+        Assert.False(File.Exists(mainDir & "config_prova.php"))
+        form.Close()
     End Sub
 
     <Fact>
