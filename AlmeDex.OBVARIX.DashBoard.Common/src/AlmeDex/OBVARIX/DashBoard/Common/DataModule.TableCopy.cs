@@ -284,7 +284,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                                         {
                                                             modify = true;
                                                         }
-                                                        else if (field.GetValue().GetType() == typeof(System.String) || field.GetValue().GetType() == typeof(string))
+                                                        else if (field.GetValue().GetType() == typeof(string))
                                                         {
                                                             modify = true;
                                                         }
