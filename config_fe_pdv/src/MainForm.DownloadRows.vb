@@ -27,8 +27,6 @@ Partial Public Class MainForm
                 If removeDl And Not (i = numTextBoxDl) And
                    (Me.Controls.Item(nameDirDl(numTextBoxDl - i)).Visible = True And
                     Me.Controls.Item(nameDirDl(numTextBoxDl - i)).text = "" And
-                    Me.Controls.Item(nameDirDl(numTextBoxDl - i)).Visible = True And
-                    Me.Controls.Item(nameDirDl(numTextBoxDl - i)).text = "" And
                     Me.Controls.Item(nameFtpDirDl(numTextBoxDl - i)).Visible = True And
                     Me.Controls.Item(nameFtpDirDl(numTextBoxDl - i)).text = "") Then
 
@@ -49,7 +47,6 @@ Partial Public Class MainForm
 
                 ' Index i names row i + 1, so the first hidden row from row 2 on is shown.
                 If removeDl = False AndAlso i < numTextBoxDl AndAlso
-                    Me.Controls.Item(nameDirDl(i)).Visible = False AndAlso
                     Me.Controls.Item(nameDirDl(i)).Visible = False Then
 
                     Me.Controls.Item(nameDirDl(i)).Visible = True

@@ -107,7 +107,7 @@ Partial Public Class MainForm
                 ' document type are empty, even if a filled row comes after it. Index 0 (row 1) is
                 ' never hidden. User and password are cleared whether filled or not.
                 If ((removeUl And Not i = numTextBoxUl) And ((Me.Controls.Item(listControlNameCartella.Item(numTextBoxUl - i)).Visible = True) And (Me.Controls.Item(listControlNameCartella.Item( _
-                                  numTextBoxUl - i)).text = "") And (Me.Controls.Item(listControlNameCartella.Item(numTextBoxUl - i)).Visible = True) And (Me.Controls.Item(listControlNameCartella.Item(numTextBoxUl - i)).text = "") And _
+                                  numTextBoxUl - i)).text = "") And _
                                  (Me.Controls.Item(listControlNameTipoDoc.Item(numTextBoxUl - i)).Visible = True) And (Me.Controls.Item(listControlNameTipoDoc.Item(numTextBoxUl - i)).text = ""))) Then
                     'scorro al contrario i field e nascondo l'ultima riga visibile rimasta vuota
                     Me.Controls.Item(listControlNameCartella.Item(numTextBoxUl - i)).Visible = False
@@ -122,7 +122,7 @@ Partial Public Class MainForm
                     Exit For
 
 
-                ElseIf ((removeUl = False) AndAlso (i < numTextBoxUl) AndAlso (Me.Controls.Item(listControlNameCartella(i)).Visible = False) AndAlso (Me.Controls.Item(listControlNameCartella(i)).Visible = False)) Then
+                ElseIf ((removeUl = False) AndAlso (i < numTextBoxUl) AndAlso (Me.Controls.Item(listControlNameCartella(i)).Visible = False)) Then
                     'se viene aggiunta una nuova message box e allo stesso tempo esistono delle messageBox nascoste faccio comparire le prime
                     'che trovo dall'indice di aggiunta
                     Me.Controls.Item(listControlNameCartella(i)).Visible = True
