@@ -161,9 +161,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             if (fileXml.Length > 0)
             {
                 // POS doubles as the invoice position; when it is missing it defaults to 1, and a
-                // POS of 0 or -1 is read as position 1 for the database filter. Example: POS=3
-                // gives "POSIZXML = 3".
-                int p = (retVal) == -1 || (retVal) == 0 ? 1 : retVal;
+                // POS of 0 or -1 is read as position 1, for the database filter and the file alike.
+                // Example: POS=3 gives "POSIZXML = 3".
+                int p = retVal = (retVal) == -1 || (retVal) == 0 ? 1 : retVal;
                 // NSO rows are matched by name only. Invoice rows also need the position, because
                 // one XML file can hold several invoices.
                 dbFilter = !isNSO ? "NOMEXML = '" + Path.GetFileNameWithoutExtension(fileXml).Replace("'", "''") + "' AND POSIZXML = " + p + " AND STATO = 'S'" :
@@ -294,7 +294,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 // Lettura documento
                 XmlNodeList nodeList = ix.GetNodesValue("FatturaElettronicaBody");
                 // retVal is the 1-based position of the FatturaElettronicaBody inside the file.
-                // With 2 bodies, POS=3 fails here and POS=2 reads nodeList[1]. A POS of 0 or below
+                // With 2 bodies, POS=3 fails here and POS=2 reads nodeList[1]. A POS below -1
                 // passes this check, and the index below goes negative.
                 if (nodeList.Count < retVal)
                 {

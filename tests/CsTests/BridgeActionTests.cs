@@ -89,6 +89,14 @@ namespace CsTests
       Assert.Equal(0, bridge.Execute(120, "<PARAM><FILE>" + file + "</FILE><TYPE>S</TYPE><XSL>1</XSL></PARAM>", 0));
       byte[] pdf = File.ReadAllBytes(Path.Combine(work, "IT01234567890_00003.PDF"));
       Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(pdf, 0, 4));
+
+      // a stored invoice with an attachment, asked for at POS 0: the first invoice of its file
+      file = Sample("IT01234567890_00002");
+      File.WriteAllText(file, File.ReadAllText(file).Replace("</FatturaElettronicaBody>", "<Allegati><NomeAttachment>nota.txt</NomeAttachment>" +
+        "<FormatoAttachment>TXT</FormatoAttachment><Attachment>Y29uc2VnbmE=</Attachment></Allegati></FatturaElettronicaBody>"));
+      BridgeTests.Store(bridge, file, "<TIPO>V</TIPO>");
+      Assert.Equal(0, bridge.Execute(120, "<PARAM><FILE>" + file + "</FILE><TYPE>S</TYPE><POS>0</POS><XSL>1</XSL></PARAM>", 0));
+      Assert.True(File.Exists(Path.Combine(work, "IT01234567890_00002.PDF")));
     }
 
     [Fact]
