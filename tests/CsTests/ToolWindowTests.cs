@@ -305,6 +305,8 @@ namespace CsTests
       string copy = Path.Combine(work, "copy.db3");
       Assert.Equal(new[] { "IT09876543210_00011|V-11" }, Column(copy, "SELECT NOMEXML || '|' || NUMFAT FROM TESTAXML"));
       Assert.Equal(Company("SELECT CODICE FROM CFGFATEL ORDER BY CODICE"), Column(copy, "SELECT CODICE FROM CFGFATEL ORDER BY CODICE"));
+      // the tables the copy leaves alone are read from the company again
+      Assert.Same(MainDllUtl.dataModule.dbConnection1, MainDllUtl.dataModule.dbTableUsers.dbConnection);
     }
 
     [Fact]

@@ -103,6 +103,7 @@ namespace AlmeDex.OBVARIX.DashBoard.Common
                                 if ( ((DBTableObj)comp).TableName.Equals("CFG") || ((DBTableObj)comp).TableName.Equals("FEPHUBRE") || 
                                     (((DBTableObj)comp).TableName.Equals("FEPUSERS") && ConfigData.IsStandAlone == false) )
                                 {
+                                    ((DBTableObj)comp).dbConnection = dbConnection1;
                                     continue; //tabelle da non sovrascrivere se non autonomi
                                 }
                                 else
