@@ -341,10 +341,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
 				{
 					// Several stored invoices can share number, date, VAT id and type. The note
 					// table's IDSDI is then compared with the export's "Sdi/file" column. A match
-					// gives 0 (found) and stops the scan; a null or different IDSDI gives 2
-					// (undetermined).
+					// gives 0 (found) and stops the scan; a null or different IDSDI, or no note at
+					// all, gives 2 (undetermined).
 					if (curs.retList.Count > 1)
 					{
+						codFind = 2;
 						while (!curs.Eof)
 						{
 							var notaCurs = dmodule.dbTableNoteXml.Select2("IDTESTATA = " + curs.GetCurrentItem().GetFieldValue("IDTESTATA").ToString());

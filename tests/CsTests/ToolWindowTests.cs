@@ -183,12 +183,18 @@ namespace CsTests
     {
       Open();
       BridgeTests.Store(bridge, Sample("IT01234567890_00001"), "<TIPO>V</TIPO>");
+      // FT-2 stored twice, under two file names, with no notification to tell them apart
+      BridgeTests.Store(bridge, Sample("IT01234567890_00002"), "<TIPO>V</TIPO>");
+      string again = Path.Combine(work, "IT01234567890_00005.xml");
+      File.Copy(BridgeTests.Data("IT01234567890_00002"), again);
+      BridgeTests.Store(bridge, again, "<TIPO>V</TIPO>");
       Check("Tipo documento;Numero fattura / Documento;Data emissione;Identificativo cliente;Identificativo fornitore;Sdi/file;Data consegna;Data ricezione\n" +
             "TD01 - fattura;'FT-1';15/03/2024;'09876543210';;4100001;15/03/2024;\n" +
+            "TD01 - fattura;'FT-2';20/03/2024;'11122233344';;4100002;21/03/2024;\n" +
             "TD01 - fattura;'FT-9';20/03/2024;'09876543210';;4100009;21/03/2024;\n", "Marzo");
       var form = Window<CheckInvoicesList>();
-      Assert.Equal(new object[] { "OK", "FT-1", "20240315", "KO", "FT-9", "20240320" },
-        new[] { "A2", "C2", "D2", "A3", "C3", "D3" }.Select(c => Cell(form, c)));
+      Assert.Equal(new object[] { "OK", "FT-1", "20240315", "Non det.", "FT-2", "KO", "FT-9", "20240320" },
+        new[] { "A2", "C2", "D2", "A3", "C3", "A4", "C4", "D4" }.Select(c => Cell(form, c)));
     }
 
     [Fact]
