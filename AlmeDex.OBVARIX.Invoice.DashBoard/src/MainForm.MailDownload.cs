@@ -166,9 +166,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                         DPSLogger.WriteLog(DPSLogger.LogLevel.ERROR, "Errore update tablefepeml");
                         Trace.WriteLine("[" + DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss.fff") + "] imapServer_OnDownloadMessage - Errore update tablefepeml");
                     }
-                    // An acceptance receipt only updates the email record. Every other receipt
-                    // type is recorded as a failed delivery on the invoice.
-                    if (!strTipoRicevuta.ToLower().Equals("accettazione"))
+                    // An acceptance, handling or delivery receipt only updates the email record.
+                    // Every other receipt type is recorded as a failed delivery on the invoice.
+                    if (!new[] { "accettazione", "presa-in-carico", "avvenuta-consegna" }.Contains(strTipoRicevuta.ToLower()))
                     {
                         dmodule.dbTableTestaXml.ClearAllFieldsValue();
                         CDataCursor cursorStatoFat = dmodule.dbTableTestaXml.Select2("IDTESTATA = " + IDTESTATA, null, false);

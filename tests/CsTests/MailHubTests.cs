@@ -255,6 +255,31 @@ namespace CsTests
       Assert.Equal(mail.MessageId, sent.GetFieldValue("IDMSG").ToString().Trim());
       Assert.Equal(Invoice + ".eml", sent.GetFieldValue("EMLNAME").ToString().Trim());
       Assert.Equal(mail.MessageId, MimeMessage.Load(Path.Combine(copies, Invoice + ".eml")).MessageId);
+
+      // the certified-mail delivery receipt of that message leaves the invoice sent
+      string pec = "posta-certificata-mailhub-" + run + "@pec.test";
+      var receipt = new MimeMessage { Subject = "CONSEGNA: Invio fatture", Body = new TextPart("plain") { Text = "Consegnato a sdi01@pec.fatturapa.it" } };
+      receipt.From.Add(MailboxAddress.Parse(pec));
+      receipt.To.Add(MailboxAddress.Parse(Mailbox));
+      receipt.Headers.Add("X-Ricevuta", "avvenuta-consegna");
+      receipt.Headers.Add("X-Riferimento-Message-ID", "<" + mail.MessageId + ">");
+      Send(receipt);
+      Delivered(pec, 1);
+      Click(form, "btRiceviEmail");
+      Assert.Equal("avvenuta-consegna", Row(MainDllUtl.dataModule.dbTableFepEml, "IDTESTATA > 0").GetFieldValue("RICEVUTA").ToString().Trim());
+      Assert.Equal('4', InvoiceStatus.GetStatus(Status(Invoice), InvoiceStatus.StatoFatturaIndex.SENDER));
+      Assert.Equal("28 Invio tramite email eseguito correttamente", History(Invoice).Last());
+    }
+
+    static void Send(MimeMessage mail)
+    {
+      using (var smtp = new SmtpClient())
+      {
+        smtp.Connect(Host, 10025, SecureSocketOptions.StartTls);
+        smtp.Authenticate(Mailbox, Password);
+        smtp.Send(mail);
+        smtp.Disconnect(true);
+      }
     }
 
     [Fact]
@@ -270,13 +295,7 @@ namespace CsTests
       body.Attachments.Add(BridgeTests.Data(Received));
       body.Attachments.Add(BridgeTests.Data(Invoice + "_RC_001"));
       mail.Body = body.ToMessageBody();
-      using (var smtp = new SmtpClient())
-      {
-        smtp.Connect(Host, 10025, SecureSocketOptions.StartTls);
-        smtp.Authenticate(Mailbox, Password);
-        smtp.Send(mail);
-        smtp.Disconnect(true);
-      }
+      Send(mail);
       Delivered(sdi, 1);
 
       Click(Dashboard(54), "btRiceviEmail");
