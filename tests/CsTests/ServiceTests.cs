@@ -86,6 +86,9 @@ namespace CsTests
       File.WriteAllText(Path.Combine(c1, "IT01234567890_00002.xml"), Invoice("A-2"));
       File.WriteAllText(Path.Combine(c1, "fattura.xml"), Invoice("A-3"));
       File.WriteAllText(Path.Combine(c2, "IT09876543210_00001.xml"), Invoice("B-1"));
+      // one of company 1's invoices comes with an index file naming its accounting entry, the other with none
+      string index = Path.Combine(c1, "IT01234567890_00002.xml.index");
+      Assert.True(new AlmeDex.OBVARIX.Utilities.CXmlIndexFileBase { NumMovCo = "2024000002" }.SerializzaBase(index));
 
       var service = new DashBoardService();
       const BindingFlags Member = BindingFlags.Instance | BindingFlags.NonPublic;
@@ -95,12 +98,13 @@ namespace CsTests
       MethodInfo tick = typeof(DashBoardService).GetMethod("TheTimer_Elapsed", Member);
       tick.Invoke(service, new object[] { null, null });
 
-      Assert.Equal(new[] { "IT01234567890_00001", "IT01234567890_00002" }, Column(sqlite, "SELECT NOMEXML FROM TESTAXML ORDER BY NOMEXML").ToArray());
+      Assert.Equal(new[] { "IT01234567890_00001|", "IT01234567890_00002|2024000002" },
+        Column(sqlite, "SELECT NOMEXML || '|' || COALESCE(TRIM(NUMMOVCO), '') FROM TESTAXML ORDER BY NOMEXML").ToArray());
       Assert.Equal(new[] { "00", "00" }, Column(sqlite, "SELECT R.OPERAZIONE FROM RIGHEXML R JOIN TESTAXML T ON T.IDTESTATA = R.IDTESTATA").ToArray());
       Assert.Equal(new[] { "IT09876543210_00001" }, Column(DatabaseFixture.MariaDb, "SELECT NOMEXML FROM TESTAXML").ToArray());
       Assert.Single(Column(DatabaseFixture.MariaDb, "SELECT IDRIGA FROM RIGHEXML"));
-      // imported files are deleted; the badly named one is logged (-10) and left where it is
-      Assert.Equal(new[] { Path.Combine(c1, "fattura.xml") }, Directory.GetFiles(c1));
+      // imported files are deleted, their index files left; the badly named one is logged (-10) and left where it is
+      Assert.Equal(new[] { index, Path.Combine(c1, "fattura.xml") }, Directory.GetFiles(c1).OrderBy(f => f, StringComparer.Ordinal));
       Assert.Equal(new[] { "-10" }, Column(sqlite, "SELECT RETCOD FROM FEPIMPFE WHERE NOMEXML = 'fattura.xml'").ToArray());
       Assert.Contains("non-compliant file name (fattura.xml)", File.ReadAllText(Path.Combine(SvcDir, Utility.SvcErrFileName)));
       ServiceCfgDB versions = new ServiceCfgDB().Deserialize(Path.Combine(SvcDir, Utility.SvcCfgXml2Name));

@@ -377,6 +377,9 @@ namespace LorbeLor
                         }
 
                         WriteLog("DoWork processing file " + Path.GetFileName(file), Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
+                        // Each file starts with no index data, so one without an index file is not
+                        // imported with the previous file's.
+                        tipoDocumento = idHub = dataEmissioneFattura = numeroFattura = numeroRegistrazione = progressivo = regIVA = statoFattura = extKey = "";
                         if (File.Exists(file + ".index"))
                         {
                             WriteLog("DoWork find " + file + ".index file", Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
