@@ -432,7 +432,7 @@ namespace AlmeDex.OBVARIX.Database
                         {
                             string sstr = ((OdbcConnection)ConnectionObj).ConnectionString.Substring(((OdbcConnection)ConnectionObj).ConnectionString.IndexOf("UID="));
 
-                            DBInfo.User = sstr.Substring(4, sstr.IndexOf(";") - 4);
+                            DBInfo.User = sstr.Substring(4).Split(';')[0];
                         }
                         else
                         {
@@ -706,6 +706,8 @@ namespace AlmeDex.OBVARIX.Database
                 catch (System.Exception innerEx)
                 {
                     Logger.DPSLogger.WriteLog(Logger.DPSLogger.LogLevel.ERROR, "Impossibile creare file " + currpath + " : " + innerEx.Message);
+                    // another name helps only while the file is in use; a missing or read-only folder ends the write
+                    if (innerEx.GetType() != typeof(IOException)) return;
                 }
             }
             while (sw == null);

@@ -105,6 +105,8 @@ namespace AlmeDex.OBVARIX.Database
                 } catch (Exception ex)
                 {
                     SOLROTIALogger.WriteLog(SOLROTIALogger.LogLevel.LEV_ERROR, "Impossibile creare file "+filename+" : " + ex.Message);
+                    // another name helps only while the file is in use; a missing or read-only folder ends the write
+                    if (ex.GetType() != typeof(IOException)) return;
                 }
             } while (sw == null);
             FileVersionInfo myFileVersionInfo = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location);

@@ -256,6 +256,34 @@ namespace CsTests
       Assert.NotNull(error);
     }
 
+    [Fact]
+    public void ConnectThroughADataSourceNameReadsTheUserIdThatEndsTheString()
+    {
+      string dir = Path.Combine(Path.GetTempPath(), "cstests-db"), ini = Environment.GetEnvironmentVariable("ODBCINI");
+      File.WriteAllText(Path.Combine(dir, "odbc.ini"), "[TABELLE]\nDriver=SQLite3\nDatabase=" + Path.Combine(dir, "tables.db3") + "\n");
+      Environment.SetEnvironmentVariable("ODBCINI", Path.Combine(dir, "odbc.ini"));
+      try
+      {
+        var c = new DBConnection();
+        Assert.Equal(0, c.Connect(DBConnType.ODBC, "DSN=TABELLE;UID=utente"));
+        Assert.Equal("utente", c.DBInfo.User);
+        Assert.Equal(3, c.dbSchema.Select("TABLE_NAME LIKE 'DBT*'").Length);
+        c.DisConnect();
+      }
+      finally
+      {
+        Environment.SetEnvironmentVariable("ODBCINI", ini);
+      }
+    }
+
+    [Fact]
+    public void TheUpdateLogOfAMissingFolderIsGivenUp()
+    {
+      var c = new DBConnection();
+      c.UpdateRelease.PathToLog = Path.Combine(Path.GetTempPath(), "cstests-db", "nessuna");
+      Assert.True(System.Threading.Tasks.Task.Run(() => c.WriteUpdateInLog("Inizio esecuzione passo 1", true)).Wait(10000));
+    }
+
     [Theory, MemberData(nameof(Engines))]
     public void BadSqlSetsLastSqlError(DBConnType engine)
     {
