@@ -541,7 +541,7 @@ namespace AlmeDex.OBVARIX.Database
             return string.Empty;
         }
 
-        public int GetDataFromQuery(string sql, ref IDataReader reader)
+        public int GetDataFromQuery(string sql, ref IDataReader reader, params object[] values)
         {
             IDbCommand cmd = null;
             if (string.IsNullOrEmpty(sql))
@@ -569,6 +569,13 @@ namespace AlmeDex.OBVARIX.Database
             }
 
             cmd.CommandText = sql;
+            // the values of the query's ? placeholders, in their order
+            foreach (object value in values)
+            {
+                IDbDataParameter parameter = cmd.CreateParameter();
+                parameter.Value = value;
+                cmd.Parameters.Add(parameter);
+            }
 
             try
             {

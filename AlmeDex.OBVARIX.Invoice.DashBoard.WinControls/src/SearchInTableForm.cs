@@ -96,6 +96,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.WinControls
 			if (this.table.dbConnection.DBMS.ToLower().Contains("sql server"))
 				sqlQuery = sqlQuery + "TOP " + this.edMaxRec.Value.ToString() + " ";
 			int searchFieldIndex = -1;
+			List<object> searchValues = new List<object>();
 			for (int i = 0; i < this.table.Fields.Count; i++)
 			{
 				if (this.table.Fields[i].IsAutoIncrementable == false)
@@ -120,19 +121,24 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.WinControls
 					sqlQuery = sqlQuery + "UPPER(" + this.table.Fields[searchFieldIndex].Name + ") ";
 				else
 					sqlQuery = sqlQuery + this.table.FurtherSearchField + " AND UPPER(" + this.table.Fields[searchFieldIndex].Name + ") ";
+				// the typed text goes to the query as a parameter
 				switch (this.cbCriterio.SelectedIndex)
 				{
 					case 0:
-						sqlQuery = sqlQuery + ">= '" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "' ";
+						sqlQuery = sqlQuery + ">= ? ";
+						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`"));
 						break;
 					case 1:
-						sqlQuery = sqlQuery + "<= '" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "' ";
+						sqlQuery = sqlQuery + "<= ? ";
+						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`"));
 						break;
 					case 2:
-						sqlQuery = sqlQuery + "LIKE '" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%' ";
+						sqlQuery = sqlQuery + "LIKE ? ";
+						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%");
 						break;
 					case 3:
-						sqlQuery = sqlQuery + "LIKE '%" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%' ";
+						sqlQuery = sqlQuery + "LIKE ? ";
+						searchValues.Add("%" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%");
 						break;
 				}
 				if (this.cbSoloAttivi.Checked)
@@ -169,7 +175,7 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.WinControls
 				sqlQuery = "SELECT * FROM (" + sqlQuery + ") " + "WHERE ROWNUM <= " + this.edMaxRec.Value.ToString() + " ";
 
 			IDataReader dataReader = null;
-			if (this.table.dbConnection.GetDataFromQuery(sqlQuery, ref dataReader) == 0)
+			if (this.table.dbConnection.GetDataFromQuery(sqlQuery, ref dataReader, searchValues.ToArray()) == 0)
 			{
 				DataSet dataSet = new DataSet();
 				DataTable dataTable = new DataTable();
