@@ -359,6 +359,11 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                             {
                                 tempF = tempF + "." + e.FileType;
                             }
+                            if (CAttachedFiles.IsExecutable(tempF))
+                            {
+                                WinControl.DPErrorMessage("Errore apertura allegato : tipo di file non consentito", "Fattura Elettronica Pro");
+                                break;
+                            }
                             File.WriteAllBytes(tempF, Convert.FromBase64String(GetFileText(e.ItemPos)));
                             ProcessStartInfo startInfo = new ProcessStartInfo();
                             startInfo.FileName = tempF;

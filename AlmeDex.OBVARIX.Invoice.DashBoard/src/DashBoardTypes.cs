@@ -46,6 +46,13 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                     return Struct.FileType.TYPE_OTHER;
             }
         }
+
+        /// <summary>Whether the shell would run a file of this name instead of opening it, e.g. "setup.exe".</summary>
+        public static bool IsExecutable(string fileName)
+        {
+            return Array.IndexOf(new[] { ".EXE", ".COM", ".BAT", ".CMD", ".SCR", ".PIF", ".MSI", ".CPL", ".HTA", ".JS", ".JSE", ".VBS", ".VBE",
+                ".WSF", ".WSH", ".PS1", ".LNK", ".REG", ".JAR", ".SH" }, System.IO.Path.GetExtension(fileName).ToUpper()) >= 0;
+        }
     }
 
     /// <summary>The host document that an NSO order is linked to (action 170), and the order's end point.</summary>

@@ -506,6 +506,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
                 case Struct.FileType.TYPE_XLS:
                 case Struct.FileType.TYPE_ODS:
                 case Struct.FileType.TYPE_OTHER:
+                    if (CAttachedFiles.IsExecutable(e.AttachName)) {
+                        WinControl.DPErrorMessage("Errore apertura allegato : tipo di file non consentito", WinCaption);
+                        break;
+                    }
 
                     string fileTmpXmlNotif = System.IO.Path.GetTempFileName().Replace(".tmp", System.IO.Path.GetExtension(e.AttachName));
                     File.WriteAllBytes(fileTmpXmlNotif, Convert.FromBase64String(AttachedFiles[e.ItemPos]));
