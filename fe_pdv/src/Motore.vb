@@ -1195,7 +1195,7 @@ Public Class Motore
         Dim fileList As List(Of String)
 
 
-        For i = 1 To numTextBoxDl
+        For i = 1 To varListDirDocFtpDl.Count
 
             ftpAddress = "ftp://" & GetSettingItem(fileConfigPath, "$url") & "/" & varListDirDocFtpDl(i - 1)
             ftpUsername = GetSettingItem(fileConfigPath, "$utente")
@@ -1270,6 +1270,8 @@ Public Class Motore
                                     myclient.Credentials = New NetworkCredential(ftpUsername, ftpPassword)
                                     myclient.Proxy = Nothing
                                     Try
+                                        ' A name with a ".." step would lead out of the download folder: it is not written.
+                                        If Array.IndexOf(line.Split("\"c, "/"c), "..") >= 0 Then Throw New IOException(line)
                                         Dim b() As Byte = myclient.DownloadData(ftpAddress & line)
                                         Dim ms As FileStream = File.Create(dirPath & line)
                                         ms.Write(b, 0, b.Length)
