@@ -191,6 +191,11 @@ Partial Public Class Form1
             If avvioAuto Then System.Threading.Thread.Sleep(20000) 'sleep per 20 sek
         Catch ex As Exception
             MsgBox("ERRORE FATALE NELLA LETTURA DEI FILE LOG, QUESTO PROCESSO VERRA' CHIUSO. " & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly)
+            ' The next pass starts from empty lists, as after a pass without errors.
+            pathErrorLogFile.Clear()
+            allErrorLog.Clear()
+            varListLog.Clear()
+            lastLineRead.Clear()
             Me.Close()
             Exit Function
         End Try
