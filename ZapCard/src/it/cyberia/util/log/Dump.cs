@@ -385,7 +385,7 @@ namespace it.cyberia.util.log
 		public static void CreateLog(string sourceAppName, string eventLogName){
 			try
 			{
-				if (!EventLog.SourceExists(eventLogName)){
+				if (!EventLog.SourceExists(sourceAppName)){
 					EventLog.CreateEventSource(sourceAppName, eventLogName);
 					EventLog eventLog = new EventLog(eventLogName);
 					eventLog.ModifyOverflowPolicy(OverflowAction.OverwriteAsNeeded, 0);
