@@ -122,23 +122,24 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard.WinControls
 				else
 					sqlQuery = sqlQuery + this.table.FurtherSearchField + " AND UPPER(" + this.table.Fields[searchFieldIndex].Name + ") ";
 				// the typed text goes to the query as a parameter
+				string searchText = this.edSearchStr.Text.ToUpper().Replace("'", "`");
 				switch (this.cbCriterio.SelectedIndex)
 				{
 					case 0:
 						sqlQuery = sqlQuery + ">= ? ";
-						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`"));
+						searchValues.Add(searchText);
 						break;
 					case 1:
 						sqlQuery = sqlQuery + "<= ? ";
-						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`"));
+						searchValues.Add(searchText);
 						break;
 					case 2:
 						sqlQuery = sqlQuery + "LIKE ? ";
-						searchValues.Add(this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%");
+						searchValues.Add(searchText + "%");
 						break;
 					case 3:
 						sqlQuery = sqlQuery + "LIKE ? ";
-						searchValues.Add("%" + this.edSearchStr.Text.ToUpper().Replace("'", "`") + "%");
+						searchValues.Add("%" + searchText + "%");
 						break;
 				}
 				if (this.cbSoloAttivi.Checked)
