@@ -154,6 +154,38 @@ namespace CsTests
     }
 
     [Fact]
+    public void TickLogsAMissingCompanyFolderAndRestartsTheTimerAfterAFailure()
+    {
+      string missing = Path.Combine(work, "missing");
+      var cfg = new ServiceCfg { TimerInterval = 60 };
+      cfg.CompanyItems.Add(new CompanyItem(1, "Uno", "Driver=SQLite3;Database=" + Path.Combine(work, "gone.db3") + ";", missing));
+      cfg.Serialize(Path.Combine(SvcDir, Utility.SvcCfgXmlName));
+      // the release list cannot be saved: a folder stands where its file goes
+      string versions = Path.Combine(SvcDir, Utility.SvcCfgXml2Name);
+      Directory.CreateDirectory(versions);
+      try
+      {
+        var service = new DashBoardService();
+        const BindingFlags Member = BindingFlags.Instance | BindingFlags.NonPublic;
+        typeof(DashBoardService).GetMethod("OnStart", Member).Invoke(service, new object[] { new[] { "-d" } });
+        typeof(DashBoardService).GetField("m_delay", Member).SetValue(service, TimeSpan.Zero);
+        typeof(DashBoardService).GetMethod("TheTimer_Elapsed", Member).Invoke(service, new object[] { null, null });
+        typeof(DashBoardService).GetMethod("OnStop", Member).Invoke(service, null);
+
+        string errors = File.ReadAllText(Path.Combine(SvcDir, Utility.SvcErrFileName));
+        Assert.Contains("DoWork error reading folder " + missing, errors);
+        Assert.Contains("Errore in fase di esecuzione timer", errors);
+        var timer = (System.Timers.Timer)typeof(DashBoardService).GetField("theTimer", Member).GetValue(service);
+        Assert.True(timer.Enabled);
+        timer.Dispose();
+      }
+      finally
+      {
+        Directory.Delete(versions);
+      }
+    }
+
+    [Fact]
     public void LibraryInitRefusesADatabaseWithoutTheConfigTableOrBehindTheRelease()
     {
       string db = Path.Combine(work, "init.db3");

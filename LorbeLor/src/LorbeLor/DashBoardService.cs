@@ -206,8 +206,8 @@ namespace LorbeLor
                 {
                     WriteLog("Timer stop", 0);
                     // The timer is stopped while the workers run so that a long batch cannot
-                    // overlap the next tick. It is started again only at the end of this branch,
-                    // so an exception before that point leaves it stopped.
+                    // overlap the next tick. It is started again at the end of this branch, or by
+                    // the catch below when an exception comes first.
                     theTimer.Stop();
                     WriteLog("Timer stopped", 0);
                     foreach (CompanyItem ci in serviceCfg.CompanyItems)
@@ -261,6 +261,7 @@ namespace LorbeLor
             {
                 EventLog.WriteEntry("Timer elapsed : errore in fase di esecuzione : " + ex.Message);
                 WriteLog("Errore in fase di esecuzione timer : " + ex.Message, Thread.CurrentThread.ManagedThreadId, "", true);
+                theTimer.Start();
             }
         }
 
@@ -358,7 +359,17 @@ namespace LorbeLor
                     WriteLog("DoWork processing item " + ci.ID.ToString() + ",path = " + ci.FilePath, Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
                     // With a three-letter extension, "*.xml" also matches names whose extension
                     // only starts with xml.
-                    string[] files = Directory.GetFiles(ci.FilePath, "*.xml", SearchOption.TopDirectoryOnly);
+                    string[] files;
+                    try
+                    {
+                        files = Directory.GetFiles(ci.FilePath, "*.xml", SearchOption.TopDirectoryOnly);
+                    }
+                    catch (Exception ex)
+                    {
+                        // A missing or unreachable folder skips the company for this tick.
+                        WriteLog("DoWork error reading folder " + ci.FilePath + " : " + ex.Message, Thread.CurrentThread.ManagedThreadId, ci.ID.ToString(), true);
+                        continue;
+                    }
                     WriteLog("DoWork find " + files.Count().ToString() + " files", Thread.CurrentThread.ManagedThreadId, ci.ID.ToString());
                     foreach (string file in files)
                     {
