@@ -127,11 +127,11 @@ Partial Public Class MainForm
                                             pwd = Me.Controls.Item(listPasswordUl(i - 1)).text
 
                                             infoStart.FileName = "net"
-                                            ' Builds a command like: use "\\srv\share\c$"
+                                            ' Builds a command like: use "\\srv\c$"
                                             ' /USER:"u" "p". Double quotes are removed from the
                                             ' path, user and password so none of them can close
                                             ' the quoting early.
-                                            infoStart.Arguments = "use """ & Replace(CStr(driveName), """", "") & "\c$"" /USER:""" & Replace(CStr(userName), """", "") & """ """ & Replace(CStr(pwd), """", "") & """"
+                                            infoStart.Arguments = "use ""\\" & Replace(param, """", "") & "\c$"" /USER:""" & Replace(CStr(userName), """", "") & """ """ & Replace(CStr(pwd), """", "") & """"
                                             infoStart.WindowStyle = ProcessWindowStyle.Hidden
                                             infoStart.CreateNoWindow = True
                                             myProcess.StartInfo = infoStart
@@ -267,7 +267,7 @@ Partial Public Class MainForm
                                             pwd = Me.Controls.Item(listPasswordDl(i - 1)).text
 
                                             infoStart.FileName = "net"
-                                            infoStart.Arguments = "use """ & Replace(CStr(driveName), """", "") & "\c$"" /USER:""" & Replace(CStr(userName), """", "") & """ """ & Replace(CStr(pwd), """", "") & """"
+                                            infoStart.Arguments = "use ""\\" & Replace(param, """", "") & "\c$"" /USER:""" & Replace(CStr(userName), """", "") & """ """ & Replace(CStr(pwd), """", "") & """"
                                             infoStart.WindowStyle = ProcessWindowStyle.Hidden
                                             infoStart.CreateNoWindow = True
                                             myProcess.StartInfo = infoStart

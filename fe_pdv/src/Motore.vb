@@ -193,6 +193,12 @@ Public Class Motore
 
                                 For Each localFileToUpl As String In files
 
+                                    ' A package left here by a failed upload is sent again as it is
+                                    If Path.GetFileName(localFileToUpl).StartsWith("submission_") And localFileToUpl.EndsWith(".zip") Then
+                                        createdZip.Add(Path.GetFileName(localFileToUpl))
+                                        Continue For
+                                    End If
+
                                     If FileIsDone(localFileToUpl) Then
 
                                         Dim fileName, dirPath As String
@@ -721,6 +727,7 @@ Public Class Motore
                     Dim resp As FtpWebResponse = ftp.GetResponse()
 
                     debugInfoLog(resp.StatusCode, 9, levelLogConfig, "ul")
+                    resp.Close()
                     File.Delete(urlZip)
                     System.Console.WriteLine(Date.Now & " - " & "Pacchetto inviato con successo: " & Path.GetFileName(zipFile))
                     successSend = successSend + 1
@@ -1487,7 +1494,8 @@ Public Class Motore
                 Dim usr = strUsername
                 Dim pwd = strPassword
                 psi.FileName = "net"
-                psi.Arguments = "use """ & strPath & "\c$"" /USER:""" & usr & """ """ & pwd & """"
+                ' the admin share of the folder's host, e.g. \\srv\c$ for \\srv\share\dir
+                psi.Arguments = "use ""\\" & Mid(strPath, 3).Split("\"c)(0) & "\c$"" /USER:""" & usr & """ """ & pwd & """"
 
 
                 psi.WindowStyle = ProcessWindowStyle.Hidden

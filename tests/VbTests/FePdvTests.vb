@@ -41,6 +41,26 @@ Public Class FePdvTests
     End Sub
 
     <Fact>
+    Public Sub APackageWhoseUploadFailedIsSentAsItIsByTheNextRun()
+        Directory.CreateDirectory(mainDir & "invio")
+        File.WriteAllText(mainDir & "invio\IT01234567890_00002.xml", "<FatturaElettronica/>")
+        Dim rows = {"$flagdownload = 'N';", "$numtextboxul = '1';", "$numtextboxdl = '0';", "$dirdocul1 = 'C:\\fatt_elett\\invio';", "$tipodoc1 = 'FATTURA';"}
+        RunMotore(WriteConfig("refused", rows.Concat({"$password = 'sbagliata';"}).ToArray()))
+        Dim left = Path.GetFileName(Directory.GetFiles(mainDir & "invio", "submission_pack_*.zip").Single())
+        Dim before = Directory.GetFiles(FtpRoot & "send/fe")
+
+        RunMotore(WriteConfig("again", rows))
+
+        Dim sent = Directory.GetFiles(FtpRoot & "send/fe").Except(before).Single()
+        Assert.Equal(left, Path.GetFileName(sent))
+        Using zip = ZipFile.OpenRead(sent)
+            Assert.NotNull(zip.GetEntry("it01234567890_00002.xml"))
+        End Using
+        File.Delete(sent)
+        Assert.Empty(Directory.GetFiles(mainDir & "invio"))
+    End Sub
+
+    <Fact>
     Public Sub DownloadFetchesUnzipsAndDeletesOnTheServer()
         Dim name = "esito_" & Guid.NewGuid().ToString("N")
         Using zip = ZipFile.Open(FtpRoot & "receive/fe/pdv_result/" & name & ".zip", ZipArchiveMode.Create)
