@@ -378,9 +378,10 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
             // pass through unhandled.
             if (e.Control==true && e.KeyValue == 75)
             {
-                // fa la copia se presenta ctrl+k
+                // fa la copia se presenta ctrl+k (SetText refuses an empty text, so nothing selected copies nothing)
                 var cb = sender as TextEdit;
-                Clipboard.SetText(cb.SelectedText);
+                if (!string.IsNullOrEmpty(cb.SelectedText))
+                    Clipboard.SetText(cb.SelectedText);
                 e.Handled = true;
             }
             else if (e.Control)

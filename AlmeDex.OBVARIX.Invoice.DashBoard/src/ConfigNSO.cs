@@ -411,7 +411,9 @@ namespace AlmeDex.OBVARIX.Invoice.DashBoard
         {
             if (e.Control && e.KeyValue == (int)Keys.K)
             {
-                Clipboard.SetText((sender as DevExpress.XtraEditors.TextEdit).SelectedText);
+                // SetText refuses an empty text, so nothing selected copies nothing
+                if (!string.IsNullOrEmpty((sender as DevExpress.XtraEditors.TextEdit).SelectedText))
+                    Clipboard.SetText((sender as DevExpress.XtraEditors.TextEdit).SelectedText);
                 e.Handled = true;
             }
             else if (e.Control && e.KeyValue == (int)Keys.H)
