@@ -1916,6 +1916,14 @@ namespace AlmeDex.OBVARIX.Database
                                                 ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), objres));
                                         }
                                     }
+                                    else
+                                    {
+                                        // The SET list holds this field, so an empty value is bound as an empty blob.
+                                        if (dbConnection.ConnectionType == DBConnType.ODBC)
+                                            ((OdbcCommand)mycmd).Parameters.Add("@" + Fields[i].Name.ToUpper(), OdbcType.Image).Value = new byte[0];
+                                        else if (dbConnection.ConnectionType == DBConnType.SQLite)
+                                            ((SQLiteCommand)mycmd).Parameters.Add(new SQLiteParameter("@" + Fields[i].Name.ToUpper(), new byte[0]));
+                                    }
                                     break;
                                 case "datetime":
                                     objres = Fields[i].GetValue(false);
@@ -2371,9 +2379,9 @@ namespace AlmeDex.OBVARIX.Database
                                 fc.IsRequiredField = Fields[i].IsRequiredField;
                                 fc.IsSearchable = Fields[i].IsSearchable;
                                 if (result.GetValue(result.GetOrdinal(Fields[i].Name.ToUpper())) == DBNull.Value)
-                                    fc.GetValueDefault();
+                                    fc.SetValue(fc.GetValueDefault(), false);
                                 else
-                                    fc.SetValue(result.GetValue(result.GetOrdinal(Fields[i].Name.ToUpper())), false);
+                                    fc.SetValue(result.GetValue(result.GetOrdinal(Fields[i].Name.ToUpper())), fc.IsCrypted);
                                 dbtb.Fields.Add(fc);
                             }
                         }
@@ -2538,7 +2546,8 @@ namespace AlmeDex.OBVARIX.Database
                     retString = DefaultValue != null ? (isCreate ? "'" + Convert.ToString(DefaultValue) + "'" : Convert.ToString(DefaultValue)) : "";
                     break;
                 case "blob":
-                    retString = Convert.ToString(new byte[1]);
+                    // An empty blob: '' in table creation, "" as a value (bound as an empty array).
+                    retString = isCreate ? "''" : "";
                     break;
                 case "datetime":
                     if (DefaultValue != null)

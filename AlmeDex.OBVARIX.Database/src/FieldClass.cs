@@ -245,7 +245,7 @@ namespace AlmeDex.OBVARIX.Database
         /// <summary>
         /// Returns SQL text for DefaultValue. With isCreate, strings and dates are quoted for use
         /// in table creation. Numbers convert with the current culture. A DateTime with no default
-        /// yields "". Blob yields the array's ToString result, which is its type name.
+        /// yields "". Blob yields an empty blob: '' with isCreate, else "" (bound as an empty array).
         /// </summary>
         public string GetDefaultValueForSql(bool isCreate = false)
         {
@@ -285,7 +285,7 @@ namespace AlmeDex.OBVARIX.Database
                     }
                     break;
                 case "blob":
-                    retValue = Convert.ToString(new byte[1] { 0x00 });
+                    retValue = isCreate ? "''" : "";
                     break;
                 case "datetime":
                     if(DefaultValue != null)

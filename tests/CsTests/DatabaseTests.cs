@@ -223,6 +223,27 @@ namespace CsTests
     }
 
     [Theory, MemberData(nameof(Engines))]
+    public void AnEmptyBlobIsInsertedAndUpdatedAndSelectBySqlReadsTheRowAsSelectDoes(DBConnType engine)
+    {
+      RijndaelAlg.eKey = "0123456789ABCDEF0123456789ABCDEF";
+      var t = DatabaseFixture.Testa(db.Conn[engine]);
+      t.SetFieldValue("NOMEXML", "empty.xml");
+      t.SetFieldValue("PEC", "fatture@pec.example.it");
+      t.SetFieldValue("FILEXML", null);
+      Assert.Equal(0, t.Insert());
+      t.ClearAllFieldsValue();
+      t.SetFieldValue("FILEXML", "");
+      Assert.Equal(0, t.Update("NOMEXML = 'empty.xml'"));
+
+      DBTableObj read = Rows(t, "NOMEXML = 'empty.xml'")[0];
+      Assert.Empty((byte[])read.GetFieldValue("FILEXML"));
+      // the columns left NULL, and the crypted one, read through an SQL text
+      DBTableObj bySql = t.SelectBySql("SELECT * FROM DBTTESTA WHERE NOMEXML = 'empty.xml'")[0];
+      foreach (string field in new[] { "IMPORTO", "DATAFAT", "NOTE", "PEC" })
+        Assert.Equal(read.GetFieldValue(field), bySql.GetFieldValue(field));
+    }
+
+    [Theory, MemberData(nameof(Engines))]
     public void JoinReadsTheFieldsOfBothTablesUnderTheirAliases(DBConnType engine)
     {
       DBConnection c = db.Conn[engine];
